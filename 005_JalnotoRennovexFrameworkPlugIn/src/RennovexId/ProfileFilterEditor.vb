@@ -1,0 +1,418 @@
+Imports Jalnoto.Rennovex.Framework.Common
+Imports Jalnoto.Rennovex.Framework.Core
+Imports Jalnoto.Rennovex.Framework.Core.UI
+
+Namespace RennovexId
+''' <summary>
+''' Edits a profile's table selection. Tables are read on a background worker and shown in a grid
+''' with a CHECKED column. Each change is written to the profile's filter config without waiting for
+''' OK.
+''' </summary>
+Public Class ProfileFilterEditor
+
+#Region " Types "
+
+    ''' <summary>
+    ''' Carries the worker's output back to the UI thread, where the grid is bound.
+    ''' </summary>
+    Private Class RebuildResult
+
+        Public Property Archive As Archive
+
+        Public Property View As DataView
+
+    End Class
+
+#End Region
+
+#Region " Fields "
+
+    Private m_Profile As ProfileConfiguration
+
+    Private m_Archive As Archive
+
+#End Region
+
+#Region " Ctor "
+
+    Public Sub New(ByVal profile As ProfileConfiguration)
+        InitializeComponent()
+        Me.Profile = profile
+    End Sub
+
+#End Region
+
+#Region " Properties "
+
+    Private Property Profile As ProfileConfiguration
+        Get
+            Return m_Profile
+        End Get
+        Set(ByVal value As ProfileConfiguration)
+            m_Profile = value
+        End Set
+    End Property
+
+    Private Property SelectionCount As Integer
+
+    ''' <summary>
+    ''' -1 means no data is bound yet. It differs from 0, which is a bound view whose filter hides
+    ''' every row.
+    ''' </summary>
+    Private ReadOnly Property RowCount As Integer
+        Get
+            If gridData.DataSource IsNot Nothing Then
+                Return DirectCast(gridData.DataSource, DataView).Count
+            Else
+                Return -1
+            End If
+        End Get
+    End Property
+
+#End Region
+
+#Region " Control Events "
+
+    Private Sub ProfileFilterEditor_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        DisposeMe()
+    End Sub
+
+#End Region
+
+#Region " BGWorker Events "
+
+    Private Sub bgLoad_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgLoad.DoWork
+        e.Result = RebuildData()
+    End Sub
+
+    Private Sub bgLoad_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgLoad.RunWorkerCompleted
+        Dim res = TryCast(e.Result, RebuildResult)
+        ' m_Archive must be set before the grid is bound, because the check handlers and
+        ' SaveFilterRules look up tables in it.
+        m_Archive = res.Archive
+        UpdateUI(res.View)
+    End Sub
+
+#End Region
+
+#Region " Filter-Events "
+
+    Private Sub txFilter_TextChanged(sender As Object, e As EventArgs) Handles txFilter.TextChanged
+        ' Before loading finishes there is no DataSource, so typing is ignored.
+        Dim data = DirectCast(gridData.DataSource, DataView)
+        If data IsNot Nothing Then
+            ' Quotes are doubled for the RowFilter literal. Every word must occur in TABLE_NAME.
+            ' For example, "ord item" becomes TABLE_NAME LIKE '%ord%' AND TABLE_NAME LIKE
+            ' '%item%'.
+            Dim txt = txFilter.Text.Trim.Replace("'", "''")
+            If txt.Length > 0 Then
+                Dim tmp() As String = Split(txt)
+                Dim filter = String.Format("TABLE_NAME LIKE '%{0}%'", String.Join("%' AND TABLE_NAME LIKE '%", tmp))
+                data.RowFilter = filter
+            Else
+                data.RowFilter = String.Empty
+            End If
+        End If
+    End Sub
+
+    Private Sub cmdSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSearch.Click
+        'Reluctant implementation :)
+        txFilter.Text = String.Empty
+    End Sub
+
+#End Region
+
+#Region " Grid-Events "
+
+    Private Sub gridData_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles gridData.CellContentClick
+        ' Commits a checkbox click at once. Otherwise CellValueChanged would fire only when the
+        ' cell loses focus.
+        gridData.EndEdit()
+    End Sub
+
+    Private Sub gridData_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles gridData.CellValueChanged
+        RowChanged(DirectCast(gridData.Rows(e.RowIndex).DataBoundItem, DataRowView).Row)
+        CheckControlState()
+    End Sub
+
+    Private Sub miCheckAll_Click(sender As Object, e As EventArgs) Handles miCheckAll.Click
+        SetChecked(True)
+        CheckControlState()
+    End Sub
+
+    Private Sub miUncheckAll_Click(sender As Object, e As EventArgs) Handles miUncheckAll.Click
+        SetChecked(False)
+        CheckControlState()
+    End Sub
+
+    Private Sub miShowCheckedOnly_Click(sender As Object, e As EventArgs) Handles miShowCheckedOnly.Click
+        FilterData()
+        CheckControlState()
+    End Sub
+
+    Private Sub miUseRelations_Click(sender As Object, e As EventArgs) Handles miUseRelations.Click
+        CheckControlState()
+    End Sub
+
+#End Region
+
+#Region " Helper methods "
+
+    Protected Overrides Sub RestoreSettings()
+        MyBase.RestoreSettings()
+        ' Runs after the base settings are restored. RunWorkerAsync throws while the worker is
+        ' busy, so only one load may be pending.
+        ReloadDataAsync()
+    End Sub
+
+    Private Sub ReloadDataAsync()
+        bgLoad.RunWorkerAsync()
+    End Sub
+
+    ''' <summary>
+    ''' Runs on the worker thread, so it touches no controls and reports only through
+    ''' ReportProgress. It opens a new connection from the profile.
+    ''' </summary>
+    Private Function RebuildData() As RebuildResult
+        Dim ret = New RebuildResult()
+
+        'Get new data
+        ret.Archive = Archive.FromDB(Me.Profile.GetConnection.Create())
+
+        'Create column structure for table data
+        Dim tblTables = New DataTable()
+        Dim ds = New DataSet()
+        ds.Tables.Add(tblTables)
+        ' CHECKED is added before the schema columns. UpdateUI also forces it to display first.
+        tblTables.Columns.Add(New DataColumn("CHECKED", GetType(Boolean)) With {.Caption = "Status"})
+        Archive.BuildDataTable(tblTables)
+
+        'Fill table data
+        For Each tbl In ret.Archive.Tables
+            ' Reports every 50th table. For 120 tables this gives "0/120", "50/120" and "100/120".
+            If ret.Archive.Tables.IndexOf(tbl) Mod 50 = 0 Then
+                bgLoad.ReportProgress(1, String.Format("{0}/{1}", ret.Archive.Tables.IndexOf(tbl), ret.Archive.Tables.Count))
+            End If
+            Dim row = tblTables.NewRow
+            row("TABLE_NAME") = tbl.Name
+            row("TABLE_CAT") = tbl.CatalogName
+            row("TABLE_TYPE") = tbl.TableType
+            row("TABLE_SCHEMA") = tbl.Schema
+            ' Tables that already have an Element start checked.
+            If tbl.Element IsNot Nothing Then
+                row("CHECKED") = 1
+            Else
+                row("CHECKED") = 0
+            End If
+            tblTables.Rows.Add(row)
+            ' Each row is left Unchanged, so only the user's later edits are pending changes.
+            tblTables.AcceptChanges()
+        Next
+
+        'Get data-view
+        Dim view = New DataView(tblTables) With {.AllowNew = False, .AllowEdit = True, .AllowDelete = False}
+
+        'Apply loaded filter-rules
+        ApplyFilterRules(view)
+
+        'Create article data columns
+        Dim tblArticles = New DataTable()
+        Archive.BuildDataTable(tblArticles, True)
+        ret.Archive.Articles.CreateColumns(tblArticles)
+        view.Table.DataSet.Tables.Add(tblArticles)
+
+        'Save data error resistent
+        AddHandler view.ListChanged, Sub(s, args) SaveFilterRules(view)
+
+        'Data is set in main thread on form itself, because ui in detachted threads about after the first step
+        ret.View = view
+
+        Return ret
+    End Function
+
+    Private Sub UpdateUI(ByVal data As DataView)
+        'Set grid data
+        gridData.DataSource = data
+
+        'Set view settings
+        gridData.Columns("CHECKED").SortMode = DataGridViewColumnSortMode.NotSortable
+
+        ' Only text columns can be sorted, and they are titled with their column names. The
+        ' CHECKED checkbox column stays unsortable.
+        For Each col As DataGridViewColumn In gridData.Columns
+            If TypeOf col Is DataGridViewTextBoxColumn Then
+                col.SortMode = DataGridViewColumnSortMode.Automatic
+                col.HeaderText = col.DataPropertyName
+            End If
+        Next
+
+        gridData.Columns("CHECKED").DisplayIndex = 0
+
+        'Clear selection
+        gridData.ClearSelection()
+
+        'Mark grid-data as clean
+        gridData.EndEdit()
+
+        'Filter displayed data if needed
+        If miShowCheckedOnly.Checked Then
+            FilterData()
+        End If
+    End Sub
+
+    Private Sub ApplyFilterRules(ByVal data As DataView)
+        'Check if we got tables
+        If Me.Profile.DataFilter Is Nothing OrElse Me.Profile.DataFilter.Config Is Nothing Then
+            Exit Sub
+        End If
+
+        If Me.Profile.DataFilter.Config.ValidatedTables Is Nothing OrElse Me.Profile.DataFilter.Config.ValidatedTables.Count = 0 Then
+            Exit Sub
+        End If
+
+        'Check in grid-data whether corresponding table is available
+        For Each tbl In Me.Profile.DataFilter.Config.ValidatedTables
+            ' LIKE without wildcards compares the whole name. A name found in several catalogs or
+            ' schemas matches more than once and is left as it is.
+            Dim rows = data.Table.Select(String.Format("TABLE_NAME LIKE '{0}'", tbl.Name.Replace("'", "''")))
+            If rows.Length = 1 Then
+                rows(0)("CHECKED") = 1
+            End If
+        Next
+    End Sub
+
+    Private Sub SaveFilterRules(ByVal data As DataView)
+        Task.Factory.StartNew(Sub()
+                                  ' Runs on a thread-pool task. The config is rebuilt from every
+                                  ' row with CHECKED > 0. TableType is copied when m_Archive has a
+                                  ' table with the same catalog, schema and name.
+                                  Me.Profile.DataFilter.Config = ProfileFilterWorker.CreateConfig(data.Table.Select("CHECKED > 0").Select(Function(r) As Table
+                                                                                                                                              Dim tbl = New Table() With {.CatalogName = DirectCast(r("TABLE_CAT"), String), _
+                                                                                                                                                                          .Schema = DirectCast(r("TABLE_SCHEMA"), String), _
+                                                                                                                                                                          .Name = DirectCast(r("TABLE_NAME"), String)}
+                                                                                                                                              Dim el = Me.m_Archive.Tables.Find(Function(t) t.CatalogName = tbl.CatalogName AndAlso t.Schema = tbl.Schema AndAlso t.Name = tbl.Name)
+                                                                                                                                              If el IsNot Nothing Then
+                                                                                                                                                  tbl.TableType = el.TableType
+                                                                                                                                              End If
+                                                                                                                                              Return tbl
+                                                                                                                                          End Function))
+                              End Sub)
+
+    End Sub
+
+#End Region
+
+#Region " Checked Handler "
+
+    Private Sub RowChanged(ByVal row As DataRow)
+        ' CInt(True) is -1 in Visual Basic, so Abs is needed. Checking a row checks its parents,
+        ' and unchecking a row unchecks its children.
+        If Math.Abs(CInt(row("CHECKED"))) > 0 Then
+            CheckParents(row)
+
+        Else
+            UncheckChildren(row)
+
+        End If
+        ' Saving reads the whole table, so rows hidden by the search filter are saved too.
+        SaveFilterRules(CType(row.Table.DefaultView, DataView))
+    End Sub
+
+    Private Sub CheckParents(ByVal row As DataRow)
+        Dim parents = SearchParents(Me.m_Archive.Tables.Find(Function(t) t.CatalogName = DirectCast(row("TABLE_CAT"), String) AndAlso t.Schema = DirectCast(row("TABLE_SCHEMA"), String) AndAlso t.Name = DirectCast(row("TABLE_NAME"), String)))
+        If parents Is Nothing Then Exit Sub
+        For Each tbl In parents
+            SetChecked(tbl, True)
+        Next
+    End Sub
+
+    Private Sub UncheckChildren(ByVal row As DataRow)
+        Dim children = SearchChildren(Me.m_Archive.Tables.Find(Function(t) t.CatalogName = DirectCast(row("TABLE_CAT"), String) AndAlso t.Schema = DirectCast(row("TABLE_SCHEMA"), String) AndAlso t.Name = DirectCast(row("TABLE_NAME"), String)))
+        If children Is Nothing Then Exit Sub
+        For Each tbl In children
+            SetChecked(tbl, False)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Changes the archive element, not the grid row.
+    ''' </summary>
+    Private Sub SetChecked(ByVal tbl As Table, ByVal checked As Boolean)
+        If tbl IsNot Nothing AndAlso tbl.Element IsNot Nothing Then
+            tbl.Element.Checked = checked
+        End If
+    End Sub
+
+    Private Sub SetChecked(ByVal [checked] As Boolean)
+        Dim view = DirectCast(gridData.DataSource, DataView)
+        If view Is Nothing Then Exit Sub
+        ' Only rows visible through the current RowFilter are changed.
+        For Each row As DataRowView In view
+            row("CHECKED") = If([checked], 1, 0)
+        Next
+    End Sub
+
+    Private Function SearchParents(ByVal tbl As Table) As IList(Of Table)
+        Dim parents As IList(Of Table) = Nothing
+        If tbl Is Nothing Then Return parents
+        Return parents
+    End Function
+
+    Private Function SearchChildren(ByVal tbl As Table) As IList(Of Table)
+        Dim children As IList(Of Table) = Nothing
+        If tbl Is Nothing Then Return children
+        Return children
+    End Function
+
+    Private Shared Function IsBuildingBlock(ByVal rel As Relation) As Boolean
+        Return rel IsNot Nothing AndAlso rel.Type = RelationType.BuildingBlock
+    End Function
+
+    Private Shared Function IsRecursion(ByVal rel As Relation) As Boolean
+        Return rel IsNot Nothing AndAlso rel.Type = RelationType.Recersion
+    End Function
+
+    Private Shared Function IsMN(ByVal rel As Relation) As Boolean
+        Return rel IsNot Nothing AndAlso rel.Type = RelationType.Recersion
+    End Function
+
+    Private Shared Function IsMN(ByVal tbl As Table) As Boolean
+        Return tbl IsNot Nothing AndAlso tbl.Element IsNot Nothing
+    End Function
+
+#End Region
+
+#Region " Filter "
+
+    Private Sub FilterData()
+    End Sub
+
+#End Region
+
+#Region " Selection checks "
+
+    Private Sub UpdateSelectionCount()
+    End Sub
+
+#End Region
+
+#Region " UI management "
+
+    Private Sub CheckControlState()
+        cmdOK.Enabled = True
+    End Sub
+
+    Private Sub DisposeMe()
+        ' Releases the archive loaded by the worker once the form has closed.
+        If m_Archive IsNot Nothing Then
+            m_Archive.Dispose()
+            m_Archive = Nothing
+        End If
+    End Sub
+
+
+#End Region
+
+
+End Class
+End Namespace

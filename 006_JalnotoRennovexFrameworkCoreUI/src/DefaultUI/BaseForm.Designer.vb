@@ -1,0 +1,27 @@
+Namespace DefaultUI
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class BaseForm
+    Inherits BaseWindow
+
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+    End Sub
+    Protected WithEvents ssMain As System.Windows.Forms.StatusStrip
+    Protected WithEvents tslState As System.Windows.Forms.ToolStripStatusLabel
+    Protected WithEvents tslDate As System.Windows.Forms.ToolStripStatusLabel
+    Private WithEvents tmDate As System.Windows.Forms.Timer
+    Private WithEvents tsProgress As System.Windows.Forms.ToolStripProgressBar
+    Private WithEvents tslProgressPlaceholder As System.Windows.Forms.ToolStripStatusLabel
+
+End Class
+End Namespace

@@ -1,0 +1,332 @@
+Imports Jalnoto.Rennovex.Framework.Core.UI.Model
+Imports Jalnoto.Rennovex.Framework.Core.Interfaces
+
+Namespace DefaultUI
+''' <summary>
+''' Very simply object viewer.
+''' </summary>
+Partial Public Class ObjectViewerDialog
+    Inherits BaseForm
+    Implements IObjectViewerDialog
+
+    ''' <summary>
+    ''' Dummy node to add to each node in order to create nice tree
+    ''' </summary>
+    Private Shared ReadOnly c_DummyNode As Object = New Object()
+
+    ''' <summary>
+    ''' Construct 
+    ''' </summary>
+    Public Sub New()
+        ' This call is required by the designer.
+        InitializeComponent()
+        ' Add any initialization after the InitializeComponent() call.
+    End Sub
+
+    Private ReadOnly Property ViewModel() As ObjectViewerDialogModel
+        Get
+            Return TryCast(MyBase.Model, ObjectViewerDialogModel)
+        End Get
+    End Property
+
+    Private Sub miShowAll_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miShowAll.Click
+        ExpandAll()
+    End Sub
+
+    Private Sub miHideAll_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miHideAll.Click
+        CollapseAll()
+    End Sub
+
+    Private Sub tvObject_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles tvObject.AfterSelect
+        ' Visually show node checking
+        CheckNodeState(tvObject.SelectedNode, False)
+
+        ' Update the property grid
+        SelectionChanged(tvObject.SelectedNode)
+    End Sub
+
+    Private Sub tvObject_BeforeExpand(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs) Handles tvObject.BeforeExpand
+        If e.Node IsNot Nothing AndAlso e.Node.Nodes.Count = 1 AndAlso e.Node.Nodes(0).Tag Is c_DummyNode Then
+            e.Node.Nodes.Clear()
+            For Each n As TreeNode In CType(e.Node.Tag, TreeNode).Nodes
+                e.Node.Nodes.Add(n)
+            Next
+        End If
+    End Sub
+
+
+    Private Sub splitMain_SplitterMoved(ByVal sender As Object, ByVal e As SplitterEventArgs) Handles splitMain.SplitterMoved
+        SaveSetting("SplitterDistance", splitMain.SplitterDistance)
+    End Sub
+
+    Private Sub txSearch_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txSearch.KeyDown
+        If e.KeyCode = Keys.Enter Then
+            SearchNext()
+        End If
+    End Sub
+
+    Private Sub cmdSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdSearch.Click
+        SearchNext()
+    End Sub
+
+#Region "Implementation of IObjectViewerDialog"
+
+    ''' <summary>
+    ''' Show dialog and fill content with object's properties
+    ''' </summary>
+    ''' <param name="framework">Need for internationalization</param>
+    ''' <param name="instance">Object to view</param>
+    Public Overloads Sub ShowDialog(ByVal owner As System.Windows.Forms.IWin32Window, _
+                                    ByVal framework As RennovexFramework, _
+                                    ByVal instance As Object) Implements IObjectViewerDialog.ShowDialog
+        ' The view model is set before the tree is built, so ViewModel no longer returns Nothing
+        ' once the tree exists.
+        Model = New ObjectViewerDialogModel(framework)
+
+        ReloadObject(instance)
+
+        ' ShowDialog(owner) blocks until the dialog closes, so the tree must be filled before this
+        ' call.
+        ShowDialog(owner)
+    End Sub
+
+    Protected Overrides Sub RestoreSettings()
+        ' Base settings are restored first, then the divider position that splitMain_SplitterMoved
+        ' stores under the same key.
+        MyBase.RestoreSettings()
+
+        splitMain.SplitterDistance = ReadSetting("SplitterDistance", splitMain.SplitterDistance)
+    End Sub
+
+    ''' <summary>
+    ''' Override to prevent any data binding
+    ''' </summary>
+    Protected Overrides Sub ModelPropertyChanged(ByVal name As String)
+
+    End Sub
+
+    Private Sub ReloadObject(ByVal obj As Object)
+        ' Both the tree and the grid are cleared so nothing from a previously shown object
+        ' remains.
+        tvObject.Nodes.Clear()
+        propGrid.SelectedObject = Nothing
+
+        ' The root node is named after the dialog caption.
+        Dim root As TreeNode = NewTreeNode(Me.Text, obj)
+        tvObject.Nodes.Add(root)
+        ' The root is expanded so its first level is visible when the dialog opens.
+        root.Expand()
+    End Sub
+
+    Private Shared Sub ReloadSubNodes(ByVal node As TreeNode)
+        Debug.Assert(node IsNot Nothing)
+
+        For Each m In CType(node.Tag, TreeNode).Nodes
+            node.Nodes.Add(m)
+        Next
+
+        CType(node.Tag, TreeNode).Nodes.Clear()
+    End Sub
+
+    Private Shared Function NewTreeNode(ByVal name As String, ByVal obj As Object) As TreeNode
+        Dim node As New TreeNode(name)
+        node.Tag = obj
+        ' Every new node gets one placeholder child so the tree shows an expand button before any
+        ' real children exist.
+        node.Nodes.Add(c_DummyNode.ToString())
+        Return node
+    End Function
+
+    Private Sub SelectionChanged(ByVal node As TreeNode)
+
+        If node IsNot Nothing Then
+            propGrid.SelectedObject = node.Tag
+        Else
+            propGrid.SelectedObject = Nothing
+        End If
+    End Sub
+
+    Private Sub CheckNodeState(ByVal node As TreeNode, ByVal recursive As Boolean)
+        If recursive Then
+            For Each n As TreeNode In node.Nodes
+                CheckNodeState(n, True)
+            Next
+        End If
+    End Sub
+
+    Private Shared Sub UpdateNodeCount(ByVal node As TreeNode)
+        If node IsNot Nothing AndAlso node.Tag IsNot Nothing Then
+            If TypeOf node.Tag Is TreeNode Then
+                ' For example, a Tag node with text "Items" and three children gives "Items (3)".
+                node.Text = String.Format("{0} ({1})", CType(node.Tag, TreeNode).Text, node.Nodes.Count)
+            End If
+        End If
+    End Sub
+
+    Private Sub ExpandAll()
+        ' Redraw is suspended while every node changes state; EndUpdate must always follow, or the
+        ' tree stops repainting.
+        tvObject.BeginUpdate()
+        tvObject.ExpandAll()
+        tvObject.EndUpdate()
+    End Sub
+
+    Private Sub CollapseAll()
+        tvObject.BeginUpdate()
+        tvObject.CollapseAll()
+        tvObject.EndUpdate()
+    End Sub
+
+    Private Sub SelectObject(ByVal obj As Object)
+        Dim list As TreeNodeCollection = tvObject.Nodes
+
+        For Each n As TreeNode In list
+            If SelectObject(n, obj) Then
+                Exit For
+            End If
+        Next
+    End Sub
+
+    Private Function SelectObject(ByVal node As TreeNode, ByVal obj As Object) As Boolean
+        If CType(node.Tag, TreeNode).Tag Is obj Then
+            tvObject.SelectedNode = CType(node.Tag, TreeNode)
+            Return True
+        Else
+            For Each n As TreeNode In node.Nodes
+                If SelectObject(n, obj) Then
+                    Exit For
+                End If
+            Next
+        End If
+
+        Return False
+    End Function
+
+    Private Sub SearchNext()
+        Dim startFromNode As TreeNode
+        Dim searchCriteria As String
+
+        Dim oldNode As TreeNode = tvObject.SelectedNode
+        Dim found As TreeNode
+
+        If String.IsNullOrEmpty(txSearch.WatermarkText) Then
+            startFromNode = tvObject.SelectedNode
+            searchCriteria = CType(txSearch.Text, String)
+            found = SearchNextNode(startFromNode, searchCriteria, True)
+        Else
+            ' ReloadObject always adds exactly one root, so Nodes(0) exists once the dialog has
+            ' been shown.
+            startFromNode = tvObject.Nodes(0)
+            searchCriteria = CType(txSearch.Text, String)
+            found = SearchNextChildNode(startFromNode, searchCriteria, False)
+        End If
+
+        ' Change selection if found
+        If found IsNot Nothing Then
+            tvObject.SelectedNode = found
+        End If
+        tvObject.Focus()
+    End Sub
+
+    ''' <summary>
+    ''' Depth-first search. With ignoreCurrentNode the start node itself is skipped but its subtree
+    ''' is still searched; calls with False stop after their own subtree.
+    ''' </summary>
+    Private Shared Function SearchNextNode(ByVal currentNode As TreeNode, _
+                                           ByVal criteria As String, _
+                                           ByVal ignoreCurrentNode As Boolean) As TreeNode
+
+        Dim node As TreeNode = currentNode
+
+        If node IsNot Nothing OrElse ignoreCurrentNode Then
+
+            If Not ignoreCurrentNode AndAlso IsMatch(node, criteria) Then
+                Return node
+            End If
+
+            For Each n As TreeNode In node.Nodes
+                Dim res As TreeNode = SearchNextNode(n, criteria, ignoreCurrentNode)
+                If res IsNot Nothing Then
+                    Return res
+                End If
+            Next
+
+            If Not ignoreCurrentNode Then
+                Return Nothing
+            End If
+        End If
+
+        Dim parent As TreeNode = If(node IsNot Nothing, node.Parent, Nothing)
+
+        If parent IsNot Nothing Then
+            Return SearchNextNode(parent, criteria, False)
+        End If
+
+        ' A top-level node with no match below it wraps the search round to the first root.
+        Return SearchNextNode(currentNode.TreeView.Nodes(0), criteria, False)
+    End Function
+
+    ''' <summary>
+    ''' Pre-order search limited to the subtree of currentNode. ignoreCurrentNode only applies to
+    ''' the top call, because every child is checked.
+    ''' </summary>
+    Private Shared Function SearchNextChildNode(ByVal currentNode As TreeNode, _
+                                           ByVal criteria As String, _
+                                           ByVal ignoreCurrentNode As Boolean) As TreeNode
+
+        Dim node As TreeNode = currentNode
+
+        If Not ignoreCurrentNode AndAlso IsMatch(node, criteria) Then
+            Return node
+        End If
+
+        For Each n As TreeNode In node.Nodes
+            Dim res As TreeNode = SearchNextChildNode(n, criteria, False)
+            If res IsNot Nothing Then
+                Return res
+            End If
+        Next
+
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The node's own text and the text of a TreeNode held in its Tag are both tested, so "Items"
+    ''' matches a node shown as "Items (3)".
+    ''' </summary>
+    Private Shared Function IsMatch(ByVal node As TreeNode, ByVal criteria As String) As Boolean
+        If IsMatch(criteria, node.Text) Then
+            Return True
+        End If
+
+        If TypeOf node.Tag Is TreeNode AndAlso IsMatch(criteria, CType(node.Tag, TreeNode).Text) Then
+            Return True
+        End If
+
+        Return False
+    End Function
+
+    Private Shared Function IsMatch(ByVal criteria As String, ByVal ParamArray toCheck() As String) As Boolean
+        Dim i As Integer
+
+        For i = 0 To toCheck.Length - 1
+            ' Both sides are upper-cased, so matching ignores case. Empty or null criteria become
+            ' "", and IndexOf("") returns 0, so an empty search matches every node.
+            If Check(toCheck(i)).IndexOf(Check(criteria)) >= 0 Then
+                Return True
+            End If
+        Next i
+
+        Return False
+    End Function
+
+    Private Shared Function Check(ByVal s As String) As String
+        If String.IsNullOrEmpty(s) Then
+            Return ""
+        End If
+        Return s.ToUpper
+    End Function
+
+#End Region
+End Class
+End Namespace

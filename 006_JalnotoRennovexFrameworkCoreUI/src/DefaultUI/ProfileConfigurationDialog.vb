@@ -1,0 +1,939 @@
+Imports Jalnoto.Rennovex.Framework.Core.Interfaces
+Imports Jalnoto.Rennovex.Framework.Core.UI.Model
+Imports Jalnoto.Rennovex.Framework.Common
+Imports System.IO
+Imports System.Xml
+Imports Jalnoto.Rennovex.Framework.Core
+Imports System.Xml.Xsl
+
+Namespace DefaultUI
+Public Class ProfileConfigurationDialog
+    Inherits BaseForm
+    Implements IProfileConfigurationDialog
+
+#Region "Model Adaption"
+    Private ReadOnly Property ViewModel() As ProfileConfigurationDialogModel
+        Get
+            ' Casting through Object lets this compile whatever the static relation between the
+            ' two model types is. A model of another type throws InvalidCastException here.
+            Return DirectCast(DirectCast(MyBase.Model, Object), ProfileConfigurationDialogModel)
+        End Get
+    End Property
+
+    Private m_Restoring As Boolean
+
+    Private m_SaveProxy As ToolStripItemBindingProxy
+
+    Private m_DeleteProxy As ToolStripItemBindingProxy
+
+    Private m_CloneProxy As ToolStripItemBindingProxy
+
+    Private m_RefreshProxy As ToolStripItemBindingProxy
+
+    Protected Overrides Property Model() As BaseModel
+        Get
+            Return MyBase.Model
+        End Get
+        Set(ByVal value As BaseModel)
+            MyBase.Model = value
+
+            If Me.Model IsNot Nothing Then
+                ' The proxies are created before InitBindings because UpdateProfileBindings binds
+                ' them. Assigning Nothing keeps the previous proxies and bindings.
+                m_SaveProxy = New ToolStripItemBindingProxy(miSave, tsbSave)
+
+                m_DeleteProxy = New ToolStripItemBindingProxy(miDeleteProfile, cmiDeleteProfile)
+
+                m_CloneProxy = New ToolStripItemBindingProxy(miCloneProfile, cmiCloneProfile, tsbCloneProfile)
+
+                m_RefreshProxy = New ToolStripItemBindingProxy(miRefresh)
+
+                InitBindings()
+            End If
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Setting DocumentText loads the new document asynchronously, so reading it back straight
+    ''' after a set may still return the old text.
+    ''' </summary>
+    Public Property DataStructure() As String
+        Get
+            Return Me.wbData.DocumentText
+        End Get
+        Set(ByVal value As String)
+            Me.wbData.DocumentText = value
+        End Set
+    End Property
+#End Region
+
+    Private WithEvents m_SelectedProfile As ProfileConfigurationModel
+
+   
+#Region "Dialog"
+
+    ''' <summary>
+    ''' Each call builds a fresh model, which in turn rebuilds the proxies and bindings through the
+    ''' Model setter.
+    ''' </summary>
+    Public Overloads Sub ShowDialog(ByVal owner As System.Windows.Forms.IWin32Window, ByVal framework As RennovexFramework) Implements IProfileConfigurationDialog.ShowDialog
+        Me.Model = New ProfileConfigurationDialogModel(framework)
+
+        ShowDialog(owner)
+    End Sub
+#End Region
+
+#Region "Constructor"
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+#Region "Shortcuts"
+    ''' <summary>
+    ''' Ctrl+F repeats the designer value. Ctrl+Tab goes to the hidden switch-focus item, whose
+    ''' display string already names it.
+    ''' </summary>
+    Protected Overrides Sub InitializeShortcuts()
+        '============================================
+        'Search 
+        miSearch.ShortcutKeys = Keys.Control Or Keys.F
+
+        '============================================
+        'Switch Focus 
+        miSwitchFocus.ShortcutKeys = Keys.Control Or Keys.Tab
+
+    End Sub
+#End Region
+
+#Region "Restore"
+    Protected Overrides Sub RestoreSettings()
+        MyBase.RestoreSettings()
+
+        ' SplitterMoved returns early while this flag is set, so restoring a distance does not
+        ' write it straight back.
+        m_Restoring = True
+
+        Dim settings As My.MySettings = My.Settings
+
+        If settings IsNot Nothing Then
+            ' A zero width or height means no size was saved, so the designer size is kept.
+            If settings.ProfileConfigurationDialogSize.Width > 0 AndAlso settings.ProfileConfigurationDialogSize.Height > 0 Then
+                Me.Width = settings.ProfileConfigurationDialogSize.Width
+                Me.Height = settings.ProfileConfigurationDialogSize.Height
+            End If
+
+            ' The saved distance is checked against the form width just restored above, so the
+            ' size has to be applied first. For example, with width 835 and the default minimum
+            ' panel sizes of 25, only 25 to 810 is accepted, because SplitterDistance throws
+            ' outside its range.
+            If settings.ProfileConfigurationSplitterDistance >= Me.splitMain.Panel1MinSize AndAlso settings.ProfileConfigurationSplitterDistance <= (Me.Width - Me.splitMain.Panel2MinSize) Then
+                Me.splitMain.SplitterDistance = settings.ProfileConfigurationSplitterDistance
+            End If
+
+            Me.miShowDebug.Checked = settings.ProfileConfigurationShowDebug
+
+            m_Restoring = False
+
+            ' The hidden menu, and with it the debug toggle, only becomes visible when the saved
+            ' setting enables debug mode.
+            If miShowDebug.Checked Then
+                tabEdit.TabPages.Add(tpDebug)
+
+                miShowDebug.Visible = True
+
+
+                mHidden.Visible = True
+            End If
+        End If
+
+        ' This clears the flag again on the path where settings is Nothing.
+        m_Restoring = False
+    End Sub
+
+#End Region
+
+#Region "Load"
+    Private Sub ProfileConfigurationDialog_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+        ' Each list entry shows its Name member.
+        Me.listProfiles.DisplayMember = "Name"
+    End Sub
+
+#End Region
+
+#Region "Profile Databinding"
+
+    Private m_ModelSources As List(Of BindingSource)
+    Private m_ProfileSources As List(Of BindingSource)
+    Private m_EmptyProfileSource As DataTable
+
+    Protected Overridable Sub InitBindings()
+        ' Clearing this makes BuildProfileTable return Nothing for empty lists until an empty
+        ' table is assigned again.
+        Me.m_EmptyProfileSource = Nothing
+
+
+        m_ModelSources = New List(Of BindingSource)
+
+        m_ProfileSources = New List(Of BindingSource)
+
+
+        Dim bindingSource As BindingSource
+
+        ' The model receives its own BindingSource, and the list is bound through a second,
+        ' tracked source that wraps it.
+        Me.ViewModel.ModelSource = New BindingSource
+
+        bindingSource = NewModelSource(Me.ViewModel.ModelSource)
+
+        Me.listProfiles.DataSource = bindingSource
+
+
+        ' This gives wbData a blank document before any data structure text is written into it.
+        Me.wbData.Navigate(New Uri("about:blank"))
+
+        '====================================================================================
+        InitProfileBinding()
+
+        ' InitProfileBinding adds placeholder bindings to PROFILETABLE. UpdateBindings then
+        ' replaces each one by property name, so both methods must bind the same properties
+        ' ("Text", "DataSource"), or the placeholder stays in place.
+        UpdateBindings()
+    End Sub
+
+    Protected Overridable Sub InitProfileBinding()
+
+        Dim component As IBindableComponent
+
+        Dim binding As Binding
+
+        '{PROFILEMODELSOURCE}
+        'NAME
+        component = Me.txName
+
+        binding = New Binding("Text", Me.ViewModel.ModelSource, "PROFILETABLE", True)
+
+        component.DataBindings.Add(binding)
+
+        'DESCRIPTION
+        component = Me.txDescription
+
+        binding = New Binding("Text", Me.ViewModel.ModelSource, "PROFILETABLE", True)
+
+        component.DataBindings.Add(binding)
+
+        'INPUT.IMPORT
+        component = Me.lbImport
+
+        binding = New Binding("Text", Me.ViewModel.ModelSource, "PROFILETABLE", True)
+
+        component.DataBindings.Add(binding)
+
+        'INPUT.EXPORT
+        component = Me.lbExport
+
+        binding = New Binding("Text", Me.ViewModel.ModelSource, "PROFILETABLE", True)
+
+        component.DataBindings.Add(binding)
+
+        'TRANSFORMSTEP.FILTER
+        component = Me.lbFilterPlugIn
+
+        binding = New Binding("Text", Me.ViewModel.ModelSource, "PROFILETABLE", True)
+
+        component.DataBindings.Add(binding)
+
+
+        'PARAMETER
+        component = Me.listParameter
+
+        binding = New Binding("DataSource", Me.ViewModel.ModelSource, "PROFILETABLE", True)
+
+        component.DataBindings.Add(binding)
+
+
+    End Sub
+
+    Protected Overridable Sub UpdateBindings()
+        UpdateProfileBindings()
+    End Sub
+
+    Protected Overridable Sub UpdateProfileBindings()
+
+        '{PROFILEMODELSOURCE}
+
+        Dim component As IBindableComponent
+
+        Dim binding As Binding
+
+        'NAME
+        component = Me.txName
+
+        binding = New Binding("Text", Me.m_SelectedProfile, "Name", True)
+
+        ReplaceBinding(component, binding)
+
+        'DESCRIPTION
+        component = Me.txDescription
+
+        binding = New Binding("Text", Me.m_SelectedProfile, "Description", True)
+
+        ReplaceBinding(component, binding)
+
+        'INPUT.IMPORT
+        component = Me.lbImport
+
+        ' A dotted member path reads Import from the profile's Input property.
+        binding = New Binding("Text", Me.m_SelectedProfile, "Input.Import", True)
+
+        ReplaceBinding(component, binding)
+
+        'INPUT.EXPORT
+        component = Me.lbExport
+
+        binding = New Binding("Text", Me.m_SelectedProfile, "Input.Export", True)
+
+        ReplaceBinding(component, binding)
+
+        'TRANSFORMSTEP.FILTER
+        component = Me.lbFilterPlugIn
+
+        binding = New Binding("Text", Me.m_SelectedProfile, "Filter", True)
+
+        ReplaceBinding(component, binding)
+
+        'TRANSFORMSTEP.FILTER.PARAMETER
+        component = Me.listParameter
+
+        binding = New Binding("DataSource", Me.m_SelectedProfile, "Parameter", True)
+
+        ReplaceBinding(component, binding)
+
+        'STATUS        
+        Me.m_RefreshProxy.Bind(Me.m_SelectedProfile, "Refresh")
+
+        ' Save and Delete items are bound to the selected profile's members of those names. The
+        ' clone proxy receives no binding here.
+        Me.m_SaveProxy.Bind(Me.m_SelectedProfile, "Save")
+
+        Me.m_DeleteProxy.Bind(Me.m_SelectedProfile, "Delete")
+
+
+    End Sub
+
+#Region "Helper"
+    Protected Overridable Function NewModelSource(ByVal dataSource As Object) As BindingSource
+        Dim bindingSource As BindingSource
+
+        bindingSource = New BindingSource
+
+        ' With AllowNew off, the source cannot append blank items through AddNew.
+        bindingSource.AllowNew = False
+
+        Me.m_ModelSources.Add(bindingSource)
+
+        bindingSource.DataSource = dataSource
+
+        Return bindingSource
+    End Function
+
+    Protected Overridable Function NewProfileSource(ByVal dataSource As Object) As BindingSource
+        Dim bindingSource As BindingSource
+
+
+        bindingSource = New BindingSource
+
+        bindingSource.AllowNew = False
+
+        Me.m_ProfileSources.Add(bindingSource)
+
+        bindingSource.DataSource = dataSource
+
+        Return bindingSource
+    End Function
+
+
+#End Region
+
+
+#Region "Databuilder"
+
+    Protected Overridable Function BuildProfileTable(ByVal list As IList(Of ProfileConfigurationModel)) As DataView
+        Dim item As ProfileConfigurationModel
+
+        ' An empty or missing list yields the cached empty table's view, or Nothing while no empty
+        ' table has been set.
+        If list Is Nothing OrElse list.Count = 0 Then
+            If m_EmptyProfileSource Is Nothing Then
+                Return Nothing
+            End If
+
+            Return m_EmptyProfileSource.DefaultView
+        End If
+
+        Dim t As DataTable = New DataTable
+
+        With t.Columns
+            .AddRange(New DataColumn() _
+                      {New DataColumn("Name", GetType(String)), _
+                       New DataColumn("Description", GetType(String)) _
+                      })
+
+        End With
+
+        For Each item In list
+
+
+            Dim r As DataRow = t.NewRow()
+
+            r("Name") = item.Name
+
+            r("Description") = item.Description
+
+            t.Rows.Add(r)
+        Next
+
+        Dim v As DataView
+
+        v = t.DefaultView
+
+        ' The name lookup ignores case, so NAME matches Name. DataTable comparison ignores case by
+        ' default, so "beta", "Alpha" sorts to "Alpha", "beta".
+        v.Sort = "NAME ASC"
+
+        Return v
+    End Function
+
+    Protected Overridable Function BuildParameterTable(ByVal profile As ProfileConfigurationModel) As DataView
+        ' Builds a single row for the selected parameter only; with no selected name there is no
+        ' table.
+        If profile Is Nothing OrElse String.IsNullOrEmpty(profile.SelectedParameterName) Then
+            Return Nothing
+        End If
+
+        Dim t As DataTable = New DataTable
+
+        With t.Columns
+            .AddRange(New DataColumn() _
+                      {New DataColumn("Name", GetType(String)), _
+                       New DataColumn("Description", GetType(String)), _
+                       New DataColumn("Value", GetType(String)) _
+                      })
+
+        End With
+
+        Dim r As DataRow = t.NewRow()
+
+        ' Column lookup by name ignores case, so "NAME" and "VALUE" reach the Name and Value
+        ' columns.
+        r("NAME") = profile.SelectedParameterName
+
+        r("Description") = profile.ParameterDescription
+
+        r("VALUE") = profile.ParameterValue
+
+        t.Rows.Add(r)
+
+      
+        Return t.DefaultView
+    End Function
+
+    Protected Overridable Sub RemoveBinding(component As IBindableComponent, propertyName As String)
+        Dim bindingList As ControlBindingsCollection
+
+        Dim binding As Binding
+
+        If component Is Nothing Then
+            Exit Sub
+        End If
+
+        bindingList = component.DataBindings
+
+        ' The indexer returns Nothing once no binding for the property remains, which ends the
+        ' loop.
+        While (True)
+            binding = bindingList(propertyName)
+            If binding Is Nothing Then
+                Exit While
+            End If
+
+            bindingList.Remove(binding)
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' Every existing binding on the same property is removed first, because a control's binding
+    ''' collection allows only one binding per property and adding a second one throws.
+    ''' </summary>
+    Protected Overridable Sub ReplaceBinding(component As IBindableComponent, newBinding As Binding)
+        Dim bindingList As ControlBindingsCollection
+
+        Dim binding As Binding
+
+        ' With no component, the new binding is dropped, not added.
+        If component Is Nothing Then
+            Exit Sub
+        End If
+
+        bindingList = component.DataBindings
+
+        While (True)
+            binding = bindingList(newBinding.PropertyName)
+            If binding Is Nothing Then
+                Exit While
+            End If
+
+            bindingList.Remove(binding)
+        End While
+
+        bindingList.Add(newBinding)
+    End Sub
+
+#End Region
+
+#End Region
+
+#Region "ModelPropertyChanged"
+    Protected Overrides Sub ModelPropertyChanged(name As String)
+        MyBase.ModelPropertyChanged(name)
+
+        Dim model As ProfileConfigurationDialogModel
+
+
+        model = Me.ViewModel
+
+
+        Select Case name
+            ' A filter or first-level change re-enables editing and rebinds every field to the
+            ' selected profile.
+            Case "FILTERED", "FIRST"
+                FilterProfiles()
+
+                UpdateProfileBindings()
+            Case "LIST"
+
+                'No Filter Update because FIRSTlevel only
+
+            Case "DATASTRUCTURE"
+                Me.DataStructure = (model.Datastructure)
+
+
+        End Select
+    End Sub
+
+    Protected Overridable Sub ProfileModelPropertyChanged(name As String)
+        Select Case name
+            Case "PARAMETER", "FILTER"
+
+                UpdateDataStructureAddFilter(Me.DataFilter)
+            Case Else
+        End Select
+    End Sub
+
+#End Region
+
+#Region "ObjectHandler"
+
+#Region "XML"
+    ''' <summary>
+    ''' Shared, so the stylesheet is loaded on first use and reused by every dialog instance in the
+    ''' process.
+    ''' </summary>
+    Private Shared m_XSLT As Xsl.XslCompiledTransform = Nothing
+
+    Private Sub UpdateXML()
+        Dim model As ProfileConfigurationDialogModel
+
+
+        model = Me.ViewModel
+
+
+        If Not model.ContainsData Then
+            Exit Sub
+        End If
+
+        ' The raw data structure is written to wbData only in debug mode.
+        If Me.miShowDebug.Checked Then
+            'REFERENZS
+            Dim writer As StringWriter
+
+            writer = New StringWriter
+
+            model.Datastructure.WriteTo(writer)
+
+            Me.DataStructure = (writer.ToString())
+
+
+        End If
+
+        'DETAILED
+
+        If Not model.ContainsDataDetail Then
+            Exit Sub
+        End If
+    End Sub
+
+    Private Sub UpdateErrorProvider()
+        Dim model As ProfileConfigurationDialogModel
+
+
+        model = Me.ViewModel
+
+
+        'DETAILED
+
+        Me.Invoke(New MethodInvoker(Sub()
+
+                      ' This runs on the UI thread via Invoke, which blocks the caller until it
+                      ' finishes. Without detail data, a selected profile or its data structure
+                      ' text, nothing is rendered.
+                      If Not model.ContainsDataDetail OrElse m_SelectedProfile Is Nothing OrElse String.IsNullOrEmpty(m_SelectedProfile.DataStructure) Then
+
+                          Exit Sub
+
+                      End If
+                      ' The stylesheet path is <startup folder>\XSLT\DataError.xslt.
+                      Dim filename As String = System.IO.Path.Combine(Application.StartupPath, "XSLT")
+
+                      filename = System.IO.Path.Combine(filename, "DataError.xslt")
+
+                      If m_XSLT Is Nothing Then
+                          m_XSLT = New Xsl.XslCompiledTransform()
+
+                          m_XSLT.Load(filename)
+                      End If
+
+                      Dim datadetail As XmlDocument = New XmlDocument()
+
+                      ' With no resolver, external DTDs and entities referenced by the profile's
+                      ' XML are not fetched while loading.
+                      datadetail.XmlResolver = Nothing
+
+                      datadetail.LoadXml(m_SelectedProfile.DataStructure)
+
+                      Dim writer As StringWriter = New StringWriter()
+
+                      m_XSLT.Transform(datadetail, Nothing, writer)
+
+                      ' The transformed error report replaces the whole content of wbView.
+                      Me.wbView.DocumentText = writer.ToString()
+
+                  End Sub))
+
+    End Sub
+
+#End Region
+
+#Region "Memory"
+
+    Protected Overridable Sub FilterProfiles()
+        Dim model As ProfileConfigurationDialogModel
+
+        model = Me.ViewModel
+
+        Me.txName.Enabled = True
+        Me.splitParameter.Panel2.Enabled = True
+        Me.tabEdit.Enabled = True
+    End Sub
+
+    Protected Overridable Sub SelectPreviousProfileModel()
+        Dim currentIndex As Integer
+
+        If Me.listProfiles.Items Is Nothing OrElse Me.listProfiles.Items.Count = 0 Then
+            Return
+        End If
+
+        currentIndex = Me.listProfiles.SelectedIndex
+
+        ' An index of 0 or -1 (nothing selected) leaves the selection unchanged.
+        If currentIndex <= 0 Then
+            Return
+        Else
+            currentIndex -= 1
+        End If
+
+        SelectProfileModelIndex(currentIndex)
+    End Sub
+
+    Protected Overridable Sub SelectNextProfileModel()
+        Dim currentIndex As Integer
+
+        If Me.listProfiles.Items Is Nothing OrElse Me.listProfiles.Items.Count = 0 Then
+            Return
+        End If
+
+        currentIndex = Me.listProfiles.SelectedIndex
+
+        ' At the last item the selection stays where it is.
+        If currentIndex >= Me.listProfiles.Items.Count - 1 Then
+            Return
+        Else
+            currentIndex += 1
+        End If
+
+        SelectProfileModelIndex(currentIndex)
+    End Sub
+
+    Protected Overridable Sub SelectProfileModelIndex(ByVal newIndex As Integer)
+       
+        ' Setting SelectedIndex raises the list's selection events and throws outside 0 to Count -
+        ' 1. The callers keep the index within that range.
+        Me.listProfiles.SelectedIndex = newIndex
+    End Sub
+    Private Sub UpdateDataStructureAddFilter(ByVal value As String)
+        If String.IsNullOrEmpty(value) Then
+            Return
+        End If
+
+        UpdateDataStructure(value)
+    End Sub
+
+    Private Sub UpdateDataStructure(ByVal value As String)
+
+        'DEBUG
+        Me.DataStructure = (value)
+
+
+    End Sub
+
+#End Region
+
+#Region "UI.Options.Project"
+
+    Private ReadOnly Property DataFilter() As String
+        Get
+            Dim filter As String
+
+
+            filter = ""
+
+            Return filter
+
+        End Get
+    End Property
+#End Region
+
+#End Region
+
+#Region "UI.Handler"
+
+    Private Sub NewProfile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miNewProfile.Click, tsbNewProfile.Click, cmiNewProfile.Click
+        Me.ViewModel.NewProfile()
+
+        ' The General tab is shown so the new profile's name can be edited at once.
+        Me.tabEdit.SelectedTab = Me.tpGeneral
+    End Sub
+
+    Private Sub CloneProfile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miCloneProfile.Click, tsbCloneProfile.Click, cmiCloneProfile.Click
+        Me.ViewModel.CloneProfile()
+
+        Me.tabEdit.SelectedTab = Me.tpGeneral
+    End Sub
+
+    Private Sub Save_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miSave.Click, tsbSave.Click
+        Me.ViewModel.Save()
+    End Sub
+
+    Private Sub miClose_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miClose.Click
+        Me.Close()
+    End Sub
+
+    Private Sub DeleteProfile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miDeleteProfile.Click, cmiDeleteProfile.Click
+        Me.ViewModel.Delete()
+    End Sub
+
+
+    ''' <summary>
+    ''' Persists the main splitter position on each move, except while RestoreSettings applies saved
+    ''' values.
+    ''' </summary>
+    Private Sub SplitterMoved(sender As Object, e As SplitterEventArgs)
+        'Ensure that the Values were Restored
+        If m_Restoring Then
+            Exit Sub
+        End If
+
+        My.Settings.ProfileConfigurationSplitterDistance = Me.splitMain.SplitterDistance
+
+        My.Settings.Save()
+    End Sub
+
+    Private Sub m_SelectedProfile_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs) Handles m_SelectedProfile.PropertyChanged
+        Select Case e.PropertyName
+            ' Both a Tag change and a Datastructure change refresh the XML view.
+            Case "Tag"
+                Me.UpdateXML()
+            Case "Datastructure"
+
+                Me.UpdateXML()
+            Case Else
+
+        End Select
+    End Sub
+#End Region
+
+#Region "Search"
+
+    Private Sub txSearch_KeyDown(sender As Object, e As KeyEventArgs) Handles txSearch.KeyDown
+        ' Return re-applies the current text; TextChanged already filters on each edit.
+        If e.KeyCode = Keys.Return Then
+            Me.ViewModel.Filter = Me.txSearch.Text
+        End If
+    End Sub
+
+    Private Sub txSearch_TextChanged(sender As Object, e As EventArgs) Handles txSearch.TextChanged
+        Me.ViewModel.Filter = Me.txSearch.Text
+    End Sub
+
+    Private Sub cmdSearch_Click(sender As Object, e As EventArgs) Handles cmdSearch.Click
+        ' The button only focuses the search box; filtering follows from typing.
+        Search_Click(sender, e)
+    End Sub
+
+    Private Sub Search_Click(sender As Object, e As EventArgs) Handles miSearch.Click
+        Me.txSearch.Focus()
+    End Sub
+#End Region
+
+#Region "UI.Help"
+
+    Private Sub miAbout_Click(sender As Object, e As EventArgs) Handles miAbout.Click
+        Me.ViewModel.ShowAbout()
+    End Sub
+#End Region
+
+#Region "UI.Refresh"
+
+    Private Sub Refresh_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miRefresh.Click
+        Me.ViewModel.Refresh()
+    End Sub
+#End Region
+
+#Region "Events"
+
+    Private Sub cmdStartDesigner_Click(sender As Object, e As EventArgs) Handles cmdStartDesigner.Click
+        If Me.m_SelectedProfile IsNot Nothing Then
+            Me.m_SelectedProfile.StartDataDesigner()
+        End If
+    End Sub
+
+    Private Sub cmdStartFilterDesigner_Click(sender As Object, e As EventArgs) Handles cmdStartFilterDesigner.Click
+        If Me.m_SelectedProfile IsNot Nothing Then
+            Me.m_SelectedProfile.StartDataFilterDesigner()
+        End If
+    End Sub
+
+
+#Region "UI.ShowDebug"
+    ''' <summary>
+    ''' The debug setting is saved on every change of the check state, then the XML view is
+    ''' refreshed.
+    ''' </summary>
+    Private Sub miShowDebug_CheckedChanged(sender As Object, e As EventArgs)
+
+        Dim isDebug As Boolean
+
+        isDebug = Me.miShowDebug.Checked
+
+        'Save
+        My.Settings.ProfileConfigurationShowDebug = isDebug
+
+        My.Settings.Save()
+
+        Me.UpdateXML()
+
+    End Sub
+#End Region
+
+#Region "UI.SwitchFocus"
+
+    Private Sub miSwitchFocus_Click(sender As Object, e As EventArgs) Handles miSwitchFocus.Click
+        SwitchFocus(sender, e)
+    End Sub
+
+    Private Sub SwitchFocus(sender As Object, e As EventArgs)
+        With ViewModel
+            ' With data present, focus moves to the edit tabs; otherwise it moves to the profile
+            ' list and the first profile is selected.
+            If .ContainsData Then
+                Me.tabEdit.Focus()
+
+                Exit Sub
+            End If
+
+            If Me.listProfiles.Items IsNot Nothing AndAlso Me.listProfiles.Items.Count > 0 Then
+                Me.listProfiles.Focus()
+
+                SelectProfileModelIndex(0)
+            End If
+
+        End With
+    End Sub
+#End Region
+
+    Private Sub cmdShowDatastructure_Click(sender As Object, e As EventArgs) Handles cmdShowDatastructure.Click
+        Me.ViewModel.ShowDataStructure()
+    End Sub
+
+    Private Sub cmdChooseExport_Click(sender As Object, e As EventArgs) Handles cmdChooseExport.Click
+        Me.ViewModel.ShowChooseExport()
+    End Sub
+
+    Private Sub cmdChooseImport_Click(sender As Object, e As EventArgs) Handles cmdChooseImport.Click
+        Me.ViewModel.ShowChooseImport()
+    End Sub
+
+    Private Sub cmdChooseFilter_Click(sender As Object, e As EventArgs) Handles cmdChooseFilter.Click
+        Me.ViewModel.ShowChooseFilter()
+    End Sub
+
+    Private Sub tabEdit_SelectedIndexChanged(sender As Object, e As EventArgs)
+    End Sub
+#End Region
+
+#Region "Adapter"
+    ''' <summary>
+    ''' Forwards StartDataDesigner to the wrapped model; once disposed, the call does nothing.
+    ''' </summary>
+    Private Class ProfileConfigurationModelAdapter
+        Inherits ProfileConfigurationModel
+        Implements IDisposable
+
+        Private m_Form As ProfileConfigurationDialog
+
+        Private m_Model As ProfileConfigurationModel
+
+        Private disposedValue As Boolean
+
+        Public Overrides Sub StartDataDesigner(ByVal designer As IDataDesigner)
+            If m_Model IsNot Nothing Then
+                m_Model.StartDataDesigner(designer)
+            End If
+        End Sub
+
+        Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+            If Not Me.disposedValue Then
+                If disposing Then
+                    m_Form = Nothing
+
+                    m_Model = Nothing
+                End If
+            End If
+
+            ' The flag is set even when called without disposing, so later calls release nothing.
+            Me.disposedValue = True
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Dispose(True)
+
+            ' No finalizer work remains after an explicit Dispose.
+            GC.SuppressFinalize(Me)
+        End Sub
+    End Class
+#End Region
+   
+End Class
+
+End Namespace

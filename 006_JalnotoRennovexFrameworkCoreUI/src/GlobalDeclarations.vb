@@ -1,0 +1,7 @@
+''' <summary>
+''' Global declarations
+''' </summary>
+''' <remarks></remarks>
+Friend Module GlobalDeclarations
+
+End Module

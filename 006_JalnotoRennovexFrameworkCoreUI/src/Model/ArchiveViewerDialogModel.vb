@@ -1,0 +1,339 @@
+Imports System.Xml.Serialization
+Imports System.IO
+Imports System.ComponentModel
+Imports Jalnoto.Rennovex.Framework.Common
+Imports Jalnoto.Rennovex.Framework.Core
+
+Namespace Model
+   ''' <summary>Contains the business data related to the ArchiveReport screen</summary>
+   ''' <remarks></remarks>
+   Public Class ArchiveViewerDialogModel : Inherits BaseModel
+      Implements IDisposable
+
+#Region "Variables"
+      Private m_Archive As Jalnoto.Rennovex.Framework.Common.Archive
+      Private m_ArchiveLoaded As Jalnoto.Rennovex.Framework.Common.Archive
+      Private m_DataTransformer As DataTransformer
+      Private m_TempPath As String
+      Private m_LastFile As String
+#End Region
+
+#Region "Constructors"
+
+      Public Sub New(ByVal framework As RennovexFramework)
+         MyBase.New(framework)
+      End Sub
+
+#End Region
+
+#Region "Properties"
+
+      Public Overridable Property Archive() As Jalnoto.Rennovex.Framework.Common.Archive
+         <System.Diagnostics.DebuggerStepThrough()> _
+         Get
+            Return Me.m_Archive
+         End Get
+         Set(ByVal value As Jalnoto.Rennovex.Framework.Common.Archive)
+            Me.m_Archive = value
+         End Set
+      End Property
+
+      Public Overridable Property ArchivePath() As String
+         <System.Diagnostics.DebuggerStepThrough()> _
+         Get
+            ' Returns Nothing when no archive is set; the setter below requires Archive to be set
+            ' and otherwise throws NullReferenceException.
+            If (m_Archive Is Nothing) Then
+               Return Nothing
+            End If
+            Return m_Archive.Path
+         End Get
+         Set(ByVal value As String)
+            Me.Archive.Path = value
+         End Set
+      End Property
+
+      Public Overridable ReadOnly Property TempPath() As String
+         Get
+            Return m_TempPath
+         End Get
+      End Property
+
+      Public Overridable Property LastFile() As String
+         Get
+            ' Only the file name is returned. Example: "C:\data\a.xml" yields "a.xml". When
+            ' GetFileName yields nothing, the full stored value is returned instead.
+            Dim tf As String = Path.GetFileName(m_LastFile)
+            If (String.IsNullOrEmpty(tf)) Then
+               Return m_LastFile
+            Else
+               Return tf
+            End If
+         End Get
+         Set(ByVal value As String)
+            ' Check if the original path had to be mentainin
+            If (String.IsNullOrEmpty(Path.GetDirectoryName(value))) Then
+               ' A bare file name keeps the previous directory. Example: stored "C:\data\a.xml"
+               ' and new value "b.xml" give "C:\data\b.xml".
+               m_LastFile = CStr(CommonUIOperation.IsNull(Path.GetDirectoryName(m_LastFile), "") + System.IO.Path.DirectorySeparatorChar + value)
+            Else
+               ' A value with its own directory replaces the stored path completely.
+               m_LastFile = value
+            End If
+         End Set
+      End Property
+#End Region
+
+#Region "Public Methods"
+
+      ''' <summary>Transform the data into a rennovex form</summary>
+      ''' <param name="name">True to include the name</param>
+      ''' <param name="friendlyName">True to include the friendlyname</param>
+      ''' <param name="rennovexId">True to include the Rennovex ID</param>
+      ''' <param name="dataType">True to include the DataType</param>
+      ''' <param name="flags">True to include the flags</param>
+      ''' <returns>String</returns>
+      ''' <remarks></remarks>
+      Public Function TransformData(ByVal dataFile As String, ByVal name As Boolean, ByVal friendlyName As Boolean, ByVal rennovexId As Boolean, ByVal dataType As Boolean, ByVal pattern As Boolean, ByVal flags As Boolean) As String
+         ' Both methods delegate to m_DataTransformer and require it to be set.
+         Return m_DataTransformer.TransformData(dataFile, name, friendlyName, rennovexId, dataType, pattern, flags)
+      End Function
+
+      Public Function CheckBrowserFormat(ByVal file As String) As String
+         Return m_DataTransformer.CheckBrowserFormat(file)
+      End Function
+
+#End Region
+
+#Region "Nested Classes"
+      ''' <summary>
+      ''' Base for transformers. Subclasses supply TransformData and Dispose(Boolean); the Get*
+      ''' methods are defaults meant to be overridden.
+      ''' </summary>
+      Private MustInherit Class DataTransformer : Implements IDisposable
+
+         Public MustOverride Function TransformData(ByVal dataFile As String, ByVal name As Boolean, ByVal friendlyName As Boolean, ByVal rennovexId As Boolean, ByVal dataType As Boolean, ByVal pattern As Boolean, ByVal flags As Boolean) As String
+         Protected MustOverride Sub Dispose(ByVal disposing As Boolean)
+
+         Sub New(ByVal arch As Archive)
+            Archive = arch
+         End Sub
+
+         Private _Aborted As Boolean
+         Protected Property Aborted() As Boolean
+            Get
+               Return _Aborted
+            End Get
+            Set(ByVal value As Boolean)
+               _Aborted = value
+            End Set
+         End Property
+
+         Private _Archive As Archive
+         Protected Property Archive() As Archive
+            Get
+               Return _Archive
+            End Get
+            Set(ByVal value As Archive)
+               _Archive = value
+            End Set
+         End Property
+
+         ''' <summary>
+         ''' Only sets the flag; a transformer stops only where it checks Aborted.
+         ''' </summary>
+         Public Sub Abort()
+            Aborted = True
+         End Sub
+
+         Public Overridable Function CheckBrowserFormat(ByVal file As String) As String
+            ' Return the file as it is
+            Return file
+         End Function
+
+         Protected Overridable Function GetRennovexId(ByVal id As String) As String
+            ' Return nothing to not break on the current system
+            Return ""
+         End Function
+
+         Protected Overridable Function GetDataType(ByVal col As Column) As String
+            ' Relies on the column's database type name.
+            Return col.GetDbDataType.ToString()
+         End Function
+
+         Protected Overridable Function GetFlags(ByVal col As Column) As String
+            Return ""
+         End Function
+
+#Region "IDisposable Support"
+         ' IDisposable
+         Public Sub Dispose() Implements IDisposable.Dispose
+            ' Do not change this code.  Put cleanup code in Dispose(ByVal disposing As Boolean) above.
+            Me.Dispose(True)
+            GC.SuppressFinalize(Me)
+         End Sub
+#End Region
+      End Class
+
+      Private Class SaxTransformer : Inherits DataTransformer
+
+         Private disposedValue As Boolean
+
+         Public Sub New(ByVal arch As Archive)
+            MyBase.New(arch)
+         End Sub
+
+         Public Overrides Function TransformData(ByVal dataFile As String, ByVal name As Boolean, ByVal friendlyName As Boolean, ByVal rennovexId As Boolean, ByVal dataType As Boolean, ByVal pattern As Boolean, ByVal flags As Boolean) As String
+
+            ' Perform the transformation. The source file exists, checked on start
+            ProcessData(Archive.ConfigurationFile.FullName, dataFile, name, friendlyName, rennovexId, dataType, pattern, flags)
+
+            ' Return the path of the created file
+            Return dataFile
+         End Function
+
+         Private Sub ProcessData(ByVal sourceFile As String, ByVal destFile As String, ByVal name As Boolean, ByVal friendlyName As Boolean, ByVal rennovexId As Boolean, ByVal dataType As Boolean, ByVal pattern As Boolean, ByVal flags As Boolean)
+            Dim sr As StreamReader = Nothing
+            Dim sw As StreamWriter = Nothing
+            Dim l As String = Nothing
+
+            ' Create the file and the stream
+            Try
+
+               ' Open and create the required stream
+               sr = New StreamReader(sourceFile)
+               ' StreamWriter creates the destination or overwrites an existing one, writing
+               ' UTF-8.
+               sw = New StreamWriter(destFile)
+
+               ' Start the reading process
+               l = sr.ReadLine
+               While (l Is Nothing = False)
+
+                  ' Check if the line is the header
+                  If (l.StartsWith("<header>")) Then
+
+                     ' Write the data
+                     sw.WriteLine(BuildTableData(Archive.Tables.Find(l), name, friendlyName, rennovexId))
+                  ElseIf (l.StartsWith("    <column")) Then
+                     ' Column data, build the library 
+                     Dim parts() As String = l.Split(New String() {"""><desc>", "</desc><col><name>", "</name><type>"}, StringSplitOptions.RemoveEmptyEntries)
+                     sw.WriteLine(BuildColumnData(Archive.Tables.Find(parts(2)), Archive.Tables.Find(parts(2)).Columns.Find(parts(1)), name, friendlyName, rennovexId, dataType, pattern, flags))
+                     parts = Nothing
+                  Else
+                     ' copy the data
+                     sw.WriteLine(l)
+                  End If
+
+                  ' Go to the next element
+                  l = sr.ReadLine
+               End While
+
+            Finally
+               ' Both streams are closed even on error, so a partly written destination can
+               ' remain.
+               If (Not sr Is Nothing) Then
+                  sr.Close()
+                  sr = Nothing
+               End If
+               If (Not sw Is Nothing) Then
+                  sw.Close()
+                  sw = Nothing
+               End If
+            End Try
+
+         End Sub
+
+         Private Function BuildTableData(ByVal tbl As Table, ByVal name As Boolean, ByVal friendlyName As Boolean, ByVal rennovexId As Boolean) As String
+            Dim sb As New Text.StringBuilder
+
+            ' Build the table header
+            sb.Append("<header>")
+
+            ' Write the name if requested
+            If (name) Then
+               ' Header members are always written in the order name, desc, rennovexId, each only
+               ' when its flag is set.
+               sb.Append(BuildTableMember("<name>", tbl.Name, "</name>"))
+            End If
+
+            ' Write the friendly name
+            If (friendlyName) Then
+               sb.Append(BuildTableMember("<desc>", tbl.Comment, "</desc>"))
+            End If
+
+            ' Write the table id
+            If (Smeexid) Then
+               sb.Append(BuildTableMember("<rennovexId>", GetRennovexId(tbl.Id), "</rennovexId>"))
+            End If
+
+            sb.Append("</header>")
+            Return sb.ToString()
+         End Function
+
+         Private Function BuildColumnData(ByVal tbl As Table, ByVal col As Column, ByVal name As Boolean, ByVal friendlyName As Boolean, ByVal rennovexId As Boolean, ByVal dataType As Boolean, ByVal pattern As Boolean, ByVal flags As Boolean) As String
+            Dim sb As New Text.StringBuilder
+
+            ' Build the table header
+            sb.Append("    <column")
+
+            ' Write the name if requested
+            If (friendlyName) Then
+               sb.Append(BuildTableMember(""">", col.Name, "</desc>"))
+            End If
+
+            If (name) Then
+               sb.Append(BuildTableMember("<name>", col.Name, "</name>"))
+            End If
+
+            ' Write the table id
+            If (Smeexid AndAlso Not tbl Is Nothing) Then
+               sb.Append(BuildTableMember("<rennovexId>", GetRennovexId(tbl.Id + col.Id), "</rennovexId>"))
+            End If
+
+            If (dataType) Then
+               sb.Append(BuildTableMember("<type>", GetDataType(col), "</type>"))
+            End If
+
+            If (flags) Then
+               sb.Append(BuildTableMember("<flags>", GetFlags(col), "</flags>"))
+            End If
+
+            ' The element is self-closing; the members are appended in front of "/>".
+            sb.Append("/>")
+            Return sb.ToString()
+         End Function
+
+         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            ' No resources are held here; ProcessData closes its own streams.
+            Me.disposedValue = True
+         End Sub
+      End Class
+#End Region
+
+      Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+         If Not Me.disposedValue Then
+            If disposing Then
+               ' The transformer is disposed once and released; later calls skip it because
+               ' disposedValue is set.
+               If Not m_DataTransformer Is Nothing Then
+                  m_DataTransformer.Dispose()
+                  m_DataTransformer = Nothing
+               End If
+            End If
+         End If
+         Me.disposedValue = True
+      End Sub
+
+#Region " IDisposable Support "
+      Private disposedValue As Boolean
+
+      Public Sub Dispose() Implements IDisposable.Dispose
+         ' Do not change this code.  Put cleanup code in Dispose(ByVal disposing As Boolean) above.
+         Dispose(True)
+         GC.SuppressFinalize(Me)
+      End Sub
+#End Region
+
+   End Class
+End Namespace

@@ -1,0 +1,16 @@
+Namespace Interfaces
+
+    ''' <summary>
+    ''' A plug-in's configuration editor, which reads, saves and deletes its settings in a profile.
+    ''' </summary>
+    Public Interface IConfigurationUI
+
+        Inherits Interfaces.IUI
+
+        Sub ReadConfiguration(ByVal profile As Framework.Common.ProfileConfiguration)
+        Sub SaveConfiguration(ByVal profile As Framework.Common.ProfileConfiguration)
+        Sub DeleteConfiguration(ByVal profile As Framework.Common.ProfileConfiguration)
+
+    End Interface
+
+End Namespace
