@@ -20,9 +20,9 @@ xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/vb/Jalnoto.Test
 python3 - <<'PY'
 import xml.etree.ElementTree as ET
 r = ET.parse("out/tests.xml").getroot()
-total = sum(int(a.get("total")) for a in r.iter("assembly"))
-failed = sum(int(a.get("failed")) + int(a.get("errors", 0)) for a in r.iter("assembly"))
-skipped = sum(int(a.get("skipped")) for a in r.iter("assembly"))
+total = sum(int(a.get("total", 0)) for a in r.iter("assembly"))
+failed = sum(int(a.get("failed", 0)) + int(a.get("errors", 0)) for a in r.iter("assembly"))
+skipped = sum(int(a.get("skipped", 0)) for a in r.iter("assembly"))
 print(f"{total - failed - skipped} passed, {failed} failed, {skipped} skipped")
 PY
 exit $status
