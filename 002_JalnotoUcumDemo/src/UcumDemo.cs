@@ -213,11 +213,14 @@ namespace Jalnoto.UcumDemo
         /// </summary>
         private void tbConversion_Enter(object sender, EventArgs e)
         {
+            // Mono also raises Enter when the focus moves between controls inside the tab.
+            if (this.tbConversion.ContainsFocus) return;
             ResetConversionTab();
         }
 
         private void tbValidation_Enter(object sender, EventArgs e)
         {
+            if (this.tbValidation.ContainsFocus) return;
             ResetValidationTab();
         }
 
