@@ -4,7 +4,7 @@
 #   ./build.sh test    build, then run all tests under Mono in an Xvfb display
 set -euo pipefail
 cd "$(dirname "$0")"
-parts=$(sed -n 's:.*<InParts>\(.*\)</InParts>.*:\1:p' Directory.Build.props | tr ';' ' ')
+parts=$(sed -n 's:.*<InParts>\(.*\)</InParts>.*:\1:p' Directory.Build.props | tr ',;' '  ')
 projects="tests/Jalnoto.Tests.VB/Jalnoto.Tests.VB.vbproj tests/Jalnoto.Tests.CS/Jalnoto.Tests.CS.csproj"
 for n in $parts; do projects="$projects $(ls ${n}_*/src/*.??proj)"; done
 for e in examples/*/; do [ -d "$e" ] && projects="$projects $(ls $e*.??proj)"; done

@@ -20,11 +20,13 @@ Public Class DefaultDataFilter
 
   Public ReadOnly Property Name As String Implements IDataFilter.Name
     Get
+      Return "Default data filter"
     End Get
   End Property
 
   Public ReadOnly Property Description As String Implements IDataFilter.Description
     Get
+      Return "Loads and stores the data of every table of the profile's data structure."
     End Get
   End Property
 

@@ -35,18 +35,72 @@ Public Class DefaultImport
   ''' <param name="arch">Archive to import. Specify Nothing to use profile default archive.</param>
   ''' <remarks>May disrupt currently edited data if preventative measures does not kick in. Otherwise data in subcontexts are lost.</remarks>
   Public Overridable Sub Import(ByVal profile As ProfileConfiguration, ByVal arch As Archive) Implements IImport.Import
-
+    If profile Is Nothing Then Throw New ArgumentNullException("profile")
+    If arch Is Nothing Then
+      arch = New Archive()
+      arch.LoadStructure(profile.Item(ProfileConfiguration.c_SectionGeneral, ProfileConfiguration.c_KeyDataStructure))
+    End If
+    Dim storage As IStorage = profile.Framework.Storage
+    Dim success As Boolean = False
+    storage.StartImport(profile, arch)
+    Try
+      Dim data As DataSet = ReadData(arch)
+      Dim roots As List(Of TableHierarchyNode) = TableHierarchyNode.BuildHierarchy(arch)
+      Dim maxNodes As Integer = TableHierarchyNode.CountNodes(roots)
+      Dim currentNode As Integer = 0
+      For Each root As TableHierarchyNode In roots
+        Import(profile, arch, data, root, currentNode, maxNodes)
+      Next
+      storage.StoreAnnex(profile, arch)
+      success = True
+    Finally
+      storage.FinishImport(profile, arch, success)
+    End Try
   End Sub
 
   Public Overrides ReadOnly Property Description As String
     Get
+      Return "Imports the data of an archive into the storage."
     End Get
   End Property
 
   Public Overrides ReadOnly Property Name As String
     Get
+      Return "Default import"
     End Get
   End Property
+
+  ''' <summary>
+  ''' Reads the data entries of the archive: one table per table definition, with the
+  ''' definition's columns in definition order (entries without a definition are ignored).
+  ''' </summary>
+  Private Shared Function ReadData(ByVal arch As Archive) As DataSet
+    Dim data As New DataSet(DefaultExport.DataSetName)
+    For Each tableDefinition As Table In arch.Tables
+      Dim table As DataTable = tableDefinition.CreateDataTable()
+      Dim entry As ArchiveEntry = FindDataEntry(arch, tableDefinition)
+      If entry IsNot Nothing Then
+        Dim xml As String = arch.GetData(entry)
+        If Not String.IsNullOrEmpty(xml) Then
+          Using reader As New DataSet(DefaultExport.DataSetName)
+            reader.Tables.Add(table)
+            reader.ReadXml(New IO.StringReader(xml), XmlReadMode.IgnoreSchema)
+            reader.Tables.Remove(table)
+          End Using
+          table.AcceptChanges()
+        End If
+      End If
+      If Not data.Tables.Contains(table.TableName) Then data.Tables.Add(table)
+    Next
+    Return data
+  End Function
+
+  Private Shared Function FindDataEntry(ByVal arch As Archive, ByVal tableDefinition As Table) As ArchiveEntry
+    Dim entry As ArchiveEntry = arch.Entries.Find(tableDefinition.Name, EntryType.Data)
+    If entry IsNot Nothing Then Return entry
+    Return arch.Entries.OfEntryType(EntryType.Data).FirstOrDefault( _
+      Function(e) String.Equals(IO.Path.GetFileNameWithoutExtension(If(e.Name, "")), tableDefinition.Name, StringComparison.OrdinalIgnoreCase))
+  End Function
 
   ''' <summary>
   ''' Imports/Loads archive data for the specified table hierarchy node.
@@ -59,11 +113,28 @@ Public Class DefaultImport
                                    ByVal node As TableHierarchyNode, _
                                    ByRef currentNode As Integer, _
                                    ByVal maxNodes As Integer)
+    Dim currentData As DataTable = TableFromName(profile, data, node.Table.Name)
+    Dim parentData As DataTable = Nothing
+    Dim parentNode As TableHierarchyNode = TryCast(node.Parent, TableHierarchyNode)
+    If parentNode IsNot Nothing Then parentData = TableFromName(profile, data, parentNode.Table.Name)
 
+    If currentData IsNot Nothing AndAlso ShouldStoreData(profile, arch, node.Table, currentData, parentData, node.Relation) Then
+      profile.Framework.Storage.StoreData(profile, arch, node.Table, currentData, parentData, node.Relation)
+    End If
+    currentNode += 1
+    OnProgressChanged(currentNode * 100 \ Math.Max(1, maxNodes), New ProgressState(profile, node.Table.Name))
+    For Each child As TableHierarchyNode In node.Nodes
+      Import(profile, arch, data, child, currentNode, maxNodes)
+    Next
   End Sub
 
   Private Shared Function TableFromName(ByVal profile As ProfileConfiguration, ByVal data As DataSet, ByVal name As String) As DataTable
-
+    If data Is Nothing OrElse name Is Nothing Then Return Nothing
+    If data.Tables.Contains(name) Then Return data.Tables(name)
+    For Each table As DataTable In data.Tables
+      If String.Equals(table.TableName, name, StringComparison.OrdinalIgnoreCase) Then Return table
+    Next
+    Return Nothing
   End Function
 
   ''' <summary>

@@ -4,4 +4,10 @@
 ''' </summary>
 Friend Module GlobalDeclarations
 
+  ''' <summary>
+  ''' The framework of the current process: the one created last. ProfileConfiguration.New()
+  ''' uses it.
+  ''' </summary>
+  Friend CurrentFramework As RennovexFramework
+
 End Module

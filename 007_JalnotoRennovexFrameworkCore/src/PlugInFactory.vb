@@ -46,8 +46,17 @@ Public NotInheritable Class PlugInFactory
   ''' </remarks>
   Public Shared Property Singleton As IPlugInFactory
     Get
+      SyncLock c_SyncRoot
+        RennovexCounters.PlugInAccess.Increment()
+        If m_Singleton Is Nothing Then m_Singleton = New DefaultPlugInFactory()
+        Return m_Singleton
+      End SyncLock
     End Get
     Set(ByVal value As IPlugInFactory)
+      ' Nothing restores the default factory on the next access.
+      SyncLock c_SyncRoot
+        m_Singleton = value
+      End SyncLock
     End Set
   End Property
 

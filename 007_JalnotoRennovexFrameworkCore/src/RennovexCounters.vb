@@ -23,48 +23,83 @@ Friend NotInheritable Class RennovexCounters
 
     Public Shared ReadOnly Property PlugInCount() As RennovexCounter
         Get
+            InitializeCounters()
+            Return m_PlugInCount
         End Get
     End Property
 
     Public Shared ReadOnly Property PlugInAccess() As RennovexCounter
         Get
+            InitializeCounters()
+            Return m_PlugInAccess
         End Get
     End Property
 
     Public Shared ReadOnly Property UICount() As RennovexCounter
         Get
+            InitializeCounters()
+            Return m_UICount
         End Get
     End Property
 
     Public Shared ReadOnly Property UIAccess() As RennovexCounter
         Get
+            InitializeCounters()
+            Return m_UIAccess
         End Get
     End Property
 
     Public Shared ReadOnly Property ExportCount() As RennovexCounter
         Get
+            InitializeCounters()
+            Return m_ExportCount
         End Get
     End Property
 
     Public Shared ReadOnly Property ImportCount() As RennovexCounter
         Get
+            InitializeCounters()
+            Return m_ImportCount
         End Get
     End Property
 
     Private Shared Sub InitializeCounters()
+        SyncLock m_Lock
+            If m_Instance IsNot Nothing Then Exit Sub
+            m_PlugInCount = InitializeFrameworkCounter("PlugInCount")
+            m_PlugInAccess = InitializeFrameworkCounter("PlugInAccess")
+            m_UICount = InitializeFrameworkCounter("UICount")
+            m_UIAccess = InitializeFrameworkCounter("UIAccess")
+            m_ExportCount = InitializeFrameworkCounter("ExportCount")
+            m_ImportCount = InitializeFrameworkCounter("ImportCount")
+            m_Instance = New RennovexCounters()
+        End SyncLock
     End Sub
 
     Public Shared Sub RemoveCounters()
+        ' The counters live in memory only, so releasing them removes them.
+        ReleaseCounters()
     End Sub
 
     Private Shared Function InitializeFrameworkCounter(ByVal name As String) As RennovexCounter
+        Return InitializeCounter("Rennovex Framework", name)
     End Function
 
     Private Shared Function InitializeCounter(ByVal category As String, _
                                               ByVal name As String) As RennovexCounter
+        Return New RennovexCounter(category, name)
     End Function
 
     Private Shared Sub ReleaseCounters()
+        SyncLock m_Lock
+            ReleaseCounter(m_PlugInCount)
+            ReleaseCounter(m_PlugInAccess)
+            ReleaseCounter(m_UICount)
+            ReleaseCounter(m_UIAccess)
+            ReleaseCounter(m_ExportCount)
+            ReleaseCounter(m_ImportCount)
+            m_Instance = Nothing
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -72,5 +107,7 @@ Friend NotInheritable Class RennovexCounters
     ''' reference.
     ''' </summary>
     Private Shared Sub ReleaseCounter(ByRef counter As RennovexCounter)
+        If counter IsNot Nothing Then counter.Dispose()
+        counter = Nothing
     End Sub
 End Class

@@ -127,7 +127,9 @@ Partial Class ArchiveViewerDialog
         '
         'ilTree
         '
-        Me.ilTree.ImageStream = CType(resources.GetObject("ilTree.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.ilTree.Images.Add(Global.Jalnoto.Rennovex.Framework.Core.UI.My.Resources.Resources.Tabelle_16)
+        Me.ilTree.Images.Add(Global.Jalnoto.Rennovex.Framework.Core.UI.My.Resources.Resources.OrdnerZu_16)
+        Me.ilTree.Images.Add(Global.Jalnoto.Rennovex.Framework.Core.UI.My.Resources.Resources.DataFeld_16)
         Me.ilTree.TransparentColor = System.Drawing.Color.Transparent
         Me.ilTree.Images.SetKeyName(0, "table")
         Me.ilTree.Images.SetKeyName(1, "collection")
@@ -199,6 +201,12 @@ Partial Class ArchiveViewerDialog
         resources.ApplyResources(Me.tableLayout, "tableLayout")
         Me.tableLayout.Controls.Add(Me.groupData, 0, 1)
         Me.tableLayout.Controls.Add(Me.cbTable, 0, 0)
+        Me.tableLayout.Controls.Add(Me.splitData, 0, 2)
+        Me.tableLayout.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 27.0!))
+        Me.tableLayout.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.tableLayout.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.tvArchive.ContextMenuStrip = Me.cmsMain
+        Me.tvArchive.HideSelection = False
         Me.tableLayout.Name = "tableLayout"
         '
         'groupData

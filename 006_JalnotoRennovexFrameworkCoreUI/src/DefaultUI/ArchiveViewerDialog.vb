@@ -64,6 +64,16 @@ Public Class ArchiveViewerDialog
     ''' </summary>
     Private Sub ArchiveViewerDialog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         RestoreSettings()
+        InitBindings()
+
+        ''THE ARCHIVE GIVEN TO SHOWDIALOG: its file is opened, an archive without file is shown as it is
+        If ViewModel.Archive IsNot Nothing Then
+            If String.IsNullOrEmpty(ViewModel.Archive.Path) Then
+                ReloadArchive(ViewModel.Archive)
+                Exit Sub
+            End If
+            txArchive.Text = ViewModel.Archive.Path
+        End If
 
         If txArchive.Text.Equals(String.Empty) Then cmdChoose_Click(Me, EventArgs.Empty)
     End Sub
@@ -78,7 +88,7 @@ Public Class ArchiveViewerDialog
 
         If txArchive.Text <> String.Empty Then ofdArchive.InitialDirectory = txArchive.Text
 
-        If Not ofdArchive.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then Exit Sub
+        If Not ofdArchive.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then ViewModel.ChoosingNewArchive = False : Exit Sub
 
         Cursor = Cursors.WaitCursor
         ofdArchive.Dispose()
@@ -96,10 +106,16 @@ Public Class ArchiveViewerDialog
     ''' than OK or Cancel is reported as a failure.
     ''' </summary>
     Private Sub txArchive_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txArchive.TextChanged
-        If Not IsValidArchive(txArchive.Text) Then
+        If String.IsNullOrEmpty(txArchive.Text) Then Exit Sub
+        If IsValidArchive(txArchive.Text) Then
+            OpenArchive(txArchive.Text)
+        ElseIf Not ViewModel.ChoosingNewArchive Then
+            ''A FILE GIVEN FROM OUTSIDE THAT DOES NOT EXIST
+            ShowErrorMessage(String.Format(My.Resources.ArchiveViewerDialog_Error_FileNotExists, txArchive.Text))
+        Else
             Dim question As String = String.Format(My.Resources.DoesNotExistToCreate, txArchive.Text)
             If MessageBox.Show(Me, question, My.Resources.NotExist, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
-                Select Case Interfaces.IArchiveViewerDialog.CreateArchive(Me, ViewModel.PluginHost, txArchive.Text)
+                Select Case CreateArchive(Me, ViewModel.PluginHost, txArchive.Text)
                     Case Windows.Forms.DialogResult.OK
                         ViewModel.Name = ViewModel.Archive.Name()
                         MessageBox.Show(Me, My.Resources.SuccessfulCreation, My.Resources.Success, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -111,6 +127,39 @@ Public Class ArchiveViewerDialog
         End If
 
         If Not cmdChoose.Enabled Then cmdChoose.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' Opens the archive file; a file that is no archive is reported with the dialog's message.
+    ''' </summary>
+    Private Sub OpenArchive(ByVal file As String)
+        Try
+            ViewModel.ArchivePath = System.IO.Path.GetFullPath(file)
+        Catch ex As Exception
+            ShowErrorMessage(String.Format(My.Resources.ArchiveViewerDialog_Error_FileInvalid, file) & Environment.NewLine & ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Creates an empty archive file at path and shows it.
+    ''' </summary>
+    Private Function CreateArchive(ByVal owner As IWin32Window, ByVal pluginHost As RennovexFramework, ByVal path As String) As DialogResult
+        Try
+            Dim arch As New Archive
+            arch.SaveToFile(path)
+            arch.Dispose()
+            ViewModel.ArchivePath = path
+            Return Windows.Forms.DialogResult.OK
+        Catch ex As Exception
+            Return Windows.Forms.DialogResult.Abort
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Shows an error of the viewer, e.g. a missing or invalid archive file.
+    ''' </summary>
+    Protected Overridable Sub ShowErrorMessage(ByVal text As String)
+        MessageBox.Show(Me, text, My.Resources.ArchiveViewerDialog_Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
 
     Private Sub tvArchive_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvArchive.AfterSelect
@@ -135,7 +184,7 @@ Public Class ArchiveViewerDialog
     ''' of the same length leaves the grid unchanged.
     ''' </summary>
     Private Sub cbTable_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbTable.SelectedIndexChanged
-        If cbTable.SelectedItem IsNot Nothing AndAlso CType(cbTable.SelectedItem, DataTable).Rows.Count <> gridData.Rows.Count Then
+        If cbTable.SelectedItem IsNot Nothing AndAlso CType(cbTable.SelectedItem, DataTable) IsNot m_GridTable Then
             Me.Cursor = Cursors.WaitCursor
             SetDataTable(CType(cbTable.SelectedItem, DataTable))
             Me.Cursor = Cursors.Arrow
@@ -147,6 +196,9 @@ Public Class ArchiveViewerDialog
     ''' each row is numbered once.
     ''' </summary>
     Private Sub gridData_CellValueNeeded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValueEventArgs) Handles gridData.CellValueNeeded
+        If m_GridTable IsNot Nothing AndAlso e.RowIndex < m_GridTable.Rows.Count AndAlso e.ColumnIndex < m_GridTable.Columns.Count Then
+            e.Value = m_GridTable.Rows(e.RowIndex)(e.ColumnIndex)
+        End If
         UpdateRowNumbers(gridData)
     End Sub
 
@@ -155,6 +207,7 @@ Public Class ArchiveViewerDialog
     ''' directory, replacing any earlier one. DeleteBrowserDocument removes that same file.
     ''' </summary>
     Private Sub splitMain_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splitMain.SplitterMoved
+        If ViewModel Is Nothing OrElse ViewModel.Entry Is Nothing OrElse ViewModel.Entry.DataSet Is Nothing Then Exit Sub
         Dim xmlDoc As Xml.XmlDocument = TryCast(CObj(wbData.Document), Xml.XmlDocument)
 
         If xmlDoc IsNot Nothing AndAlso xmlDoc.DocumentElement IsNot Nothing AndAlso ViewModel.Options.ViewModelXslt.OuterXml = xmlDoc.OuterXml() Then Exit Sub
@@ -180,6 +233,7 @@ Public Class ArchiveViewerDialog
     End Sub
 
     Private Sub refViewer_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles refViewer.DoubleClick
+        If ViewModel Is Nothing OrElse ViewModel.Archive Is Nothing Then Exit Sub
         ViewModel.LoadEntry(refViewer.SelectedReference)
         SelectObject(refViewer.SelectedReference)
     End Sub
@@ -204,7 +258,10 @@ Public Class ArchiveViewerDialog
     ''' Both buttons share this handler. ViewXslt is True whenever rbOriginal is unchecked.
     ''' </summary>
     Private Sub rb_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbOriginal.CheckedChanged, rbXSLT.CheckedChanged
+        ' InitializeComponent checks the buttons before any model exists.
+        If ViewModel Is Nothing Then Exit Sub
         ViewModel.Options.ViewXslt = Not rbOriginal.Checked
+        If e IsNot Nothing Then UpdateBrowser()
     End Sub
 
     ''' <summary>
@@ -212,7 +269,10 @@ Public Class ArchiveViewerDialog
     ''' on any other value, and a missing Tag fails at ToString.
     ''' </summary>
     Private Sub ck_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ckFriendlyName.CheckedChanged, ckName.CheckedChanged, ckRennovexId.CheckedChanged, ckPattern.CheckedChanged, ckDataType.CheckedChanged, ckFlags.CheckedChanged
+        ' InitializeComponent checks the boxes before any model exists.
+        If ViewModel Is Nothing Then Exit Sub
         ViewModel.Options(System.Enum.Parse(GetType(Options_Fields), DirectCast(sender, Control).Tag.ToString)) = DirectCast(sender, CheckBox).Checked
+        If e IsNot Nothing Then UpdateBrowser()
     End Sub
 
 #End Region
@@ -264,6 +324,15 @@ Public Class ArchiveViewerDialog
         Select Case name
             Case "LastFile"
                 Text = String.Format("{0} - {1}", System.IO.Path.GetFileName(LastFile), My.Resources.ArchiveViewerDialog_Title)
+            Case "Archive"
+                tvArchive.Nodes.Clear()
+                cbTable.Items.Clear()
+                SetDataTable(Nothing)
+                refViewer.Archive = ViewModel.Archive
+                If ViewModel.Archive IsNot Nothing Then
+                    ReloadArchive(ViewModel.Archive)
+                    tvArchive.Nodes(0).Expand()
+                End If
         End Select
     End Sub
 
@@ -271,12 +340,34 @@ Public Class ArchiveViewerDialog
     ''' In virtual mode the grid holds only a row count. No columns or values are taken from dt
     ''' here.
     ''' </summary>
+    Private m_GridTable As DataTable
+
     Private Sub SetDataTable(ByVal dt As DataTable)
         gridData.SuspendLayout()
 
+        ''THE GRID SHOWS THE COLUMNS OF dt; CellValueNeeded reads the values
+        m_GridTable = dt
+        gridData.RowCount = 0
+        gridData.Columns.Clear()
+        If dt Is Nothing Then
+            gridData.ResumeLayout()
+            Exit Sub
+        End If
+        For Each col As DataColumn In dt.Columns
+            Dim gc As New DataGridViewTextBoxColumn
+            gc.Name = col.ColumnName
+            gc.HeaderText = col.ColumnName
+            gc.SortMode = DataGridViewColumnSortMode.NotSortable
+            gridData.Columns.Add(gc)
+        Next
+        If gridData.Columns.Count = 0 Then
+            gridData.ResumeLayout()
+            Exit Sub
+        End If
+
         ''Configure the details DataGridView so that its columns automatically
         ''adjust their widths when the data changes.
-        gridData.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedColumns
+        gridData.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells
 
         ''Set the selected row count header of a DataGrid.
         gridData.AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.AllCellsExceptHeaders
@@ -325,7 +416,7 @@ Public Class ArchiveViewerDialog
     Private Sub ReloadArchive(ByVal arch As Archive)
         ''REBUILD ENTIRE TREE
         If tvArchive.Nodes.Count = 0 Then
-            Dim fileNode As New TreeNode(System.IO.Path.GetFileName(arch.File.FullName))
+            Dim fileNode As New TreeNode(If(arch.File Is Nothing, arch.Name, System.IO.Path.GetFileName(arch.File.FullName)))
             fileNode.Tag = arch
             fileNode.ImageKey = "collection"
             tvArchive.Nodes.Add(fileNode)
@@ -339,7 +430,99 @@ Public Class ArchiveViewerDialog
         ReloadRelations(arch, node)
 
         ReloadEntries(arch, node)
+
+        ReloadStructure(arch, node)
     End Sub
+
+    ''' <summary>
+    ''' The archive's own tables, relations and entries, each group under a node named by the
+    ''' ArchiveViewerDialog_Tables, _Relations and _Entries resources. Group tags are the
+    ''' collections, item tags the Table, Relation and ArchiveEntry objects.
+    ''' </summary>
+    Private Shared Sub ReloadStructure(ByVal arch As Archive, ByVal parent As TreeNode)
+        Dim group As TreeNode
+
+        group = NewGroupNode(My.Resources.ArchiveViewerDialog_Tables, arch.Tables, parent)
+        For Each t As Table In arch.Tables
+            group.Nodes.Add(New TreeNode(t.Name) With {.Tag = t, .ImageKey = "table", .SelectedImageKey = "table"})
+        Next
+        UpdateNodeCount(group)
+
+        group = NewGroupNode(My.Resources.ArchiveViewerDialog_Relations, arch.Relations, parent)
+        For Each r As Relation In arch.Relations
+            Dim text As String = r.Name
+            If r.ParentTable IsNot Nothing AndAlso r.ChildTable IsNot Nothing Then text = String.Format("{0} ({1} - {2})", r.Name, r.ParentTable.Name, r.ChildTable.Name)
+            group.Nodes.Add(New TreeNode(text) With {.Tag = r, .ImageKey = "collection", .SelectedImageKey = "collection"})
+        Next
+        group.Text = String.Concat(My.Resources.ArchiveViewerDialog_Relations, " (", group.GetNodeCount(False), ")")
+
+        group = NewGroupNode(My.Resources.ArchiveViewerDialog_Entries, arch.Entries, parent)
+        For Each ae As ArchiveEntry In arch.Entries
+            group.Nodes.Add(New TreeNode(ae.Name) With {.Tag = ae, .ImageKey = "entry", .SelectedImageKey = "entry"})
+        Next
+        UpdateNodeCount(group)
+    End Sub
+
+    Private Shared Function NewGroupNode(ByVal text As String, ByVal tag As Object, ByVal parent As TreeNode) As TreeNode
+        Dim group As New TreeNode(text)
+        group.Tag = tag
+        group.ImageKey = "collection"
+        group.SelectedImageKey = "collection"
+        parent.Nodes.Add(group)
+        Return group
+    End Function
+
+    ''' <summary>
+    ''' The data entry of a table: named like the table, with or without ".xml".
+    ''' </summary>
+    Private Shared Function FindDataEntry(ByVal arch As Archive, ByVal tableName As String) As ArchiveEntry
+        Dim ae As ArchiveEntry = arch.Entries.Find(tableName, EntryType.Data)
+        If ae Is Nothing Then ae = arch.Entries.Find(tableName & ".xml", EntryType.Data)
+        Return ae
+    End Function
+
+    ''' <summary>
+    ''' Shows a table, relation or entry of the archive: its properties, its data in the grid and
+    ''' the preview, and for tables and relations the reference diagram.
+    ''' </summary>
+    Private Sub SelectArchiveObject(ByVal node As TreeNode)
+        Dim obj As Object = node.Tag
+        Dim tbl As Table = TryCast(obj, Table)
+        Dim ae As ArchiveEntry = TryCast(obj, ArchiveEntry)
+
+        If TypeOf obj Is Relation Then tbl = CType(obj, Relation).ParentTable
+        If tbl IsNot Nothing Then
+            ae = FindDataEntry(ViewModel.Archive, tbl.Name)
+            refViewer.Archive = ViewModel.Archive
+            refViewer.PrimaryTable = tbl
+        End If
+
+        ViewModel.Entry = ae
+
+        cbTable.Items.Clear()
+        If ae IsNot Nothing AndAlso ae.DataSet IsNot Nothing AndAlso ae.DataSet.Tables.Count > 0 Then
+            For Each dt As DataTable In ae.DataSet.Tables
+                cbTable.Items.Add(dt)
+            Next
+            SetDataTable(ae.DataSet.Tables(0))
+            cbTable.SelectedItem = ae.DataSet.Tables(0)
+        Else
+            SetDataTable(Nothing)
+        End If
+
+        UpdateBrowser()
+        UpdateErrorInformation()
+
+        propGrid.SelectedObject = obj
+        splitData.Panel2Collapsed = ViewModel.Entry Is Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Tags of reference table nodes hold the table's name.
+    ''' </summary>
+    Private Shared Function ParseTable(ByVal tag As Object) As Rennovex.Tables.RennovexTable
+        Return CType(System.Enum.Parse(GetType(Rennovex.Tables.RennovexTable), tag.ToString), Rennovex.Tables.RennovexTable)
+    End Function
 
     ''' <summary>
     ''' The Tag first holds the enum value for the entry lookup and is then replaced by its name.
@@ -349,6 +532,9 @@ Public Class ArchiveViewerDialog
     Private Shared Sub ReloadTables(ByVal arch As Archive, ByVal parent As TreeNode)
         ''SHELL TABLE NODES
         For Each t As Rennovex.Tables.RennovexTable In [Enum].GetValues(GetType(Rennovex.Tables.RennovexTable))
+            ''ONLY REFERENCE TABLES THE ARCHIVE HOLDS ROWS OF
+            Dim entry As ArchiveEntry = arch.GetArchiveEntry(t)
+            If entry Is Nothing OrElse entry.DataSet Is Nothing OrElse entry.DataSet.Tables.Count = 0 OrElse entry.DataSet.Tables(0).Rows.Count = 0 Then Continue For
             Dim node As New TreeNode(t.ToString)
             node.Tag = t
             node.ImageKey = "table"
@@ -408,7 +594,7 @@ Public Class ArchiveViewerDialog
                         Case Else
                             ''TEST FOR RELATION ID CONTAINED IN TABLE CHILD ENTRIES TO PROVE IF THEIR EXISTS A RELATION
                             Dim ae As ArchiveEntry = arch.GetArchiveEntry(relation.Item1)
-                            Dim key As Integer = CType(n.Tag, Integer)
+                            Dim key As Integer = CType(inner.Tag, Integer)
 
                             Dim results As List(Of System.Data.DataRow) = ae.GetForeignKeyReference(Rennovex.Tables.RennovexTable.Reference, key)
 
@@ -447,7 +633,7 @@ Public Class ArchiveViewerDialog
         For Each tnTable As TreeNode In parent.Nodes
             ''REFERENCE AN ENTRY
             Dim reference As ArchiveEntry = arch.GetArchiveEntry(CType(System.Enum.Parse(GetType(Rennovex.Tables.RennovexTable), tnTable.Text), Rennovex.Tables.RennovexTable))
-            tnTable.Tag = CType(tnTable.Tag, Rennovex.Tables.RennovexTable).ToString
+            tnTable.Tag = ParseTable(tnTable.Tag).ToString
             tnTable.ImageKey = "table"
 
             ''ENTRY CHECK
@@ -472,14 +658,22 @@ Public Class ArchiveViewerDialog
     End Sub
 
     Private Sub SelectionChanged(ByVal node As TreeNode)
+        If node Is Nothing OrElse ViewModel Is Nothing OrElse ViewModel.Archive Is Nothing Then Exit Sub
+
+        ''TABLES, RELATIONS AND ENTRIES OF THE ARCHIVE ITSELF
+        If Not TypeOf node.Tag Is String AndAlso Not TypeOf node.Tag Is Integer Then
+            SelectArchiveObject(node)
+            Exit Sub
+        End If
+
         Select Case node.ImageKey
             Case "entry", "table"
-                If Not node.Tag Is Nothing Then
+                If TypeOf node.Tag Is Integer AndAlso node.Parent IsNot Nothing Then
                     ''REPLACE PLUGIN ENTRY with PARENT ENTRY
-                    If TypeOf node.Tag Is Integer AndAlso Not CType(ViewModel.Archive.GetArchiveEntry(CType(node.Parent.Tag, Rennovex.Tables.RennovexTable)).Selected, Integer) = CType(node.Tag, Integer) Then refViewer.SelectedReference = CType(node.Tag, Integer)
-                    ViewModel.Archive.SetSelectedReference(CType(node.Tag, Integer), CType(node.Parent.Tag, Rennovex.Tables.RennovexTable))
+                    If TypeOf node.Tag Is Integer AndAlso Not CType(ViewModel.Archive.GetArchiveEntry(ParseTable(node.Parent.Tag)).Selected, Integer) = CType(node.Tag, Integer) Then refViewer.SelectedReference = CType(node.Tag, Integer)
+                    ViewModel.Archive.SetSelectedReference(CType(node.Tag, Integer), ParseTable(node.Parent.Tag))
 
-                    ViewModel.Entry = ViewModel.Archive.GetArchiveEntry(CType(node.Parent.Tag, Rennovex.Tables.RennovexTable))
+                    ViewModel.Entry = ViewModel.Archive.GetArchiveEntry(ParseTable(node.Parent.Tag))
 
                     SetDataTable(ViewModel.Entry.DataSet.Tables(0))
 
@@ -487,15 +681,15 @@ Public Class ArchiveViewerDialog
                     For Each dat As DataTable In cbTable.Items
                         Select Case dat.DataSet.Relations.Count
                             Case 0, 1
-                                If ViewModel.Entry.DataSet.Tables(0).TableName = CType(node.Parent.Tag, Rennovex.Tables.RennovexTable).ToString Then
+                                If ViewModel.Entry.DataSet.Tables(0).TableName = ParseTable(node.Parent.Tag).ToString Then
                                     cbTable.SelectedItem = ViewModel.Entry.DataSet.Tables(0)
                                 End If
                             Case Else
-                                If dat.TableName.Equals(CType(node.Parent.Tag, Rennovex.Tables.RennovexTable).ToString) AndAlso dat.Rows.Count = 3 AndAlso Not ViewModel.Entry.DataSet.Tables(0).TableName = CType(node.Parent.Tag, Rennovex.Tables.RennovexTable).ToString Then
+                                If dat.TableName.Equals(ParseTable(node.Parent.Tag).ToString) AndAlso dat.Rows.Count = 3 AndAlso Not ViewModel.Entry.DataSet.Tables(0).TableName = ParseTable(node.Parent.Tag).ToString Then
                                     cbTable.SelectedItem = dat
                                     SetDataTable(dat)
                                     Exit For
-                                ElseIf Not dat.TableName.Equals(CType(node.Parent.Tag, Rennovex.Tables.RennovexTable).ToString) AndAlso ViewModel.Entry.DataSet.Tables(0).TableName = CType(node.Parent.Tag, Rennovex.Tables.RennovexTable).ToString Then
+                                ElseIf Not dat.TableName.Equals(ParseTable(node.Parent.Tag).ToString) AndAlso ViewModel.Entry.DataSet.Tables(0).TableName = ParseTable(node.Parent.Tag).ToString Then
                                     cbTable.SelectedItem = ViewModel.Entry.DataSet.Tables(0)
                                     SetDataTable(ViewModel.Entry.DataSet.Tables(0))
                                     Exit For
@@ -510,7 +704,7 @@ Public Class ArchiveViewerDialog
 
         UpdateBrowser()
         UpdateErrorInformation()
-        refViewer.TableEntry = CType(ViewModel.Archive.GetArchiveEntry(CType(node.Tag, Rennovex.Tables.RennovexTable)), ArchiveEntry)
+        refViewer.TableEntry = CType(ViewModel.Archive.GetArchiveEntry(ParseTable(If(TypeOf node.Tag Is String, node.Tag, node.Parent.Tag))), ArchiveEntry)
 
         ' The property grid shows the node's Tag itself, the reference id or table name, not the
         ' archive entry.
@@ -536,10 +730,31 @@ Public Class ArchiveViewerDialog
     End Sub
 
     Private Sub UpdateBrowser()
+        If ViewModel Is Nothing Then Exit Sub
         UpdateBrowser(ViewModel.Entry, ViewModel.Name)
     End Sub
 
+    ''' <summary>
+    ''' Writes the preview of the entry's data to file and shows it: HTML made by the options'
+    ''' style sheet, or the original XML. Without data the browser is blank.
+    ''' </summary>
     Private Sub UpdateBrowser(ByVal ae As ArchiveEntry, ByVal file As String)
+        If ae Is Nothing OrElse ae.DataSet Is Nothing OrElse String.IsNullOrEmpty(file) Then
+            DeleteBrowserDocument()
+            wbData.Navigate("about:blank")
+            Exit Sub
+        End If
+
+        Dim html As String
+        If ViewModel.Options.ViewXslt Then
+            ViewModel.Options.Data = ae.DataSet
+            html = New ArchiveToXslt(ae.DataSet, ViewModel.Options.ViewModelXslt).GetDataHtml()
+        Else
+            html = String.Concat("<html><body><pre>", System.Net.WebUtility.HtmlEncode(ae.DataSet.GetXml()), "</pre></body></html>")
+        End If
+
+        IO.File.WriteAllText(file, html, System.Text.Encoding.UTF8)
+        wbData.Navigate(System.IO.Path.GetFullPath(file))
     End Sub
 
     Private Shared Sub UpdateNodeCount(ByVal node As TreeNode)
@@ -552,7 +767,16 @@ Public Class ArchiveViewerDialog
         End If
     End Sub
 
+    ''' <summary>
+    ''' Validation errors of the shown entry appear at the data group.
+    ''' </summary>
     Private Sub UpdateErrorInformation()
+        Dim ae As ArchiveEntry = If(ViewModel Is Nothing, Nothing, ViewModel.Entry)
+        If ae Is Nothing OrElse ae.IsValid Then
+            epMain.SetError(groupData, String.Empty)
+        Else
+            epMain.SetError(groupData, String.Join(Environment.NewLine, ae.ValidationErrors))
+        End If
     End Sub
 
     Private Sub ExpandAll()

@@ -10,15 +10,19 @@ Public Class ErrorDialogWrapper
     Implements IErrorDialog
 
     Sub ShowError(ByVal owner As System.Windows.Forms.IWin32Window, ByVal title As String, ByVal message As String, ByVal ex As System.Exception) Implements Jalnoto.Rennovex.Framework.Core.Interfaces.IErrorDialog.ShowError
+        ErrorUI.ErrorDialog.ShowError(owner, title, message, ex)
     End Sub
 
     Sub ShowError(ByVal title As String, ByVal message As String, ByVal ex As System.Exception) Implements Jalnoto.Rennovex.Framework.Core.Interfaces.IErrorDialog.ShowError
+        ErrorUI.ErrorDialog.ShowError(title, message, ex)
     End Sub
 
     Sub ShowError(ByVal message As String, ByVal ex As System.Exception) Implements Jalnoto.Rennovex.Framework.Core.Interfaces.IErrorDialog.ShowError
+        ErrorUI.ErrorDialog.ShowError(message, ex)
     End Sub
 
     Sub ShowError(ByVal ex As System.Exception) Implements Jalnoto.Rennovex.Framework.Core.Interfaces.IErrorDialog.ShowError
+        ErrorUI.ErrorDialog.ShowError(ex)
     End Sub
 
 #Region "IDisposable Support"

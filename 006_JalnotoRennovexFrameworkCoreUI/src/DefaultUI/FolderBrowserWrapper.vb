@@ -16,7 +16,9 @@ Public Class FolderBrowserWrapper
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         ' Only the first Dispose call does anything; later calls find disposedValue set.
         If Not Me.disposedValue Then
-            If disposing Then
+            If disposing AndAlso m_PathChooser IsNot Nothing Then
+                m_PathChooser.Dispose()
+                m_PathChooser = Nothing
             End If
 
         End If
@@ -37,46 +39,51 @@ Public Class FolderBrowserWrapper
 #Region "IFolderBrowserDialog Members"
     Private ReadOnly Property PathChooser() As System.Windows.Forms.FolderBrowserDialog
         Get
-            Return Nothing
+            If m_PathChooser Is Nothing Then
+                m_PathChooser = New System.Windows.Forms.FolderBrowserDialog
+            End If
+            Return m_PathChooser
         End Get
     End Property
     Public Property Description() As String Implements Jalnoto.Rennovex.Framework.Core.Interfaces.IFolderBrowserDialog.Description
         Get
-            Return Nothing
+            Return PathChooser.Description
         End Get
         Set(ByVal value As String)
+            PathChooser.Description = value
 
         End Set
     End Property
 
     Public Overloads Function ShowDialog(ByVal owner As System.Windows.Forms.IWin32Window) As System.Windows.Forms.DialogResult Implements Jalnoto.Rennovex.Framework.Core.Interfaces.IFolderBrowserDialog.ShowDialog
-        ' Nothing converts to DialogResult.None, whose value is 0.
-        Return Nothing
+        Return PathChooser.ShowDialog(owner)
     End Function
 
     Public Property RootFolder() As System.Environment.SpecialFolder Implements Jalnoto.Rennovex.Framework.Core.Interfaces.IFolderBrowserDialog.RootFolder
         Get
-            ' Nothing for an enum is its zero value, so this returns SpecialFolder.Desktop.
-            Return Nothing
+            Return PathChooser.RootFolder
         End Get
         Set(ByVal value As System.Environment.SpecialFolder)
+            PathChooser.RootFolder = value
 
         End Set
     End Property
 
     Public Property SelectedPath() As String Implements Jalnoto.Rennovex.Framework.Core.Interfaces.IFolderBrowserDialog.SelectedPath
         Get
-            Return Nothing
+            Return PathChooser.SelectedPath
         End Get
         Set(ByVal value As String)
+            PathChooser.SelectedPath = value
         End Set
     End Property
 
     Public Property ShowNewFolderButton() As Boolean Implements Jalnoto.Rennovex.Framework.Core.Interfaces.IFolderBrowserDialog.ShowNewFolderButton
         Get
-            Return True
+            Return PathChooser.ShowNewFolderButton
         End Get
         Set(ByVal value As Boolean)
+            PathChooser.ShowNewFolderButton = value
 
         End Set
     End Property

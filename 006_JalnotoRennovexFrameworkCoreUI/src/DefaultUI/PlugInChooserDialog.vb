@@ -40,6 +40,8 @@ Public Class PlugInChooserDialog
     End Sub
 
     Private Sub PlugInChooserDialog_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        viewPlugIns.LargeImageList = ilListView
+        viewPlugIns.SmallImageList = ilListView
         UpdateDetails()
         CheckButtonState()
         UpdateGrouping()
@@ -49,6 +51,7 @@ Public Class PlugInChooserDialog
     ''' Shows the items already in the view and returns Nothing unless the dialog is closed with OK.
     ''' </summary>
     Public Overloads Function ShowDialog(ByVal owner As System.Windows.Forms.IWin32Window, ByVal plugInType As System.Type) As Interfaces.IPlugIn Implements Interfaces.IPlugInChooserDialog.ShowDialog
+        InitializeList(PlugInFactory.Singleton.GetPlugIns(plugInType))
         If ShowDialog(owner) <> System.Windows.Forms.DialogResult.OK Then
             Return Nothing
         Else

@@ -87,7 +87,7 @@ Partial Class PlugInListControl
         Me.layoutButtons.Name = "layoutButtons"
         Me.layoutButtons.RowCount = 1
         Me.layoutButtons.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
-        Me.layoutButtons.Size = New System.Drawing.Size(257, 0)
+        Me.layoutButtons.Size = New System.Drawing.Size(257, 29)
         Me.layoutButtons.TabIndex = 3
         '
         'cmdAdd

@@ -129,6 +129,8 @@ Namespace DefaultUI
       Set(ByVal value As ProfileConfigurationModel)
         ' The list is rebound before ProfileModelChanged is raised, so handlers already see the
         ' new items.
+        Me.SaveConfiguration()
+        m_CurrentUI = Nothing
         m_ProfileModel = value
         Me.InitializeBindings()
         OnProfileModelChanged(EventArgs.Empty)
@@ -156,6 +158,11 @@ Namespace DefaultUI
 
 #Region " Click Events "
 
+    Private Sub PlugInListControl_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+      ' The filling list is docked after the buttons above and below it.
+      Me.listItems.BringToFront()
+    End Sub
+
     Private Sub listItems_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
       If e.KeyCode = Keys.Up Or e.KeyCode = Keys.Down Then
         OnSelectedIndexChanged(EventArgs.Empty)
@@ -163,6 +170,7 @@ Namespace DefaultUI
     End Sub
 
     Private Sub listItems_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles listItems.SelectedIndexChanged
+      Me.UpdateConfigurationUI()
       OnSelectedIndexChanged(EventArgs.Empty)
     End Sub
 
@@ -171,10 +179,33 @@ Namespace DefaultUI
     End Sub
 
     Private Sub cmdAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
+      If Me.m_ProfileModel Is Nothing Then Exit Sub
 
+      Dim stack As PlugInStackModel = Me.StackModel
+      ' The chooser lists the plug-ins of the stack's interface; a lone one is taken directly.
+      Dim plugIn As IConfigurablePlugIn = TryCast(ProfileConfigurationModel.ChoosePlugIn(Me.FindForm(), stack.PlugInType), IConfigurablePlugIn)
+      If plugIn Is Nothing Then Exit Sub
+
+      Me.SaveConfiguration()
+      stack.Add(plugIn)
+      Me.SelectedIndex = Me.listItems.Items.Count - 1
     End Sub
 
+    Private ReadOnly Property StackModel() As PlugInStackModel
+      Get
+        If Me.Mode = PlugInType.Communicator Then
+          Return Me.m_ProfileModel.CommunicatorStackModel
+        Else
+          Return Me.m_ProfileModel.TransformerStackModel
+        End If
+      End Get
+    End Property
+
     Private Sub cmdRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRemove.Click
+      If Me.m_ProfileModel Is Nothing OrElse Me.SelectedIndex < 0 Then Exit Sub
+      Dim index As Integer = Me.SelectedIndex
+      Me.SaveConfiguration()
+      m_CurrentUI = Nothing
 
       If Me.Mode = PlugInType.Communicator Then
         ' This requires an assigned model; with none, the member access throws
@@ -185,6 +216,7 @@ Namespace DefaultUI
         Me.m_ProfileModel.TransformerStackModel.RemoveAt(Me.SelectedIndex)
       End If
 
+      If Me.listItems.Items.Count > 0 Then Me.SelectedIndex = Math.Min(index, Me.listItems.Items.Count - 1)
     End Sub
 
 #End Region
@@ -192,7 +224,7 @@ Namespace DefaultUI
 #Region " TextChanged and SelectedIndexChanged Events "
 
     Private Sub m_ProfileModel_PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Handles m_ProfileModel.PropertyChanged
-
+      Me.ModelPropertyChanged(e.PropertyName)
     End Sub
 
 #End Region
@@ -200,6 +232,9 @@ Namespace DefaultUI
 #Region " Move Events "
 
     Private Sub cmdUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUp.Click
+      If Me.m_ProfileModel Is Nothing OrElse Me.SelectedIndex < 1 Then Exit Sub
+      Dim index As Integer = Me.SelectedIndex
+      Me.SaveConfiguration()
 
       If Me.Mode = PlugInType.Communicator Then
         Me.m_ProfileModel.CommunicatorStackModel.MoveUpAt(Me.SelectedIndex)
@@ -207,9 +242,13 @@ Namespace DefaultUI
         Me.m_ProfileModel.TransformerStackModel.MoveUpAt(Me.SelectedIndex)
       End If
 
+      Me.SelectedIndex = index - 1
     End Sub
 
     Private Sub cmdDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDown.Click
+      If Me.m_ProfileModel Is Nothing OrElse Me.SelectedIndex < 0 OrElse Me.SelectedIndex >= Me.listItems.Items.Count - 1 Then Exit Sub
+      Dim index As Integer = Me.SelectedIndex
+      Me.SaveConfiguration()
 
       If Me.Mode = PlugInType.Communicator Then
         Me.m_ProfileModel.CommunicatorStackModel.MoveDownAt(Me.SelectedIndex)
@@ -217,6 +256,7 @@ Namespace DefaultUI
         Me.m_ProfileModel.TransformerStackModel.MoveDownAt(Me.SelectedIndex)
       End If
 
+      Me.SelectedIndex = index + 1
     End Sub
 
 #End Region
@@ -289,7 +329,7 @@ Namespace DefaultUI
       ' The view wraps a copy of the table and sorts rows by Name, so the list shows plug-ins
       ' alphabetically rather than in model order. Later changes to the model do not reach it
       ' until the list is bound again.
-      Return New DataView(CType(plugInTable.Copy(), DataTable), Nothing, "Name", DataViewRowState.CurrentRows)
+      Return New DataView(CType(plugInTable.Copy(), DataTable), Nothing, Nothing, DataViewRowState.CurrentRows)
 
     End Function
 
@@ -297,10 +337,61 @@ Namespace DefaultUI
 
       ' Each call resets the caption and so raises DetailTextChanged.
       Me.DetailText = "Plug-In Details"
+
+      ' The configuration page of the selected plug-in is shown below the list; the page shown
+      ' before writes its settings into the profile first.
+      Dim plugIn As IConfigurablePlugIn = Me.SelectedPlugIn
+      Dim page As Control = Nothing
+      If plugIn IsNot Nothing Then page = TryCast(plugIn.ConfigurationUI, Control)
+      If page IsNot Nothing AndAlso Me.groupDetail.Controls.Contains(page) Then Me.DetailText = plugIn.Name : Exit Sub
+
+      Me.SaveConfiguration()
+      m_CurrentUI = Nothing
+      Me.groupDetail.Controls.Clear()
+
+      If page Is Nothing Then
+        Me.groupDetail.Visible = False
+        Exit Sub
+      End If
+
+      m_CurrentUI = plugIn.ConfigurationUI
+      m_CurrentUI.ReadConfiguration(Me.m_ProfileModel.Profile)
+      Me.DetailText = plugIn.Name
+      Dim height As Integer = page.Height
+      page.Dock = DockStyle.Fill
+      Me.groupDetail.Controls.Add(page)
+      Me.groupDetail.Height = height + 20
+      Me.groupDetail.Visible = True
+    End Sub
+
+    Private m_CurrentUI As IConfigurationUI
+
+    ''' <summary>
+    ''' The selected plug-in, in the order of the profile.
+    ''' </summary>
+    Public ReadOnly Property SelectedPlugIn() As IConfigurablePlugIn
+      Get
+        Dim list As IList(Of IConfigurablePlugIn) = Me.PlugInList
+        If list Is Nothing OrElse Me.SelectedIndex < 0 OrElse Me.SelectedIndex >= list.Count Then Return Nothing
+        Return list(Me.SelectedIndex)
+      End Get
+    End Property
+
+    ''' <summary>
+    ''' Writes the shown configuration page into the profile.
+    ''' </summary>
+    Public Sub SaveConfiguration()
+      If m_CurrentUI Is Nothing OrElse Me.m_ProfileModel Is Nothing Then Exit Sub
+      m_CurrentUI.SaveConfiguration(Me.m_ProfileModel.Profile)
     End Sub
 
     Protected Overridable Sub ModelPropertyChanged(ByVal propertyName As String)
-
+      ' Only the stack this list shows is rebound.
+      If (Me.Mode = PlugInType.Communicator AndAlso propertyName = ProfileConfiguration.c_KeyCommunicators) OrElse _
+         (Me.Mode = PlugInType.Transformer AndAlso propertyName = ProfileConfiguration.c_KeyTransformers) Then
+        m_CurrentUI = Nothing
+        Me.UpdateBindings()
+      End If
     End Sub
 
 #End Region

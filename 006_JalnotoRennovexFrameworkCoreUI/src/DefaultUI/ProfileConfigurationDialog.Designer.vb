@@ -252,6 +252,7 @@ Partial Class ProfileConfigurationDialog
         Me.tpTransformation.Controls.Add(Me.cmdChooseFilter)
         Me.tpTransformation.Controls.Add(Me.lbFilterPlugIn)
         Me.tpTransformation.Controls.Add(Me.lbFilter)
+        Me.tpTransformation.Controls.Add(Me.listTransform)
         Me.tpTransformation.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tpTransformation.Location = New System.Drawing.Point(0, 0)
         Me.tpTransformation.Name = "tpTransformation"
@@ -303,6 +304,7 @@ Partial Class ProfileConfigurationDialog
         Me.tpCommunication.Controls.Add(Me.cmdChooseImport)
         Me.tpCommunication.Controls.Add(Me.lbExport)
         Me.tpCommunication.Controls.Add(Me.lbImport)
+        Me.tpCommunication.Controls.Add(Me.listCommunication)
         Me.tpCommunication.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tpCommunication.Location = New System.Drawing.Point(0, 0)
         Me.tpCommunication.Name = "tpCommunication"
@@ -439,7 +441,6 @@ Partial Class ProfileConfigurationDialog
         '
         Me.txParamValue.Location = New System.Drawing.Point(81, 13)
         Me.txParamValue.Name = "txParamValue"
-        Me.txParamValue.ReadOnly = true
         Me.txParamValue.Size = New System.Drawing.Size(247, 20)
         Me.txParamValue.TabIndex = 1
         '
@@ -704,8 +705,10 @@ Partial Class ProfileConfigurationDialog
         Me.listTransform.Location = New System.Drawing.Point(3, 35)
         Me.listTransform.Margin = New System.Windows.Forms.Padding(0)
         Me.listTransform.Name = "listTransform"
-        Me.listTransform.Size = New System.Drawing.Size(579, 614)
+        Me.listTransform.Size = New System.Drawing.Size(574, 352)
         Me.listTransform.TabIndex = 0
+        Me.listTransform.Mode = Jalnoto.Rennovex.Framework.Core.UI.DefaultUI.PlugInListControl.PlugInType.Transformer
+        Me.listTransform.Text = "Transformers"
         '
         'listCommunication
         '
@@ -713,8 +716,10 @@ Partial Class ProfileConfigurationDialog
         Me.listCommunication.Location = New System.Drawing.Point(3, 35)
         Me.listCommunication.Margin = New System.Windows.Forms.Padding(0)
         Me.listCommunication.Name = "listCommunication"
-        Me.listCommunication.Size = New System.Drawing.Size(579, 614)
+        Me.listCommunication.Size = New System.Drawing.Size(574, 324)
         Me.listCommunication.TabIndex = 0
+        Me.listCommunication.Mode = Jalnoto.Rennovex.Framework.Core.UI.DefaultUI.PlugInListControl.PlugInType.Communicator
+        Me.listCommunication.Text = "Communicators"
         '
         'miShowDebug
         '

@@ -79,6 +79,10 @@ Public Class ProfileConfigurationDialog
     Public Overloads Sub ShowDialog(ByVal owner As System.Windows.Forms.IWin32Window, ByVal framework As RennovexFramework) Implements IProfileConfigurationDialog.ShowDialog
         Me.Model = New ProfileConfigurationDialogModel(framework)
 
+        Me.ViewModel.Owner = Me
+
+        Me.ViewModel.Refresh()
+
         ShowDialog(owner)
     End Sub
 #End Region
@@ -158,6 +162,9 @@ Public Class ProfileConfigurationDialog
     Private Sub ProfileConfigurationDialog_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
         ' Each list entry shows its Name member.
         Me.listProfiles.DisplayMember = "Name"
+
+        ' The filling list is docked after the search box and button above it.
+        Me.listProfiles.BringToFront()
     End Sub
 
 #End Region
@@ -318,6 +325,9 @@ Public Class ProfileConfigurationDialog
         Me.m_SaveProxy.Bind(Me.m_SelectedProfile, "Save")
 
         Me.m_DeleteProxy.Bind(Me.m_SelectedProfile, "Delete")
+
+        ' Any selected profile can be cloned.
+        Me.m_CloneProxy.Bind(Me.m_SelectedProfile, "Refresh")
 
 
     End Sub
@@ -487,6 +497,13 @@ Public Class ProfileConfigurationDialog
             bindingList.Remove(binding)
         End While
 
+        ' Without a selected profile there is nothing to bind; the control is emptied instead.
+        If newBinding.DataSource Is Nothing Then
+            If newBinding.PropertyName = "Text" AndAlso TypeOf component Is Control Then CType(component, Control).Text = String.Empty
+            If newBinding.PropertyName = "DataSource" AndAlso TypeOf component Is ListControl Then CType(component, ListControl).DataSource = Nothing
+            Exit Sub
+        End If
+
         bindingList.Add(newBinding)
     End Sub
 
@@ -511,6 +528,10 @@ Public Class ProfileConfigurationDialog
                 FilterProfiles()
 
                 UpdateProfileBindings()
+            Case "SELECTED"
+                SelectProfileModel(model.SelectedProfile)
+
+                UpdateProfileBindings()
             Case "LIST"
 
                 'No Filter Update because FIRSTlevel only
@@ -523,8 +544,12 @@ Public Class ProfileConfigurationDialog
     End Sub
 
     Protected Overridable Sub ProfileModelPropertyChanged(name As String)
-        Select Case name
+        Select Case name.ToUpperInvariant()
+            Case "INPUT", "COMMUNICATORS", "TRANSFORMERS"
+                UpdateProfileBindings()
             Case "PARAMETER", "FILTER"
+                UpdateProfileBindings()
+
 
                 UpdateDataStructureAddFilter(Me.DataFilter)
             Case Else
@@ -549,7 +574,7 @@ Public Class ProfileConfigurationDialog
         model = Me.ViewModel
 
 
-        If Not model.ContainsData Then
+        If model Is Nothing OrElse Not model.ContainsData Then
             Exit Sub
         End If
 
@@ -632,9 +657,116 @@ Public Class ProfileConfigurationDialog
 
         model = Me.ViewModel
 
-        Me.txName.Enabled = True
-        Me.splitParameter.Panel2.Enabled = True
-        Me.tabEdit.Enabled = True
+        ' The list shows the model's profiles again (the tracked sources do not all pass on
+        ' list changes under Mono).
+        If model.ModelSource IsNot Nothing Then model.ModelSource.ResetBindings(False)
+        If Me.m_ModelSources IsNot Nothing Then
+            For Each source As BindingSource In Me.m_ModelSources
+                source.ResetBindings(False)
+            Next
+        End If
+
+        SelectProfileModel(model.SelectedProfile)
+
+        Me.txName.Enabled = model.ContainsData
+        Me.splitParameter.Panel2.Enabled = model.ContainsData
+        Me.tabEdit.Enabled = model.ContainsData
+    End Sub
+
+    ''' <summary>
+    ''' Makes the given profile the selected one: the list selection, the plug-in lists and the
+    ''' designer buttons follow it.
+    ''' </summary>
+    Protected Overridable Sub SelectProfileModel(ByVal profile As ProfileConfigurationModel)
+        m_SelectingProfile = True
+        Try
+            If Me.m_SelectedProfile IsNot Nothing AndAlso Me.m_SelectedProfile IsNot profile Then
+                Me.listTransform.SaveConfiguration()
+                Me.listCommunication.SaveConfiguration()
+            End If
+
+            Me.m_SelectedProfile = profile
+
+            If profile Is Nothing Then
+                Me.listProfiles.SelectedIndex = -1
+            ElseIf Me.listProfiles.SelectedItem IsNot profile Then
+                Me.listProfiles.SelectedItem = profile
+            End If
+
+            Me.listTransform.Model = profile
+            Me.listCommunication.Model = profile
+
+            Me.cmdStartDesigner.Enabled = profile IsNot Nothing AndAlso profile.HasDataDesigner
+            Me.cmdStartFilterDesigner.Enabled = profile IsNot Nothing AndAlso profile.HasDataFilterDesigner
+            Me.cmdShowDatastructure.Enabled = profile IsNot Nothing
+        Finally
+            m_SelectingProfile = False
+        End Try
+
+        Me.UpdateParameterDetails()
+    End Sub
+
+    Private m_SelectingProfile As Boolean
+
+    Private Sub listProfiles_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles listProfiles.SelectedIndexChanged
+        If m_SelectingProfile OrElse Me.ViewModel Is Nothing Then Exit Sub
+
+        Me.ViewModel.SelectedProfile = TryCast(Me.listProfiles.SelectedItem, ProfileConfigurationModel)
+    End Sub
+
+    ''' <summary>
+    ''' Writes what is being edited (plug-in configuration pages, name, description, parameter
+    ''' value) into the selected profile.
+    ''' </summary>
+    Protected Overridable Sub CommitEdits()
+        Me.Validate()
+
+        If Me.m_SelectedProfile Is Nothing Then Exit Sub
+
+        ' Mono does not validate, so the edited texts are written to the profile here.
+        For Each b As Binding In Me.txName.DataBindings
+            b.WriteValue()
+        Next
+        For Each b As Binding In Me.txDescription.DataBindings
+            b.WriteValue()
+        Next
+
+        Me.listTransform.SaveConfiguration()
+        Me.listCommunication.SaveConfiguration()
+    End Sub
+
+    Private Sub UpdateParameterDetails()
+        Dim v As DataView = BuildParameterTable(Me.m_SelectedProfile)
+
+        m_SelectingProfile = True
+        If v Is Nothing OrElse v.Count = 0 Then
+            Me.txParamValue.Text = String.Empty
+            Me.txParamDescription.Text = String.Empty
+            Me.ckParamDefault.Checked = False
+            Me.txParamValue.Enabled = False
+        Else
+            Me.txParamValue.Text = Convert.ToString(v(0)("Value"))
+            Me.txParamDescription.Text = Convert.ToString(v(0)("Description"))
+            Me.ckParamDefault.Checked = Me.m_SelectedProfile.ParameterIsDefault
+            Me.txParamValue.Enabled = True
+        End If
+        m_SelectingProfile = False
+    End Sub
+
+    Private Sub listParameter_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles listParameter.SelectedIndexChanged
+        If Me.m_SelectedProfile Is Nothing Then Exit Sub
+
+        Me.m_SelectedProfile.SelectedParameterName = TryCast(Me.listParameter.SelectedItem, String)
+
+        Me.UpdateParameterDetails()
+    End Sub
+
+    Private Sub txParamValue_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles txParamValue.Validated
+        If m_SelectingProfile OrElse Me.m_SelectedProfile Is Nothing OrElse Not Me.txParamValue.Enabled Then Exit Sub
+
+        Me.m_SelectedProfile.ParameterValue = Me.txParamValue.Text
+
+        Me.ckParamDefault.Checked = Me.m_SelectedProfile.ParameterIsDefault
     End Sub
 
     Protected Overridable Sub SelectPreviousProfileModel()
@@ -719,6 +851,8 @@ Public Class ProfileConfigurationDialog
 #Region "UI.Handler"
 
     Private Sub NewProfile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miNewProfile.Click, tsbNewProfile.Click, cmiNewProfile.Click
+        Me.CommitEdits()
+
         Me.ViewModel.NewProfile()
 
         ' The General tab is shown so the new profile's name can be edited at once.
@@ -726,13 +860,28 @@ Public Class ProfileConfigurationDialog
     End Sub
 
     Private Sub CloneProfile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miCloneProfile.Click, tsbCloneProfile.Click, cmiCloneProfile.Click
+        Me.CommitEdits()
+
         Me.ViewModel.CloneProfile()
 
         Me.tabEdit.SelectedTab = Me.tpGeneral
     End Sub
 
     Private Sub Save_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miSave.Click, tsbSave.Click
+        Me.CommitEdits()
+
         Me.ViewModel.Save()
+    End Sub
+
+    ''' <summary>
+    ''' Unsaved changes are offered for saving; Cancel keeps the dialog open.
+    ''' </summary>
+    Private Sub ProfileConfigurationDialog_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        If Me.ViewModel Is Nothing OrElse e.Cancel Then Exit Sub
+
+        Me.CommitEdits()
+
+        If Not Me.ViewModel.ConfirmDiscard() Then e.Cancel = True
     End Sub
 
     Private Sub miClose_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miClose.Click
@@ -748,9 +897,9 @@ Public Class ProfileConfigurationDialog
     ''' Persists the main splitter position on each move, except while RestoreSettings applies saved
     ''' values.
     ''' </summary>
-    Private Sub SplitterMoved(sender As Object, e As SplitterEventArgs)
+    Private Sub SplitterMoved(sender As Object, e As SplitterEventArgs) Handles splitMain.SplitterMoved
         'Ensure that the Values were Restored
-        If m_Restoring Then
+        If m_Restoring OrElse Not Me.IsHandleCreated Then
             Exit Sub
         End If
 
@@ -769,6 +918,7 @@ Public Class ProfileConfigurationDialog
                 Me.UpdateXML()
             Case Else
 
+                Me.ProfileModelPropertyChanged(e.PropertyName)
         End Select
     End Sub
 #End Region
@@ -830,7 +980,8 @@ Public Class ProfileConfigurationDialog
     ''' The debug setting is saved on every change of the check state, then the XML view is
     ''' refreshed.
     ''' </summary>
-    Private Sub miShowDebug_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub miShowDebug_CheckedChanged(sender As Object, e As EventArgs) Handles miShowDebug.CheckedChanged
+        If m_Restoring OrElse Not Me.IsHandleCreated Then Exit Sub
 
         Dim isDebug As Boolean
 
@@ -888,7 +1039,8 @@ Public Class ProfileConfigurationDialog
         Me.ViewModel.ShowChooseFilter()
     End Sub
 
-    Private Sub tabEdit_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub tabEdit_SelectedIndexChanged(sender As Object, e As EventArgs) Handles tabEdit.SelectedIndexChanged
+        If Me.tabEdit.SelectedTab Is Me.tpDebug Then Me.UpdateXML()
     End Sub
 #End Region
 

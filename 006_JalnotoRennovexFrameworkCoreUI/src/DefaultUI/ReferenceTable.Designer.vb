@@ -69,7 +69,7 @@ Partial Class ReferenceTable
     Me.gridData.ReadOnly = True
     Me.gridData.RowHeadersBorderStyle = DataGridViewHeaderBorderStyle.None
     Me.gridData.CellBorderStyle = DataGridViewCellBorderStyle.SingleVertical
-    Me.gridData.RowTemplate.Resizable = DataGridViewTriState.Disabled
+    Me.gridData.RowTemplate.Resizable = DataGridViewTriState.False
     Me.gridData.Dock = DockStyle.Fill
     Me.gridData.TabStop = False
     Me.gridData.ShowCellToolTips = False

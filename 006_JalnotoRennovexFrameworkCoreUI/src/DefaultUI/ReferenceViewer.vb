@@ -71,12 +71,95 @@ Public Partial Class ReferenceViewer
     End Set
   End Property
 
+  Private m_SelectedReference As Integer = -1
+  Private m_TableEntry As Common.ArchiveEntry
+  Private m_FullRowSelect As Boolean
+  Private m_ShowLines As Boolean
+
+  ''' <summary>
+  ''' Kept for the tree-like designer settings of the host form; the diagram draws no lines.
+  ''' </summary>
+  <Browsable(False)> _
+  Public Property FullRowSelect() As Boolean
+    Get
+      Return m_FullRowSelect
+    End Get
+    Set(ByVal value As Boolean)
+      m_FullRowSelect = value
+    End Set
+  End Property
+
+  <Browsable(False)> _
+  Public Property ShowLines() As Boolean
+    Get
+      Return m_ShowLines
+    End Get
+    Set(ByVal value As Boolean)
+      m_ShowLines = value
+    End Set
+  End Property
+
+  ''' <summary>
+  ''' The reference (row id of a reference table) the viewer points at; -1 when none.
+  ''' </summary>
+  <Browsable(False)> _
+  Public Property SelectedReference() As Integer
+    Get
+      Return m_SelectedReference
+    End Get
+    Set(ByVal value As Integer)
+      m_SelectedReference = value
+      Me.OnPropertyChanged(New PropertyChangedEventArgs("SelectedReference"))
+    End Set
+  End Property
+
+  ''' <summary>
+  ''' The archive entry of the shown table; the table named like the entry becomes the primary
+  ''' table.
+  ''' </summary>
+  <Browsable(False)> _
+  Public Property TableEntry() As Common.ArchiveEntry
+    Get
+      Return m_TableEntry
+    End Get
+    Set(ByVal value As Common.ArchiveEntry)
+      m_TableEntry = value
+      If value Is Nothing OrElse Me.Archive Is Nothing Then Exit Property
+      Dim tbl As Common.Table = Me.Archive.Tables.Find(System.IO.Path.GetFileNameWithoutExtension(value.Name))
+      If tbl IsNot Nothing Then Me.PrimaryTable = tbl
+    End Set
+  End Property
+
+  ''' <summary>
+  ''' Selects a table (Table) or a reference (Integer).
+  ''' </summary>
+  Public Sub SelectObject(ByVal obj As Object)
+    If TypeOf obj Is Common.Table Then
+      If UIHelper.GetReferenceTableForTable(CType(obj, Common.Table), Me) Is Nothing Then Me.PrimaryTable = CType(obj, Common.Table)
+      Me.SelectedTable = CType(obj, Common.Table)
+    ElseIf TypeOf obj Is Integer Then
+      Me.SelectedReference = CType(obj, Integer)
+    End If
+  End Sub
+
 #End Region
 
+  ''' <summary>
+  ''' A double-clicked table becomes the primary table.
+  ''' </summary>
   Private Sub table_DoubleClick(ByVal sender As Object, ByVal e As EventArgs)
+    Dim tbl As ReferenceTable = UIHelper.GetParentReferenceTable(TryCast(sender, Control))
+    If tbl Is Nothing OrElse tbl.Table Is Nothing OrElse tbl.Table Is Me.PrimaryTable Then Exit Sub
+    Me.PrimaryTable = tbl.Table
   End Sub
 
   Public Overridable Sub RearrangeTables()
+    Dim tables As New List(Of ReferenceTable)
+    For Each c As Control In Me.Controls
+      If TypeOf c Is ReferenceTable Then tables.Add(CType(c, ReferenceTable))
+    Next
+    If tables.Count = 0 Then Exit Sub
+    Me.LayoutTables(tables)
   End Sub
 
   ''' <summary>
@@ -101,6 +184,8 @@ Public Partial Class ReferenceViewer
       tbl = showTable.Item(i - 1)
       ' Every control gets its own new ReferencedThroughReferenceType instance.
       relationList.Add(ReferenceViewer.NewTable(tbl, New Common.ReferencedThroughReferenceType))
+      relationList(relationList.Count - 1).Table = tbl
+      AddHandler relationList(relationList.Count - 1).DoubleClick, AddressOf Me.table_DoubleClick
       allTable.Remove(tbl)
 
       refTo = tbl.ReferenceTo
@@ -153,6 +238,9 @@ Public Partial Class ReferenceViewer
 
     For intI As Integer = 2 To ctrls.Count
       tbl2 = CType(ctrls(intI - 1), ReferenceTable)
+      ' Left to right, a new row when the next table would leave the visible width.
+      p2 = New Point(tbl1.Right + 30, tbl1.Top)
+      If Me.ClientSize.Width > 0 AndAlso p2.X + tbl2.Width > Me.ClientSize.Width Then p2 = New Point(1, tbl1.Bottom + 30)
       tbl2.Location = p2
       tbl1 = tbl2
     Next

@@ -72,6 +72,43 @@ Public Class ToolStripItemBindingProxy
     End Set
   End Property
 
+  Private m_Source As Object
+  Private m_Member As String
+
+  ''' <summary>
+  ''' Binds ProxyEnabled to the Boolean member of dataSource; it follows the source's
+  ''' PropertyChanged events. A missing source disables the items.
+  ''' </summary>
+  Public Sub Bind(ByVal dataSource As Object, ByVal dataMember As String)
+    If TypeOf Me.m_Source Is System.ComponentModel.INotifyPropertyChanged Then
+      RemoveHandler DirectCast(Me.m_Source, System.ComponentModel.INotifyPropertyChanged).PropertyChanged, AddressOf Me.Source_PropertyChanged
+    End If
+
+    Me.m_Source = dataSource
+    Me.m_Member = dataMember
+
+    If TypeOf dataSource Is System.ComponentModel.INotifyPropertyChanged Then
+      AddHandler DirectCast(dataSource, System.ComponentModel.INotifyPropertyChanged).PropertyChanged, AddressOf Me.Source_PropertyChanged
+    End If
+
+    Me.ReadSource()
+  End Sub
+
+  Private Sub ReadSource()
+    Dim value As Boolean = False
+    If Me.m_Source IsNot Nothing Then
+      Dim p As System.ComponentModel.PropertyDescriptor = System.ComponentModel.TypeDescriptor.GetProperties(Me.m_Source).Find(Me.m_Member, True)
+      If p IsNot Nothing Then value = CBool(p.GetValue(Me.m_Source))
+    End If
+    Me.ProxyEnabled = value
+  End Sub
+
+  Private Sub Source_PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
+    If String.IsNullOrEmpty(e.PropertyName) OrElse String.Equals(e.PropertyName, Me.m_Member, StringComparison.OrdinalIgnoreCase) Then
+      Me.ReadSource()
+    End If
+  End Sub
+
   Protected Overridable Sub AddControl(ByVal ctrl As ToolStripItem)
 
     If Me.m_Controls Is Nothing Then Me.m_Controls = New List(Of ToolStripItem)()

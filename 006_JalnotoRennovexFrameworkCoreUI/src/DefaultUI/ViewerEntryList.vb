@@ -270,6 +270,14 @@ Public Class ViewerEntryList
 
                For i As Integer = 0 To entries.Count - 1
 
+                  If Not AcceptEntry( entries( i ) ) Then Continue For
+
+                  Dim item As New ListViewItem( If( String.IsNullOrEmpty( entries( i ).FriendlyName ), entries( i ).Name, entries( i ).FriendlyName ) )
+                  item.Tag = entries( i )
+                  item.ImageKey = ImageFromEntry( entries( i ), m_ImageCache )
+                  item.Group = GroupFromEntry( entries( i ), result.Groups )
+                  result.Items.Add( item )
+
                Next
 
             End If
@@ -301,10 +309,15 @@ Public Class ViewerEntryList
 
       Me.BeginUpdate()
 
-      Dim result As AsyncResult = DirectCast( e.Result, AsyncResult )
+      Dim result As AsyncResult = If( e.Cancelled OrElse e.Error IsNot Nothing, InitializeResult(), DirectCast( e.Result, AsyncResult ) )
 
       CleanList( Me.Groups )
       CleanList( Me.Items )
+
+      If Not e.Cancelled AndAlso e.Error Is Nothing Then
+         Me.Groups.AddRange( ToArray( result.Groups ) )
+         Me.Items.AddRange( ToArray( result.Items ) )
+      End If
 
       ' Every instance binds the same shared cache, so the keys returned by ImageFromEntry resolve
       ' against one image set.
@@ -402,7 +415,7 @@ Public Class ViewerEntryList
    ''' <remarks></remarks>
    Private Shared Function UpdateImageCache() As Integer
 
-      Dim factory As MimeTypeFactory
+      Dim factory As MimeTypeFactory = New MimeTypeFactory
       ' Every key from MapEntryType except "unknown" begins with "type.". This prefix is passed to
       ' every AddUniqueEntry call.
       Dim prefix As String = "type"
@@ -474,9 +487,16 @@ Public Class ViewerEntryList
 
       m_Worker.RunWorkerAsync( Me.Archive )
 
+      ' The icons of the entry types are loaded once, in the background.
+      SyncLock m_SyncRoot
+         If m_ImageLoaded.Count = 0 AndAlso Not m_ImageWorker.IsBusy Then m_ImageWorker.RunWorkerAsync()
+      End SyncLock
+
    End Sub
 
    Protected Overridable Sub CheckDataLoaded()
+
+      If m_WorkCompleted Then OnDataLoaded( EventArgs.Empty )
 
    End Sub
 
@@ -487,6 +507,14 @@ Public Class ViewerEntryList
    ''' <returns>True, if the entry should be accepted, false if not</returns>
    ''' <remarks></remarks>
    Protected Overridable Function AcceptEntry( ByVal entry As ArchiveEntry ) As Boolean
+      Select Case entry.Type
+         Case EntryType.Index
+            Return Me.ShowIndex
+         Case EntryType.Data
+            Return Me.ShowData
+         Case EntryType.Annex
+            Return Me.ShowAnnex
+      End Select
       Return True
    End Function
 
@@ -509,7 +537,22 @@ Public Class ViewerEntryList
    ''' <returns>The group if found, null (Nothing) if not</returns>
    ''' <remarks>If the group isn't present, it should be created</remarks>
    Protected Overridable Function GroupFromEntry( ByVal entry As ArchiveEntry, ByVal list As Collection(Of ListViewGroup) ) As ListViewGroup
-      Return Nothing
+      Dim key As String = entry.Type.ToString()
+      For Each g As ListViewGroup In list
+         If g.Name = key Then Return g
+      Next
+      Dim title As String
+      Select Case entry.Type
+         Case EntryType.Index
+            title = My.Resources.ViewerEntryList_GroupTitle_Index
+         Case EntryType.Annex
+            title = My.Resources.ViewerEntryList_GroupTitle_Annex
+         Case Else
+            title = My.Resources.ViewerEntryList_GroupTitle_Data
+      End Select
+      Dim group As New ListViewGroup( key, title )
+      list.Add( group )
+      Return group
    End Function
 
    #End Region
@@ -540,13 +583,13 @@ Public Class ViewerEntryList
 
       Select Case type
 
-         Case Is = EntryType.System
+         Case Is = EntryType.Index
             Return "type.system"
 
-         Case Is = EntryType.Folder
+         Case Is = EntryType.Annex
             Return "type.directory"
 
-         Case Is = EntryType.Text
+         Case Is = EntryType.Data
             Return "type.text/plain"
 
          Case Else

@@ -6,8 +6,60 @@ Namespace DefaultUI
     ''''' <summary>
     ''''' A TextBox that displays a watermark when it has no focus and its Text is empty.
     ''''' </summary>
-    Public Class WatermarkTextBox
+    Partial Public Class WatermarkTextBox
         Inherits System.Windows.Forms.TextBox
+
+        Private m_ButtonBounds As Rectangle
+
+        ''' <summary>
+        ''' The watermark text under the name the designers set (same as WatermarkText).
+        ''' </summary>
+        <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
+        Public Property Watermark() As String
+            Get
+                Return Me.WatermarkText
+            End Get
+            Set(ByVal value As String)
+                Me.WatermarkText = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The watermark fore color under the name the designers set (same as WatermarkForeColor).
+        ''' </summary>
+        <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
+        Public Property WatermarkColor() As Color
+            Get
+                Return Me.WatermarkForeColor
+            End Get
+            Set(ByVal value As Color)
+                Me.WatermarkForeColor = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Area kept for a button inside the box; only stored.
+        ''' </summary>
+        Public Property ButtonBounds() As Rectangle
+            Get
+                Return m_ButtonBounds
+            End Get
+            Set(ByVal value As Rectangle)
+                m_ButtonBounds = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The other half of the nested attribute: the category name is resolved by GetCategoryAttribute.
+        ''' </summary>
+        Partial Private NotInheritable Class RedirectCategoryAttribute
+            Inherits CategoryAttribute
+
+            Public Sub New(ByVal category As String)
+                MyBase.New(GetCategoryAttribute(category))
+            End Sub
+
+        End Class
 
         ''''' <summary>
         ''''' A custom DefaultValueAttribute to take the place of a custom

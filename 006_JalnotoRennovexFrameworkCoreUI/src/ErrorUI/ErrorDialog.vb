@@ -37,6 +37,8 @@ Namespace ErrorUI
 
          ' Load the export objects
          m_ExportHandler = New List(Of IErrorExport)
+         m_ExportHandler.Add(New ClipboardExport)
+         m_ExportHandler.Add(New SmtpExport)
 
       End Sub
 
@@ -107,7 +109,7 @@ Namespace ErrorUI
          Me.txMessage.Focus()
 
          ' Check if the dataset have to be shown
-         Me.ShowDetails = False
+         Me.ShowDetails = (Not m_Exception Is Nothing)
 
       End Sub
 
@@ -200,6 +202,7 @@ Namespace ErrorUI
             Dim mi As New HandlerMenuItem(obj.DisplayText, en, obj)
             cmExport.MenuItems.Add(mi)
          Next
+         CheckMenuItems()
          ' Opens the menu directly below the button.
          cmExport.Show(cmdExport, New Drawing.Point(0, cmdExport.Height))
       End Sub
@@ -231,7 +234,7 @@ Namespace ErrorUI
 
       Public Property ShowDetails() As Boolean
          Get
-            Return True
+            Return Me.tvExceptions.Visible
          End Get
          Set(ByVal value As Boolean)
 
@@ -294,6 +297,11 @@ Namespace ErrorUI
          ' Create the dialog
          Dim frm As New ErrorDialog
 
+         ' Define the message, the exception and the data the exports write
+         frm.m_Exception = ex
+         frm.m_Data = BuildDataSet(ex)
+         frm.txMessage.Text = BuildErrorMessage(msg, ex, ex)
+
          ' Build the exception tree
          Dim tr As TreeNode = frm.tvExceptions.Nodes.Add("Exception trace")
          ' Each inner exception becomes the child of the previous one, so the tree depth equals
@@ -316,8 +324,6 @@ Namespace ErrorUI
             frm.Text = title
          End If
 
-         ' Show the screen
-         frm.ShowDetails = False
          ' Without an owner the form is modeless and ShowError returns at once; with one it blocks
          ' until the form closes.
          If (owner Is Nothing) Then
@@ -369,8 +375,38 @@ Namespace ErrorUI
       ''' <returns></returns>
       ''' <remarks></remarks>
       Private Shared Function BuildErrorMessage(ByVal msg As String, ByVal exOrg As System.Exception, ByVal ex As System.Exception) As String
+         ' Without an exception only the message is left
+         If (ex Is Nothing) Then
+            Return CStr(IsNull(msg, ""))
+         End If
+         ' Without a message the exception's own message is shown
+         If (String.IsNullOrEmpty(msg)) Then
+            Return ex.Message
+         End If
+         ' The custom message comes first, the exception's message follows when it adds something
+         If (String.IsNullOrEmpty(ex.Message) OrElse msg.Contains(ex.Message)) Then
+            Return msg
+         End If
+         Return msg & Environment.NewLine & ex.Message
+      End Function
 
-
+      ''' <summary>Builds the data the exports write: one table of properties per exception of the chain</summary>
+      ''' <param name="ex">Outermost exception</param>
+      ''' <returns>DataSet, empty when ex is Nothing</returns>
+      Private Shared Function BuildDataSet(ByVal ex As System.Exception) As DataSet
+         Dim ds As New DataSet("ErrorReport")
+         Dim level As Integer = 0
+         While (Not ex Is Nothing)
+            Dim dt As DataTable = ErrorHelper.CreateDataTable(ex)
+            ' Two exceptions of one type in the chain need distinct table names
+            If (ds.Tables.Contains(dt.TableName)) Then
+               dt.TableName = String.Format("{0}_{1}", dt.TableName, level)
+            End If
+            ds.Tables.Add(dt)
+            level += 1
+            ex = ex.InnerException
+         End While
+         Return ds
       End Function
 
       Private Sub UpdateGeneralData()
@@ -461,7 +497,10 @@ Namespace ErrorUI
 
       Private Sub CheckMenuItems()
          For Each mi As MenuItem In Me.cmExport.MenuItems
-
+            Dim hm As HandlerMenuItem = TryCast(mi, HandlerMenuItem)
+            If (Not hm Is Nothing) Then
+               mi.Enabled = hm.ExportHandler.AllowExport(m_Data, m_Exception)
+            End If
          Next
       End Sub
 
@@ -524,6 +563,10 @@ Namespace ErrorUI
          ' BUGZ 1709: Termination of the procedure, when a call is made to this
          ' even inside the event itself
          If (lbBusy) Then
+            Return
+         End If
+         ' Before OnLoad measured the layout there is no minimal size to work from
+         If (m_MinMessageSize.IsEmpty) Then
             Return
          End If
          lbBusy = True

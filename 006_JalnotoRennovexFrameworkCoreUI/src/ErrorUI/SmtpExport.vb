@@ -194,8 +194,49 @@ Namespace ErrorUI
 
 #Region "Protected Methods"
 
+      ''' <summary>
+      ''' Mails the exception chain as text, with the error data as XML attachment. Fields left
+      ''' empty take the SmtpExport_* settings; the server may be given as host:port.
+      ''' </summary>
       Protected Overrides Function ExportSTA(ByVal owner As System.Windows.Forms.IWin32Window, ByVal ds As System.Data.DataSet, ByVal ex As System.Exception) As Boolean
+         Dim server As String = IsEmpty(Me.SmtpServer, My.Settings.SmtpExport_Server)
+         Dim host As String = server
+         Dim port As Integer = 25
+         Dim i As Integer = server.LastIndexOf(":"c)
+         If (i > 0 AndAlso Integer.TryParse(server.Substring(i + 1), port)) Then
+            host = server.Substring(0, i)
+         Else
+            port = 25
+         End If
+
+         Using msg As New System.Net.Mail.MailMessage(IsEmpty(Me.From, My.Settings.SmtpExport_From), IsEmpty(Me.To, My.Settings.SmtpExport_To))
+            If (Not String.IsNullOrEmpty(Me.CC)) Then msg.CC.Add(Me.CC)
+            If (Not String.IsNullOrEmpty(Me.Bcc)) Then msg.Bcc.Add(Me.Bcc)
+            msg.Subject = IsEmpty(Me.Subject, My.Settings.SmtpExport_Subject)
+            msg.Body = CheckMailSeparator(Me.Body) & ErrorHelper.CreateString(ex, True)
+            If (ds IsNot Nothing) Then
+               Dim data As Byte() = System.Text.Encoding.UTF8.GetBytes(ds.GetXml())
+               msg.Attachments.Add(New System.Net.Mail.Attachment(New System.IO.MemoryStream(data), "error.xml", "text/xml"))
+            End If
+
+            Using client As New System.Net.Mail.SmtpClient(host, port)
+               If (Not String.IsNullOrEmpty(Me.SmtpUser)) Then
+                  client.Credentials = New System.Net.NetworkCredential(Me.SmtpUser, Me.SmtpPassword)
+               End If
+               Try
+                  client.Send(msg)
+               Catch smtpEx As System.Net.Mail.SmtpException
+                  ' The mail could not be delivered; the dialog stays open
+                  MessageBox.Show(owner, smtpEx.Message, Me.DisplayText, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                  Return False
+               End Try
+            End Using
+         End Using
          Return True
+      End Function
+
+      Private Shared Function IsEmpty(ByVal value As String, ByVal defaultValue As String) As String
+         Return If(String.IsNullOrEmpty(value), defaultValue, value)
       End Function
 
 #End Region
@@ -221,8 +262,11 @@ Namespace ErrorUI
       ''' <returns>String</returns>
       ''' <remarks></remarks>
       Private Shared Function CheckMailSeparator(ByVal s As String) As String
-         ' Return the message unchanged
-         Return s
+         ' An empty body needs no separator
+         If (String.IsNullOrEmpty(s)) Then
+            Return ""
+         End If
+         Return s & Environment.NewLine & New String("-"c, 40) & Environment.NewLine
       End Function
 
 #End Region

@@ -24,6 +24,19 @@ Namespace Model
          MyBase.New(framework)
       End Sub
 
+      ''' <summary>
+      ''' The viewer's model for arch (may be Nothing); the preview file is written below tempPath.
+      ''' </summary>
+      Public Sub New(ByVal framework As RennovexFramework, ByVal arch As Jalnoto.Rennovex.Framework.Common.Archive, ByVal tempPath As String)
+         Me.New(framework)
+         m_TempPath = tempPath
+         If Not String.IsNullOrEmpty(tempPath) Then Directory.CreateDirectory(tempPath)
+         m_Name = Path.Combine(If(tempPath, Path.GetTempPath()), "ArchiveViewer.html")
+         m_Options.Archive = arch
+         m_Archive = arch
+         If arch IsNot Nothing Then m_DataTransformer = New SaxTransformer(arch)
+      End Sub
+
 #End Region
 
 #Region "Properties"
@@ -35,6 +48,11 @@ Namespace Model
          End Get
          Set(ByVal value As Jalnoto.Rennovex.Framework.Common.Archive)
             Me.m_Archive = value
+            m_Options.Archive = value
+            Me.Entry = Nothing
+            If m_DataTransformer IsNot Nothing Then m_DataTransformer.Dispose()
+            m_DataTransformer = If(value Is Nothing, Nothing, New SaxTransformer(value))
+            OnPropertyChanged("Archive")
          End Set
       End Property
 
@@ -49,7 +67,16 @@ Namespace Model
             Return m_Archive.Path
          End Get
          Set(ByVal value As String)
-            Me.Archive.Path = value
+            ' Opens the archive file at value; a file that is no archive throws.
+            Dim arch As New Jalnoto.Rennovex.Framework.Common.Archive
+            Try
+               arch.ResetFromFile(value)
+            Catch
+               arch.Dispose()
+               Throw
+            End Try
+            Me.LastFile = value
+            Me.Archive = arch
          End Set
       End Property
 
@@ -80,8 +107,92 @@ Namespace Model
                ' A value with its own directory replaces the stored path completely.
                m_LastFile = value
             End If
+            OnPropertyChanged("LastFile")
          End Set
       End Property
+
+      Private m_Name As String
+      Private m_Options As New Options
+      Private m_Entry As ArchiveEntry
+      Private m_ChoosingNewArchive As Boolean
+
+      ''' <summary>
+      ''' Full path of the preview (HTML) file of the selected entry.
+      ''' </summary>
+      Public Shadows Property Name() As String
+         Get
+            Return m_Name
+         End Get
+         Set(ByVal value As String)
+            ' A bare name is placed in the viewer's temporary folder, as an HTML file.
+            If Not String.IsNullOrEmpty(value) AndAlso Not Path.IsPathRooted(value) AndAlso Not String.IsNullOrEmpty(m_TempPath) Then
+               value = Path.Combine(m_TempPath, Path.GetFileNameWithoutExtension(value) & ".html")
+            End If
+            m_Name = value
+         End Set
+      End Property
+
+      Public ReadOnly Property Options() As Options
+         Get
+            Return m_Options
+         End Get
+      End Property
+
+      ''' <summary>
+      ''' The entry whose data the grid and the preview show.
+      ''' </summary>
+      Public Property Entry() As ArchiveEntry
+         Get
+            Return m_Entry
+         End Get
+         Set(ByVal value As ArchiveEntry)
+            m_Entry = value
+            m_Options.Data = If(value Is Nothing, Nothing, value.DataSet)
+            OnPropertyChanged("Entry")
+         End Set
+      End Property
+
+      ''' <summary>
+      ''' True while the user picks a file with the chooser; a missing file is then offered for
+      ''' creation instead of being reported.
+      ''' </summary>
+      Public Property ChoosingNewArchive() As Boolean
+         Get
+            Return m_ChoosingNewArchive
+         End Get
+         Set(ByVal value As Boolean)
+            m_ChoosingNewArchive = value
+         End Set
+      End Property
+
+      ''' <summary>
+      ''' The framework that hosts the plug-ins, handed to archive creation.
+      ''' </summary>
+      Public ReadOnly Property PluginHost() As RennovexFramework
+         Get
+            Return Me.Framework
+         End Get
+      End Property
+
+      ''' <summary>
+      ''' Makes the entry of the reference table that holds the given reference the current entry.
+      ''' </summary>
+      Public Sub LoadEntry(ByVal reference As Integer)
+         If m_Archive Is Nothing Then Return
+         For Each t As Global.Jalnoto.Rennovex.Tables.RennovexTable In [Enum].GetValues(GetType(Global.Jalnoto.Rennovex.Tables.RennovexTable))
+            Dim ae As ArchiveEntry = m_Archive.GetArchiveEntry(t)
+            If ae Is Nothing OrElse ae.DataSet Is Nothing OrElse ae.DataSet.Tables.Count = 0 Then Continue For
+            Dim dt As DataTable = ae.DataSet.Tables(0)
+            If Not dt.Columns.Contains(Global.Jalnoto.Rennovex.Tables.RennovexSchema.REFERENCE_ID) Then Continue For
+            For Each row As DataRow In dt.Rows
+               If Not row.IsNull(Global.Jalnoto.Rennovex.Tables.RennovexSchema.REFERENCE_ID) AndAlso CInt(row(Global.Jalnoto.Rennovex.Tables.RennovexSchema.REFERENCE_ID)) = reference Then
+                  m_Archive.SetSelectedReference(reference, t)
+                  Me.Entry = ae
+                  Return
+               End If
+            Next
+         Next
+      End Sub
 #End Region
 
 #Region "Public Methods"
@@ -263,7 +374,7 @@ Namespace Model
             End If
 
             ' Write the table id
-            If (Smeexid) Then
+            If (rennovexId) Then
                sb.Append(BuildTableMember("<rennovexId>", GetRennovexId(tbl.Id), "</rennovexId>"))
             End If
 
@@ -287,7 +398,7 @@ Namespace Model
             End If
 
             ' Write the table id
-            If (Smeexid AndAlso Not tbl Is Nothing) Then
+            If (rennovexId AndAlso Not tbl Is Nothing) Then
                sb.Append(BuildTableMember("<rennovexId>", GetRennovexId(tbl.Id + col.Id), "</rennovexId>"))
             End If
 
@@ -302,6 +413,10 @@ Namespace Model
             ' The element is self-closing; the members are appended in front of "/>".
             sb.Append("/>")
             Return sb.ToString()
+         End Function
+
+         Private Shared Function BuildTableMember(ByVal open As String, ByVal value As String, ByVal close As String) As String
+            Return open & value & close
          End Function
 
          Protected Overrides Sub Dispose(ByVal disposing As Boolean)

@@ -13,6 +13,8 @@ Namespace NullUI
 
 		Public Sub New()
 			MyBase.New()
+			' A factory created through UIFactory starts with the default registrations
+			CheckRegistry(Me)
 		End Sub
 
 		Public Shared Sub RegisterUI(ByVal interfaceType As Type, ByVal implementationType As Type)

@@ -11,8 +11,8 @@ Namespace Interfaces
     Public Interface ICommunicator
         Inherits Interfaces.IConfigurablePlugIn
 
-        Function Send(ByVal profile As Jalnoto.Rennovex.Framework.Common.ProfileConfiguration, ByVal originalData As Framework.Common.Archive, ByVal transformedData As String) As Boolean
-        Function Receive(ByVal profile As Common.ProfileConfiguration) As String
+        Function Send(ByVal profile As Jalnoto.Rennovex.Framework.Core.ProfileConfiguration, ByVal originalData As Framework.Common.Archive, ByVal transformedData As String) As Boolean
+        Function Receive(ByVal profile As Core.ProfileConfiguration) As String
 
     End Interface
 

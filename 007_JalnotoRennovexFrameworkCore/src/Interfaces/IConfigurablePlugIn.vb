@@ -4,9 +4,7 @@ Namespace Interfaces
     ''' </summary>
     Public Interface IConfigurablePlugIn
 
-        Inherits Interfaces.IPlugIn
-
-        ReadOnly Property ConfigurationUI As Interfaces.IConfigurationUI
+        Inherits Interfaces.IExtensionComponent
 
     End Interface
 

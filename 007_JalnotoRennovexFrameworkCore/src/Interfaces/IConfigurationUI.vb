@@ -7,9 +7,9 @@ Namespace Interfaces
 
         Inherits Interfaces.IUI
 
-        Sub ReadConfiguration(ByVal profile As Framework.Common.ProfileConfiguration)
-        Sub SaveConfiguration(ByVal profile As Framework.Common.ProfileConfiguration)
-        Sub DeleteConfiguration(ByVal profile As Framework.Common.ProfileConfiguration)
+        Sub ReadConfiguration(ByVal profile As Framework.Core.ProfileConfiguration)
+        Sub SaveConfiguration(ByVal profile As Framework.Core.ProfileConfiguration)
+        Sub DeleteConfiguration(ByVal profile As Framework.Core.ProfileConfiguration)
 
     End Interface
 

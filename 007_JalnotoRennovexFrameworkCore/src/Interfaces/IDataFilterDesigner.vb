@@ -6,7 +6,7 @@ Namespace Interfaces
     Public Interface IDataFilterDesigner
         Inherits Interfaces.IPlugIn, IDisposable
 
-        Function EditFilter(ByVal owner As System.Windows.Forms.IWin32Window, ByVal profile As Jalnoto.Rennovex.Framework.Common.ProfileConfiguration) As Boolean
+        Function EditFilter(ByVal owner As System.Windows.Forms.IWin32Window, ByVal profile As Jalnoto.Rennovex.Framework.Core.ProfileConfiguration) As Boolean
 
     End Interface
 

@@ -14,7 +14,7 @@ Namespace Interfaces
         ''' Performs the export
         ''' </summary>
         ''' <returns>The Archive to store.</returns>
-        Function [Export](ByVal profile As Framework.Common.ProfileConfiguration) As Framework.Common.Archive
+        Function [Export](ByVal profile As Framework.Core.ProfileConfiguration) As Framework.Common.Archive
 
     End Interface
 

@@ -11,7 +11,7 @@ Namespace Interfaces
     Public Interface IImport
         Inherits Interfaces.IConfigurablePlugIn, IProgressSource
 
-        Sub Import(ByVal profile As Common.ProfileConfiguration, ByVal arch As Common.Archive)
+        Sub Import(ByVal profile As Core.ProfileConfiguration, ByVal arch As Common.Archive)
 
     End Interface
 

@@ -14,7 +14,7 @@ Namespace Interfaces
         ''' <summary>
         ''' lastTransform passes earlier transformed text in alongside the archive.
         ''' </summary>
-        Function Transform(ByVal profile As Common.ProfileConfiguration, ByVal data As Common.Archive, ByVal lastTransform As String) As String
+        Function Transform(ByVal profile As Core.ProfileConfiguration, ByVal data As Common.Archive, ByVal lastTransform As String) As String
 
     End Interface
 

@@ -22,6 +22,17 @@ Namespace Interfaces
         Property ShowData As Boolean
         Property ShowAnnex As Boolean
 
+        ''' <summary>
+        ''' Raised before and after the entry list loads its data in the background.
+        ''' </summary>
+        Event DataLoading As EventHandler
+        Event DataLoaded As EventHandler
+
+        ''' <summary>
+        ''' Blocks until a running background load has finished.
+        ''' </summary>
+        Sub WaitForData()
+
     End Interface
 
 End Namespace

@@ -790,5 +790,154 @@ Namespace My.Resources
                 Return ResourceManager.GetString("WebBrowserEx_PrintHeader", resourceCulture)
             End Get
         End Property
+
+        Friend ReadOnly Property [New]() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("New", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [Duplicate]() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Duplicate", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [Save]() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Save", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [Remove]() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Remove", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [Refresh]() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Refresh", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [Search]() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Search", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [Help]() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Help", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [Info]() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Info", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property DokumentUnbekannt_16() As System.Drawing.Icon
+            Get
+                Dim obj As Object = ResourceManager.GetObject("DokumentUnbekannt_16", resourceCulture)
+                Return CType(obj, System.Drawing.Icon)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [ArchiveViewerDialog_Title]() As String
+            Get
+                Return ResourceManager.GetString("ArchiveViewerDialog_Title", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [DoesNotExistToCreate]() As String
+            Get
+                Return ResourceManager.GetString("DoesNotExistToCreate", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [NotExist]() As String
+            Get
+                Return ResourceManager.GetString("NotExist", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [SuccessfulCreation]() As String
+            Get
+                Return ResourceManager.GetString("SuccessfulCreation", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [Success]() As String
+            Get
+                Return ResourceManager.GetString("Success", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [FailedCreatingArchive]() As String
+            Get
+                Return ResourceManager.GetString("FailedCreatingArchive", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [Error]() As String
+            Get
+                Return ResourceManager.GetString("Error", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [Untitled]() As String
+            Get
+                Return ResourceManager.GetString("Untitled", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [SearchedToBottom]() As String
+            Get
+                Return ResourceManager.GetString("SearchedToBottom", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [SearchBottomReached]() As String
+            Get
+                Return ResourceManager.GetString("SearchBottomReached", resourceCulture)
+            End Get
+        End Property
     End Module
+End Namespace
+
+Namespace My.Resources
+
+    ''' <summary>
+    '''  The expand and collapse images under the name the designers use (a class, so its members are not promoted into My.Resources).
+    ''' </summary>
+    Friend NotInheritable Class common_icons
+
+        Private Sub New()
+        End Sub
+
+        Friend Shared ReadOnly Property expand() As System.Drawing.Bitmap
+            Get
+                Return Resources.expand
+            End Get
+        End Property
+
+        Friend Shared ReadOnly Property collapse() As System.Drawing.Bitmap
+            Get
+                Return Resources.collapse
+            End Get
+        End Property
+
+    End Class
+
 End Namespace
