@@ -20,8 +20,6 @@
 'and most suiteable way of giving access to Your collection. 
 'Use carefully. Use Enumerator for best performance.
 
-<System.Runtime.InteropServices.Guid("4dd736db-ddb2-45d6-a121-65c4cd5e7bae")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <Microsoft.VisualBasic.ComClass(ComCollection.ClassId, ComCollection.InterfaceId, ComCollection.EventsId)> _
 Public NotInheritable Class ComCollection
     Implements System.IDisposable

@@ -1,7 +1,5 @@
 #Region "Public ComDataColumn"
 
-<System.Runtime.InteropServices.Guid("d405d40d-5635-4292-bca1-0b8666ab3975")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <Microsoft.VisualBasic.ComClass(ComDataColumn.ClassId, ComDataColumn.InterfaceId, ComDataColumn.EventsId)> _
 Public NotInheritable Class ComDataColumn
     Implements System.IDisposable
@@ -45,7 +43,8 @@ Public NotInheritable Class ComDataColumn
             Return Me.DataColumn.DataType.Name
         End Get
         Set(ByVal Value As String)
-            Me.DataColumn.DataType = Value.GetType()
+            ' Value is a type name as the getter returns it ("Int32") or a full name ("System.Int32").
+            Me.DataColumn.DataType = If(System.Type.GetType(Value), System.Type.GetType("System." & Value, True, True))
         End Set
     End Property
 

@@ -1,7 +1,5 @@
 #Region "Public ComDataRow"
 
-<System.Runtime.InteropServices.Guid("4906b796-2da1-4fc2-aa0d-780f27d21738")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <Microsoft.VisualBasic.ComClass(ComDataRow.ClassId, ComDataRow.InterfaceId, ComDataRow.EventsId)> _
 Public NotInheritable Class ComDataRow
     Implements System.IDisposable

@@ -1,7 +1,5 @@
 #Region "Public ComDataTable"
 
-<System.Runtime.InteropServices.Guid("38487d5c-2471-479c-9abe-beffe21e677d")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <Microsoft.VisualBasic.ComClass(ComDataTable.ClassId, ComDataTable.InterfaceId, ComDataTable.EventsId)> _
 Public NotInheritable Class ComDataTable
     Implements System.IDisposable

@@ -60,10 +60,10 @@ Public Class MandatorAddress
         ''' </return>
         '''  --------------------------------------------------------------------------------------------
         Get
-
+            Return m_AddressRefID
         End Get
         Set(ByVal value As Jalnoto.Rennovex.Framework.Common.Classes.fullRENNOVEX.Address)
-
+            m_AddressRefID = value
         End Set
     End Property
 

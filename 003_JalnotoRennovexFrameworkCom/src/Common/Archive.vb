@@ -188,7 +188,7 @@ Public NotInheritable Class Archive
             ' instance bound to m_Archive. Reset and ResetFromFile act on that same m_Archive, so
             ' the cached collection stays in place.
             If Me.m_Tables Is Nothing Then
-                Me.m_Tables = New TableCollection(Me.m_Archive)
+                Me.m_Tables = New TableCollection(Me.m_Archive.Tables)
             End If
             Return Me.m_Tables
         End Get
@@ -210,7 +210,7 @@ Public NotInheritable Class Archive
         <DebuggerStepThrough()> Get
             ' Cached the same way as Tables: one collection per wrapper, created on first access.
             If Me.m_Relations Is Nothing Then
-                Me.m_Relations = New RelationCollection(Me.m_Archive)
+                Me.m_Relations = New RelationCollection(Me.m_Archive.Relations)
             End If
             Return Me.m_Relations
         End Get

@@ -3,12 +3,9 @@ Imports System.Runtime.InteropServices
 Namespace Common
     ''' <summary>
     ''' The three ComClass GUIDs are the class, interface and event identifiers registered for COM
-    ''' clients, and Guid repeats the class identifier. Changing any of them breaks clients bound to
-    ''' the old values.
+    ''' clients. Changing any of them breaks clients bound to the old values.
     ''' </summary>
-    <ClassInterface(ClassInterfaceType.None), _
-     Guid("00c51e6f-43c4-43cc-8f7c-dfa520e473ab"), _
-     ComClass("00c51e6f-43c4-43cc-8f7c-dfa520e473ab", _
+    <ComClass("00c51e6f-43c4-43cc-8f7c-dfa520e473ab", _
               "06db7307-f529-4f7d-88e8-fab54346c088", _
               "e02b73ab-6db3-445f-98b3-126e053c5bff")> _
     Public NotInheritable Class RelationCollection
@@ -29,80 +26,112 @@ Namespace Common
         ''' Wraps an existing framework collection; Friend keeps it hidden from COM.
         ''' </summary>
         Friend Sub New(ByVal col As Jalnoto.Rennovex.Framework.Common.RelationCollection)
+            ' m_List caches one wrapper per framework relation; the framework collection stays the
+            ' authority for membership and order.
+            m_Collection = col
+            m_List = New List(Of Relation)
         End Sub
 
         Friend ReadOnly Property [Object]() As Jalnoto.Rennovex.Framework.Common.RelationCollection
             Get
-                Return Nothing
+                Return m_Collection
             End Get
         End Property
 
         <DebuggerStepThrough()> _
         Public Sub Add(ByVal item As Relation)
+            m_Collection.Add(item.Object)
+            m_List.Add(item)
         End Sub
 
         <DebuggerStepThrough()> _
         Public Sub AddRange(ByVal items() As Relation)
+            For Each item As Relation In items
+                Add(item)
+            Next
         End Sub
 
         <DebuggerStepThrough()> _
         Public Sub Clear()
+            m_Collection.Clear()
+            m_List.Clear()
         End Sub
 
         <DebuggerStepThrough()> _
         Public Function Contains(ByVal item As Relation) As Boolean
-            Return True
+            Return m_Collection.Contains(item.Object)
         End Function
 
         <DebuggerStepThrough()> _
         Public Sub CopyTo(ByVal array() As Relation, ByVal arrayIndex As Integer)
+            GetEnumerator().CopyTo(array, arrayIndex)
         End Sub
 
         Public ReadOnly Property Count() As Integer
             <DebuggerStepThrough()> Get
-                Return 0
+                Return m_Collection.Count
             End Get
         End Property
 
         Public ReadOnly Property IsReadOnly() As Boolean
             <DebuggerStepThrough()> Get
-                Return True
+                Return CType(m_Collection, ICollection(Of Jalnoto.Rennovex.Framework.Common.Relation)).IsReadOnly
             End Get
         End Property
 
         <DebuggerStepThrough()> _
         Public Function Remove(ByVal item As Relation) As Boolean
-            Return True
+            m_List.Remove(item)
+            Return m_Collection.Remove(item.Object)
         End Function
 
         <DebuggerStepThrough()> _
         Public Function GetEnumerator() As Relation()
-            Return Nothing
+            Dim result As New List(Of Relation)
+            For Each entry As Jalnoto.Rennovex.Framework.Common.Relation In m_Collection
+                result.Add(LookupEntry(entry))
+            Next
+            Return result.ToArray()
         End Function
 
         <DebuggerStepThrough()> _
         Public Function IndexOf(ByVal item As Relation) As Integer
-            Return 0
+            Return m_Collection.IndexOf(item.Object)
         End Function
 
         <DebuggerStepThrough()> _
         Public Sub Insert(ByVal index As Integer, ByVal item As Relation)
+            m_Collection.Insert(index, item.Object)
+            m_List.Add(item)
         End Sub
 
         Default Public Property Item(ByVal index As Integer) As Relation
             <DebuggerStepThrough()> Get
-                Return Nothing
+                Return LookupEntry(m_Collection(index))
             End Get
             <DebuggerStepThrough()> Set(ByVal value As Relation)
+                m_Collection(index) = value.Object
+                m_List.Add(value)
             End Set
         End Property
 
         <DebuggerStepThrough()> _
         Public Sub RemoveAt(ByVal index As Integer)
+            m_List.Remove(LookupEntry(m_Collection(index)))
+            m_Collection.RemoveAt(index)
         End Sub
 
         Private Function LookupEntry(ByVal entry As Jalnoto.Rennovex.Framework.Common.Relation) As Relation
-            Return Nothing
+            ' The cached wrapper of the framework relation; a relation added to the framework
+            ' collection directly gets its wrapper here.
+            For Each item As Relation In m_List
+                If item.Object Is entry Then
+                    Return item
+                End If
+            Next
+            Dim wrapper As New Relation(entry)
+            m_List.Add(wrapper)
+            Return wrapper
         End Function
 
         ''' <summary>
@@ -110,13 +139,24 @@ Namespace Common
         ''' with the public Add taking the wrapper.
         ''' </summary>
         Friend Function Add(ByVal entry As Jalnoto.Rennovex.Framework.Common.Relation) As Relation
-            Return Nothing
+            m_Collection.Add(entry)
+            Return LookupEntry(entry)
         End Function
 
         Protected Sub Dispose(ByVal disposing As Boolean)
+            ' Releases the wrappers; the framework relations stay in their archive.
+            If Not disposedValue AndAlso disposing Then
+                For Each item As Relation In m_List
+                    item.Dispose()
+                Next
+                m_List.Clear()
+            End If
+            disposedValue = True
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
+            Dispose(True)
+            GC.SuppressFinalize(Me)
         End Sub
 
         Private disposedValue As Boolean

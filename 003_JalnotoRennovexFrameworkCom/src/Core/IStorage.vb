@@ -1,5 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports Jalnoto.Rennovex.Framework.Com.Common
+Imports Jalnoto.Rennovex.Framework.Core
 Namespace Core
     ''' <summary>
     '''   API Interface for Implementing Provider Data Storage.

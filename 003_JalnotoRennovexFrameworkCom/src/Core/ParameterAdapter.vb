@@ -13,23 +13,28 @@ Namespace Core
 
         Public ReadOnly Property DefaultValue() As String Implements IParameter.DefaultValue
             Get
-                Return Nothing
+                Return Me.m_Parameter.DefaultValue
             End Get
         End Property
 
         Public ReadOnly Property Description() As String Implements IParameter.Description
             Get
-                Return Nothing
+                Return Me.m_Parameter.Description
             End Get
         End Property
 
         Public ReadOnly Property Name() As String Implements IParameter.Name
             Get
-                Return Nothing
+                Return Me.m_Parameter.Name
             End Get
         End Property
 
         Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
+            ' The framework parameter belongs to its plug-in; the adapter only lets it go.
+            If Not Me.disposedValue AndAlso disposing Then
+                Me.m_Parameter = Nothing
+            End If
+            Me.disposedValue = True
         End Sub
 
         ''' <summary>
@@ -37,6 +42,8 @@ Namespace Core
         ''' Implements clause to compile.
         ''' </summary>
         Public Overloads Sub Dispose() Implements IDisposable.Dispose
+            Dispose(True)
+            GC.SuppressFinalize(Me)
         End Sub
 
         Private disposedValue As Boolean

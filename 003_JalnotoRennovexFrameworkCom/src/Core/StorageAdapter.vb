@@ -7,9 +7,9 @@ Namespace Core
         Private Shared m_EmptyArray As String() = New String() {}
 
         ''' <summary>
-        ''' Every IStorage member below forwards to this handler with its arguments unchanged. The
-        ''' adapter adds no checks, no state between calls and no exception handling, so handler
-        ''' failures reach the framework as thrown.
+        ''' Every IStorage member below forwards to this handler with its arguments, the framework
+        ''' objects in their COM wrappers. The adapter adds no checks, no state between calls and no
+        ''' exception handling, so handler failures reach the framework as thrown.
         ''' </summary>
         Private m_Handler As Core.IStorage
         Private m_Framework As Com.RennovexFramework
@@ -96,7 +96,7 @@ Namespace Core
         ''' Adds an annex into the archive
         ''' </summary>
         Public Sub AddAnnex(ByVal profile As Framework.Core.ProfileConfiguration, ByVal arch As Framework.Common.Archive) Implements Framework.Core.Interfaces.IStorage.AddAnnex
-            m_Handler.AddAnnex(profile, arch)
+            m_Handler.AddAnnex(profile, New Common.Archive(arch))
         End Sub
 
         ''' <summary>
@@ -104,14 +104,14 @@ Namespace Core
         ''' </summary>
         Public Sub FinishExport(ByVal profile As Framework.Core.ProfileConfiguration, ByVal arch As Framework.Common.Archive, ByVal success As Boolean) Implements Framework.Core.Interfaces.IStorage.FinishExport
             ' The success flag is forwarded so the handler sees whether the export failed.
-            m_Handler.FinishExport(profile, arch, success)
+            m_Handler.FinishExport(profile, New Common.Archive(arch), success)
         End Sub
 
         ''' <summary>
         ''' Called before the new archive is added
         ''' </summary>
         Public Sub InitializeNewArchive(ByVal profile As Framework.Core.ProfileConfiguration, ByVal arch As Framework.Common.Archive) Implements Framework.Core.Interfaces.IStorage.InitializeNewArchive
-            m_Handler.InitializeNewArchive(profile, arch)
+            m_Handler.InitializeNewArchive(profile, New Common.Archive(arch))
         End Sub
 
         ''' <summary>
@@ -120,14 +120,17 @@ Namespace Core
         Public Function LoadData(ByVal profile As Framework.Core.ProfileConfiguration, ByVal arch As Framework.Common.Archive, ByVal tableDefinition As Framework.Common.Table, ByVal currentData As System.Data.DataTable, ByVal relationData As System.Data.DataTable, ByVal sourceRelation As Framework.Common.Relation) As System.Data.DataTable Implements Framework.Core.Interfaces.IStorage.LoadData
             ' The handler's table goes back unchanged, so the framework gets whatever it returns,
             ' including Nothing. None of the data tables or the relation is checked first.
-            Return m_Handler.LoadData(profile, arch, tableDefinition, currentData, relationData, sourceRelation)
+            ' The framework objects go to the handler in their COM wrappers, and the table it
+            ' returns is unwrapped again.
+            Dim result As ComDataTable = m_Handler.LoadData(profile, New Common.Archive(arch), New Common.Table(tableDefinition), WrapData(currentData), WrapData(relationData), WrapRelation(sourceRelation))
+            Return If(result Is Nothing, Nothing, result.DataTable)
         End Function
 
         ''' <summary>
         ''' Called before the archive is exported
         ''' </summary>
         Public Sub StartExport(ByVal profile As Framework.Core.ProfileConfiguration, ByVal arch As Framework.Common.Archive) Implements Framework.Core.Interfaces.IStorage.StartExport
-            m_Handler.StartExport(profile, arch)
+            m_Handler.StartExport(profile, New Common.Archive(arch))
         End Sub
 
         ''' <summary>
@@ -135,21 +138,21 @@ Namespace Core
         ''' </summary>
         Public Sub FinishImport(ByVal profile As Framework.Core.ProfileConfiguration, ByVal arch As Framework.Common.Archive, ByVal success As Boolean) Implements Framework.Core.Interfaces.IStorage.FinishImport
             ' As with FinishExport, success tells the handler whether the import failed.
-            m_Handler.FinishImport(profile, arch, success)
+            m_Handler.FinishImport(profile, New Common.Archive(arch), success)
         End Sub
 
         ''' <summary>
         ''' Called before data is imported
         ''' </summary>
         Public Sub StartImport(ByVal profile As Framework.Core.ProfileConfiguration, ByVal arch As Framework.Common.Archive) Implements Framework.Core.Interfaces.IStorage.StartImport
-            m_Handler.StartImport(profile, arch)
+            m_Handler.StartImport(profile, New Common.Archive(arch))
         End Sub
 
         ''' <summary>
         ''' called when the archive is saved
         ''' </summary>
         Public Sub StoreAnnex(ByVal profile As Framework.Core.ProfileConfiguration, ByVal arch As Framework.Common.Archive) Implements Framework.Core.Interfaces.IStorage.StoreAnnex
-            m_Handler.StoreAnnex(profile, arch)
+            m_Handler.StoreAnnex(profile, New Common.Archive(arch))
         End Sub
 
         ''' <summary>
@@ -158,8 +161,28 @@ Namespace Core
         Public Sub StoreData(ByVal profile As Framework.Core.ProfileConfiguration, ByVal arch As Framework.Common.Archive, ByVal tableDefinition As Framework.Common.Table, ByVal currentData As System.Data.DataTable, ByVal relationData As System.Data.DataTable, ByVal sourceRelation As Framework.Common.Relation) Implements Framework.Core.Interfaces.IStorage.StoreData
             ' Arguments keep the order the interface declares. No rows are filtered or changed
             ' before the handler sees them.
-            m_Handler.StoreData(profile, arch, tableDefinition, currentData, relationData, sourceRelation)
+            m_Handler.StoreData(profile, New Common.Archive(arch), New Common.Table(tableDefinition), WrapData(currentData), WrapData(relationData), WrapRelation(sourceRelation))
 
         End Sub
+
+        ''' <summary>
+        ''' A data table in its COM wrapper; Nothing stays Nothing.
+        ''' </summary>
+        Private Shared Function WrapData(ByVal dt As System.Data.DataTable) As ComDataTable
+            If dt Is Nothing Then
+                Return Nothing
+            End If
+            Return New ComDataTable(dt)
+        End Function
+
+        ''' <summary>
+        ''' A relation in its COM wrapper; Nothing stays Nothing.
+        ''' </summary>
+        Private Shared Function WrapRelation(ByVal relation As Framework.Common.Relation) As Common.Relation
+            If relation Is Nothing Then
+                Return Nothing
+            End If
+            Return New Common.Relation(relation)
+        End Function
     End Class
 End Namespace
