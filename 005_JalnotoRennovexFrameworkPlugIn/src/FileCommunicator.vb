@@ -59,13 +59,50 @@ Public Class FileCommunicator
         End Get
     End Property
 
+    ''' <summary>
+    ''' Returns the path of the file to import: Path\FileName of the profile with its parameters
+    ''' expanded, or Nothing if that file does not exist.
+    ''' </summary>
     Public Overridable Function Receive(ByVal profile As ProfileConfiguration) As String Implements Core.Interfaces.ICommunicator.Receive
-        Return Nothing
+        Dim fileName As String = Me.GetFilePath(profile, Nothing)
+        If String.IsNullOrEmpty(fileName) OrElse Not File.Exists(fileName) Then
+            Return Nothing
+        End If
+        Return fileName
     End Function
 
     Public Overridable Function Send(ByVal profile As Jalnoto.Rennovex.Framework.Core.ProfileConfiguration, ByVal originalData As Archive, ByVal transformedData As String) As Boolean Implements Core.Interfaces.ICommunicator.Send
-        ' This reports success without using either argument.
-        Return True
+        ' transformedData is the path of the exported file. It is copied to Path\FileName of the
+        ' profile; without a FileName the exported file keeps its own name.
+        If String.IsNullOrEmpty(transformedData) OrElse Not File.Exists(transformedData) Then
+            Return False
+        End If
+        Dim target As String = Me.GetFilePath(profile, transformedData)
+        If String.IsNullOrEmpty(target) Then
+            Return False
+        End If
+        target = Path.GetFullPath(target)
+        Directory.CreateDirectory(Path.GetDirectoryName(target))
+        If Not String.Equals(target, Path.GetFullPath(transformedData), StringComparison.OrdinalIgnoreCase) Then
+            File.Copy(transformedData, target, True)
+        End If
+        Return File.Exists(target)
+    End Function
+
+    ''' <summary>
+    ''' Path\FileName as configured in the profile, with its parameters expanded. sourceFile gives
+    ''' the file name when the profile has none.
+    ''' </summary>
+    Protected Overridable Function GetFilePath(ByVal profile As ProfileConfiguration, ByVal sourceFile As String) As String
+        Dim model As New FileConfigurationModel(profile, GetType(ICommunicator))
+        Dim fileName As String = model.FileName
+        If String.IsNullOrEmpty(fileName) AndAlso Not String.IsNullOrEmpty(sourceFile) Then
+            fileName = Path.GetFileName(sourceFile)
+        End If
+        If String.IsNullOrEmpty(fileName) Then
+            Return Nothing
+        End If
+        Return Me.ReplaceParameters(Path.Combine(If(model.Path, String.Empty), fileName))
     End Function
 
     Public Overridable ReadOnly Property ConfigurationUI() As IConfigurationUI Implements IExtensionComponent.ConfigurationUI
@@ -94,6 +131,9 @@ Public Class FileCommunicator
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
+                If Me.m_ConfigurationUI IsNot Nothing Then
+                    Me.m_ConfigurationUI.Dispose()
+                End If
             End If
         End If
         Me.disposedValue = True

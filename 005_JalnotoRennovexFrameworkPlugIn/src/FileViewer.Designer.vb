@@ -23,6 +23,29 @@ Partial Class FileViewer
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         components = New System.ComponentModel.Container
+        Me.txContent = New System.Windows.Forms.TextBox()
+        Me.SuspendLayout()
+        '
+        'txContent
+        '
+        Me.txContent.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.txContent.Font = New System.Drawing.Font("Courier New", 9.0!)
+        Me.txContent.Multiline = True
+        Me.txContent.Name = "txContent"
+        Me.txContent.ReadOnly = True
+        Me.txContent.ScrollBars = System.Windows.Forms.ScrollBars.Both
+        Me.txContent.TabIndex = 0
+        Me.txContent.WordWrap = False
+        '
+        'FileViewer
+        '
+        Me.ClientSize = New System.Drawing.Size(640, 480)
+        Me.Controls.Add(Me.txContent)
+        Me.Name = "FileViewer"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "FileViewer"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
     End Sub
+    Friend WithEvents txContent As System.Windows.Forms.TextBox
 End Class

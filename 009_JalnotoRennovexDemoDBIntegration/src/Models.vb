@@ -4,6 +4,12 @@ Imports System.Runtime.InteropServices,
 Friend Class Win32Handle
     Implements System.Windows.Forms.IWin32Window
     Private m_Handle As IntPtr
+    ''' <summary>
+    ''' Wraps the window handle a COM host passes as a 32-bit integer.
+    ''' </summary>
+    Public Sub New(ByVal handle As Integer)
+        m_Handle = New IntPtr(handle)
+    End Sub
     Public ReadOnly Property Handle() As IntPtr Implements System.Windows.Forms.IWin32Window.Handle
         <DebuggerStepThrough()>
         Get

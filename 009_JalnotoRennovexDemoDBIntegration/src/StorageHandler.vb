@@ -77,6 +77,14 @@ Friend Class StorageHandler
         End Get
     End Property
 
+    ''' <summary>
+    ''' Opens a new connection to the same database (Core's ProfileConnection calls it for the
+    ''' filter designer); the caller disposes it.
+    ''' </summary>
+    Public Function CreateConnection() As IDbConnection
+        Return InitializeConnection(m_Database)
+    End Function
+
 #End Region
 
 #Region "Private Shared Methods"

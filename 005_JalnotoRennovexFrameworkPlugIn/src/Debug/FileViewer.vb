@@ -30,6 +30,8 @@ Namespace Debug
             ' Inside the Debug namespace this name resolves to the form in the PlugIn namespace,
             ' not to this class.
             Dim viewer As New PlugIn.FileViewer
+            ' The string handed between the stages is the path of the file being transformed.
+            viewer.ShowFile(lastTransform)
             ' ShowDialog is modal, so the transform step waits until the viewer window is closed.
             viewer.ShowDialog()
             ' The incoming result goes on unchanged, and profile and data are not touched.

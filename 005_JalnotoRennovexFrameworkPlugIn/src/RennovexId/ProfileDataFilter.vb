@@ -27,13 +27,13 @@ Public Class ProfileDataFilter
 
     Public ReadOnly Property Description As String Implements Framework.Core.Interfaces.IDataFilterDesigner.Description
         Get
-            Return Framework.ResourcesRennovex.ProfileDataFilterDescription
+            Return My.Resources.RennovexId_ProfileDataFilter_Description
         End Get
     End Property
 
     Public ReadOnly Property Name As String Implements Framework.Core.Interfaces.IDataFilterDesigner.Name
         Get
-            Return Framework.ResourcesRennovex.ProfileDataFilterTitle
+            Return My.Resources.RennovexId_ProfileDataFilter_Name
         End Get
     End Property
 

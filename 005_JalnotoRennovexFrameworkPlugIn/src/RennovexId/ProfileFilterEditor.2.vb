@@ -1,5 +1,5 @@
 Namespace RennovexId
-Public Class ProfileFilterEditor
+Partial Public Class ProfileFilterEditor
     Inherits Core.UI.DefaultUI.BaseForm
 
 #Region " Empty Model class "

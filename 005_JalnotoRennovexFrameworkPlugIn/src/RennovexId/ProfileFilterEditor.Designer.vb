@@ -57,7 +57,7 @@ Partial Class ProfileFilterEditor
         Me.txFilter.Name = "txFilter"
         Me.txFilter.Size = New System.Drawing.Size(338, 20)
         Me.txFilter.TabIndex = 11
-        Me.txFilter.Watermark = "Tabelle durchsuchen ..."
+        Me.txFilter.WatermarkText = "Tabelle durchsuchen ..."
         '
         'cmdOK
         '

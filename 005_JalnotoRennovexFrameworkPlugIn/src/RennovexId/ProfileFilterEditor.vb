@@ -8,7 +8,7 @@ Namespace RennovexId
 ''' with a CHECKED column. Each change is written to the profile's filter config without waiting for
 ''' OK.
 ''' </summary>
-Public Class ProfileFilterEditor
+Partial Public Class ProfileFilterEditor
 
 #Region " Types "
 
@@ -30,6 +30,14 @@ Public Class ProfileFilterEditor
     Private m_Profile As ProfileConfiguration
 
     Private m_Archive As Archive
+
+    ''' <summary>
+    ''' Runs the saves one at a time and in the order they were started, so a later selection is
+    ''' never overwritten by an earlier one. m_SaveTask is the last save started.
+    ''' </summary>
+    Private ReadOnly m_SaveScheduler As TaskScheduler = New ConcurrentExclusiveSchedulerPair().ExclusiveScheduler
+
+    Private m_SaveTask As Task
 
 #End Region
 
@@ -91,6 +99,11 @@ Public Class ProfileFilterEditor
         ' SaveFilterRules look up tables in it.
         m_Archive = res.Archive
         UpdateUI(res.View)
+        CheckControlState()
+    End Sub
+
+    Private Sub bgLoad_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bgLoad.ProgressChanged
+        tslState.Text = String.Format(My.Resources.RennovexId_ProfileFilterEditor_State_LoadingData, e.UserState)
     End Sub
 
 #End Region
@@ -112,6 +125,10 @@ Public Class ProfileFilterEditor
             Else
                 data.RowFilter = String.Empty
             End If
+            ' "Checked only" is added to the text filter.
+            If miShowCheckedOnly.Checked Then
+                data.RowFilter = String.Concat(If(data.RowFilter.Length > 0, "(" & data.RowFilter & ") AND ", String.Empty), "CHECKED = True")
+            End If
         End If
     End Sub
 
@@ -131,7 +148,10 @@ Public Class ProfileFilterEditor
     End Sub
 
     Private Sub gridData_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles gridData.CellValueChanged
-        RowChanged(DirectCast(gridData.Rows(e.RowIndex).DataBoundItem, DataRowView).Row)
+        Dim row = DirectCast(gridData.Rows(e.RowIndex).DataBoundItem, DataRowView).Row
+        ' Commits the row edit, so the saves and the count, which read the table, see the new value.
+        Me.BindingContext(gridData.DataSource).EndCurrentEdit()
+        RowChanged(row)
         CheckControlState()
     End Sub
 
@@ -146,11 +166,14 @@ Public Class ProfileFilterEditor
     End Sub
 
     Private Sub miShowCheckedOnly_Click(sender As Object, e As EventArgs) Handles miShowCheckedOnly.Click
+        ' The menu item does not check on click by itself.
+        miShowCheckedOnly.Checked = Not miShowCheckedOnly.Checked
         FilterData()
         CheckControlState()
     End Sub
 
     Private Sub miUseRelations_Click(sender As Object, e As EventArgs) Handles miUseRelations.Click
+        AddRelatedTables()
         CheckControlState()
     End Sub
 
@@ -233,6 +256,8 @@ Public Class ProfileFilterEditor
     Private Sub UpdateUI(ByVal data As DataView)
         'Set grid data
         gridData.DataSource = data
+        ' Every change of a row, also one hidden by a filter, updates the count.
+        AddHandler data.ListChanged, Sub(s, args) UpdateSelectionCount()
 
         'Set view settings
         gridData.Columns("CHECKED").SortMode = DataGridViewColumnSortMode.NotSortable
@@ -282,21 +307,21 @@ Public Class ProfileFilterEditor
     End Sub
 
     Private Sub SaveFilterRules(ByVal data As DataView)
-        Task.Factory.StartNew(Sub()
+        m_SaveTask = Task.Factory.StartNew(Sub()
                                   ' Runs on a thread-pool task. The config is rebuilt from every
                                   ' row with CHECKED > 0. TableType is copied when m_Archive has a
                                   ' table with the same catalog, schema and name.
                                   Me.Profile.DataFilter.Config = ProfileFilterWorker.CreateConfig(data.Table.Select("CHECKED > 0").Select(Function(r) As Table
-                                                                                                                                              Dim tbl = New Table() With {.CatalogName = DirectCast(r("TABLE_CAT"), String), _
-                                                                                                                                                                          .Schema = DirectCast(r("TABLE_SCHEMA"), String), _
-                                                                                                                                                                          .Name = DirectCast(r("TABLE_NAME"), String)}
+                                                                                                                                              Dim tbl = New Table() With {.CatalogName = TryCast(r("TABLE_CAT"), String), _
+                                                                                                                                                                          .Schema = TryCast(r("TABLE_SCHEMA"), String), _
+                                                                                                                                                                          .Name = TryCast(r("TABLE_NAME"), String)}
                                                                                                                                               Dim el = Me.m_Archive.Tables.Find(Function(t) t.CatalogName = tbl.CatalogName AndAlso t.Schema = tbl.Schema AndAlso t.Name = tbl.Name)
                                                                                                                                               If el IsNot Nothing Then
                                                                                                                                                   tbl.TableType = el.TableType
                                                                                                                                               End If
                                                                                                                                               Return tbl
                                                                                                                                           End Function))
-                              End Sub)
+                              End Sub, Threading.CancellationToken.None, TaskCreationOptions.None, m_SaveScheduler)
 
     End Sub
 
@@ -319,7 +344,7 @@ Public Class ProfileFilterEditor
     End Sub
 
     Private Sub CheckParents(ByVal row As DataRow)
-        Dim parents = SearchParents(Me.m_Archive.Tables.Find(Function(t) t.CatalogName = DirectCast(row("TABLE_CAT"), String) AndAlso t.Schema = DirectCast(row("TABLE_SCHEMA"), String) AndAlso t.Name = DirectCast(row("TABLE_NAME"), String)))
+        Dim parents = SearchParents(Me.m_Archive.Tables.Find(Function(t) t.CatalogName = TryCast(row("TABLE_CAT"), String) AndAlso t.Schema = TryCast(row("TABLE_SCHEMA"), String) AndAlso t.Name = TryCast(row("TABLE_NAME"), String)))
         If parents Is Nothing Then Exit Sub
         For Each tbl In parents
             SetChecked(tbl, True)
@@ -327,7 +352,7 @@ Public Class ProfileFilterEditor
     End Sub
 
     Private Sub UncheckChildren(ByVal row As DataRow)
-        Dim children = SearchChildren(Me.m_Archive.Tables.Find(Function(t) t.CatalogName = DirectCast(row("TABLE_CAT"), String) AndAlso t.Schema = DirectCast(row("TABLE_SCHEMA"), String) AndAlso t.Name = DirectCast(row("TABLE_NAME"), String)))
+        Dim children = SearchChildren(Me.m_Archive.Tables.Find(Function(t) t.CatalogName = TryCast(row("TABLE_CAT"), String) AndAlso t.Schema = TryCast(row("TABLE_SCHEMA"), String) AndAlso t.Name = TryCast(row("TABLE_NAME"), String)))
         If children Is Nothing Then Exit Sub
         For Each tbl In children
             SetChecked(tbl, False)
@@ -352,17 +377,63 @@ Public Class ProfileFilterEditor
         Next
     End Sub
 
+    ''' <summary>
+    ''' Every table the given one depends on, following the relations up to their roots. A
+    ''' recursion (a table referring to itself) adds nothing.
+    ''' </summary>
     Private Function SearchParents(ByVal tbl As Table) As IList(Of Table)
         Dim parents As IList(Of Table) = Nothing
         If tbl Is Nothing Then Return parents
+        parents = New List(Of Table)
+        Dim pending As New Queue(Of Table)
+        pending.Enqueue(tbl)
+        While pending.Count > 0
+            For Each rel In Me.m_Archive.Relations.GetParentRelations(pending.Dequeue())
+                If IsRecursion(rel) OrElse rel.ParentTable Is Nothing OrElse rel.ParentTable Is tbl OrElse parents.Contains(rel.ParentTable) Then Continue For
+                parents.Add(rel.ParentTable)
+                pending.Enqueue(rel.ParentTable)
+            Next
+        End While
         Return parents
     End Function
 
+    ''' <summary>
+    ''' Every table that depends on the given one, following the relations down to their leaves.
+    ''' </summary>
     Private Function SearchChildren(ByVal tbl As Table) As IList(Of Table)
         Dim children As IList(Of Table) = Nothing
         If tbl Is Nothing Then Return children
+        children = New List(Of Table)
+        Dim pending As New Queue(Of Table)
+        pending.Enqueue(tbl)
+        While pending.Count > 0
+            For Each rel In Me.m_Archive.Relations.GetChildRelations(pending.Dequeue())
+                If IsRecursion(rel) OrElse rel.ChildTable Is Nothing OrElse rel.ChildTable Is tbl OrElse children.Contains(rel.ChildTable) Then Continue For
+                children.Add(rel.ChildTable)
+                pending.Enqueue(rel.ChildTable)
+            Next
+        End While
         Return children
     End Function
+
+    ''' <summary>
+    ''' Checks in the grid every table that a checked table depends on.
+    ''' </summary>
+    Private Sub AddRelatedTables()
+        Dim view = DirectCast(gridData.DataSource, DataView)
+        If view Is Nothing OrElse m_Archive Is Nothing Then Exit Sub
+        For Each row As DataRow In view.Table.Select("CHECKED = True")
+            Dim parents = SearchParents(Me.m_Archive.Tables.Find(Function(t) t.CatalogName = TryCast(row("TABLE_CAT"), String) AndAlso t.Schema = TryCast(row("TABLE_SCHEMA"), String) AndAlso t.Name = TryCast(row("TABLE_NAME"), String)))
+            If parents Is Nothing Then Continue For
+            For Each tbl In parents
+                For Each parentRow As DataRow In view.Table.Rows
+                    If TryCast(parentRow("TABLE_NAME"), String) = tbl.Name AndAlso TryCast(parentRow("TABLE_CAT"), String) = tbl.CatalogName AndAlso TryCast(parentRow("TABLE_SCHEMA"), String) = tbl.Schema Then
+                        parentRow("CHECKED") = True
+                    End If
+                Next
+            Next
+        Next
+    End Sub
 
     Private Shared Function IsBuildingBlock(ByVal rel As Relation) As Boolean
         Return rel IsNot Nothing AndAlso rel.Type = RelationType.BuildingBlock
@@ -384,14 +455,29 @@ Public Class ProfileFilterEditor
 
 #Region " Filter "
 
+    ''' <summary>
+    ''' Applies the text filter and, when "checked only" is on, shows only checked tables.
+    ''' </summary>
     Private Sub FilterData()
+        txFilter_TextChanged(txFilter, EventArgs.Empty)
     End Sub
 
 #End Region
 
 #Region " Selection checks "
 
+    ''' <summary>
+    ''' Counts the checked tables (also those hidden by a filter) and shows "checked/all" in the
+    ''' status bar.
+    ''' </summary>
     Private Sub UpdateSelectionCount()
+        Dim view = TryCast(gridData.DataSource, DataView)
+        If view Is Nothing Then
+            SelectionCount = 0
+            Exit Sub
+        End If
+        SelectionCount = view.Table.Select("CHECKED = True").Length
+        tslState.Text = String.Format("{0}/{1}", SelectionCount, view.Table.Rows.Count)
     End Sub
 
 #End Region
@@ -400,6 +486,21 @@ Public Class ProfileFilterEditor
 
     Private Sub CheckControlState()
         cmdOK.Enabled = True
+        UpdateSelectionCount()
+    End Sub
+
+    ''' <summary>
+    ''' Writes the final selection into the profile's data filter and waits until every pending
+    ''' save is done, then closes with OK.
+    ''' </summary>
+    Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+        gridData.EndEdit()
+        Dim view = TryCast(gridData.DataSource, DataView)
+        If view IsNot Nothing Then
+            SaveFilterRules(view)
+            m_SaveTask.Wait()
+        End If
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub DisposeMe()

@@ -1,0 +1,226 @@
+Imports System.Windows.Forms
+Imports Jalnoto.Rennovex.Framework.Common
+Imports Jalnoto.Rennovex.Framework.Core
+Imports Jalnoto.Rennovex.Framework.Core.Interfaces
+Imports Jalnoto.Rennovex.Framework.PlugIn
+
+Namespace Part005
+
+    ''' <summary>Storage of a SQLite file (Mono.Data.Sqlite, loaded at run time) that only hands out connections.</summary>
+    Public Class SqliteConnectionStorage
+        Implements IStorage
+
+        Private ReadOnly m_File As String
+
+        Public Sub New(ByVal file As String)
+            m_File = file
+        End Sub
+
+        ''' <summary>A new open connection, as ProfileConnection.Create asks the storage for.</summary>
+        Public Function CreateConnection() As IDbConnection
+            Dim asm = Reflection.Assembly.LoadFrom("/usr/lib/mono/4.5/Mono.Data.Sqlite.dll")
+            Dim con = DirectCast(Activator.CreateInstance(asm.GetType("Mono.Data.Sqlite.SqliteConnection"), "Data Source=" & m_File), IDbConnection)
+            con.Open()
+            Return con
+        End Function
+
+        Public Function LoadProfileConfiguration(name As String) As String Implements IStorage.LoadProfileConfiguration
+            Return String.Empty
+        End Function
+        Public Sub SaveProfileConfiguration(name As String, data As String) Implements IStorage.SaveProfileConfiguration
+        End Sub
+        Public Sub DeleteProfileConfiguration(name As String) Implements IStorage.DeleteProfileConfiguration
+        End Sub
+        Public Function ListProfileConfigurations() As String() Implements IStorage.ListProfileConfigurations
+            Return New String() {}
+        End Function
+        Public Sub SaveSetting(section As String, key As String, value As String) Implements IStorage.SaveSetting
+        End Sub
+        Public Function ReadSetting(section As String, key As String, defaultValue As String) As String Implements IStorage.ReadSetting
+            Return defaultValue
+        End Function
+        Public Function ListSettings(section As String) As IList(Of String) Implements IStorage.ListSettings
+            Return New List(Of String)
+        End Function
+        Public Sub DeleteSetting(section As String, key As String) Implements IStorage.DeleteSetting
+        End Sub
+        Public Sub InitializeNewArchive(profile As ProfileConfiguration, arch As Archive) Implements IStorage.InitializeNewArchive
+        End Sub
+        Public Sub StartExport(profile As ProfileConfiguration, arch As Archive) Implements IStorage.StartExport
+        End Sub
+        Public Sub FinishExport(profile As ProfileConfiguration, arch As Archive, success As Boolean) Implements IStorage.FinishExport
+        End Sub
+        Public Function LoadData(profile As ProfileConfiguration, arch As Archive, tableDefinition As Table, currentData As DataTable, relationData As DataTable, sourceRelation As Relation) As DataTable Implements IStorage.LoadData
+            Return Nothing
+        End Function
+        Public Sub AddAnnex(profile As ProfileConfiguration, arch As Archive) Implements IStorage.AddAnnex
+        End Sub
+        Public Sub StartImport(profile As ProfileConfiguration, arch As Archive) Implements IStorage.StartImport
+        End Sub
+        Public Sub FinishImport(profile As ProfileConfiguration, arch As Archive, success As Boolean) Implements IStorage.FinishImport
+        End Sub
+        Public Sub StoreData(profile As ProfileConfiguration, arch As Archive, tableDefinition As Table, currentData As DataTable, relationData As DataTable, sourceRelation As Relation) Implements IStorage.StoreData
+        End Sub
+        Public Sub StoreAnnex(profile As ProfileConfiguration, arch As Archive) Implements IStorage.StoreAnnex
+        End Sub
+    End Class
+
+    Public Class PlugInTests
+        Implements IDisposable
+
+        Private ReadOnly m_Dir As String = Path.Combine(Path.GetTempPath(), "p005-" & Guid.NewGuid().ToString("N"))
+
+        Public Sub New()
+            Directory.CreateDirectory(m_Dir)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Directory.Delete(m_Dir, True)
+        End Sub
+
+        ''' <summary>
+        ''' Runs check on the UI thread once a form of type T (and name, if given) is shown. A failure
+        ''' in check, or a form still open 30 s later, closes it and is thrown on Dispose, so no
+        ''' modal dialog is ever left waiting.
+        ''' </summary>
+        Private NotInheritable Class WhenShown(Of T As Form)
+            Implements IDisposable
+
+            Private ReadOnly m_Timer As New Timer With {.Interval = 100}
+            Private m_Form As T
+            Private m_Ticks As Integer
+            Private m_Failure As Exception
+
+            Public Sub New(ByVal check As Action(Of T), Optional ByVal name As String = Nothing)
+                AddHandler m_Timer.Tick, Sub()
+                                             If m_Form Is Nothing Then
+                                                 m_Form = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso (name Is Nothing OrElse f.Name = name))
+                                                 If m_Form Is Nothing Then Exit Sub
+                                                 Try
+                                                     check(m_Form)
+                                                 Catch ex As Exception
+                                                     m_Failure = ex
+                                                     m_Form.Close()
+                                                 End Try
+                                             Else
+                                                 m_Ticks += 1
+                                                 If m_Ticks = 300 AndAlso m_Form.Visible Then
+                                                     m_Failure = New TimeoutException(m_Form.Name & " was not closed")
+                                                     m_Form.Close()
+                                                 End If
+                                             End If
+                                         End Sub
+                m_Timer.Start()
+            End Sub
+
+            Public Sub Dispose() Implements IDisposable.Dispose
+                m_Timer.Dispose()
+                If m_Failure IsNot Nothing Then Throw New Exception("UI check failed", m_Failure)
+            End Sub
+        End Class
+
+        <Fact>
+        Public Sub FileCommunicator_SendsToConfiguredFolderAndReceivesFromIt()
+            Environment.SetEnvironmentVariable("P005_OUT", m_Dir)
+            Dim source = Path.Combine(m_Dir, "export.smx")
+            File.WriteAllText(source, "archive")
+            Dim profile As New ProfileConfiguration(Nothing)
+            Using comm As New FileCommunicator()
+                profile.Add(comm.FileParameter.Name, "delivered.smx")
+                profile.Add(comm.PathParameter.Name, "%P005_OUT%/out")
+
+                Assert.True(comm.Send(profile, Nothing, source))
+                Dim target = Path.Combine(m_Dir, "out", "delivered.smx")
+                Assert.Equal("archive", File.ReadAllText(target))
+                Assert.Equal(Path.GetFullPath(target), Path.GetFullPath(comm.Receive(profile)))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub FileCommunicator_ReceiveWithoutFileAndSendWithoutSourceFail()
+            Dim profile As New ProfileConfiguration(Nothing)
+            Using comm As New FileCommunicator()
+                profile.Add(comm.FileParameter.Name, "missing.smx")
+                profile.Add(comm.PathParameter.Name, m_Dir)
+                Assert.Null(comm.Receive(profile))
+                Assert.False(comm.Send(profile, Nothing, Path.Combine(m_Dir, "none.smx")))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub FileViewer_ShowsTheFileAndPassesItOn()
+            Dim source = Path.Combine(m_Dir, "data.xml")
+            File.WriteAllText(source, "<root>shown</root>")
+            Dim shown As String = Nothing
+            Using tm = New WhenShown(Of Form)(Sub(f)
+                                              shown = f.Controls(0).Text
+                                              f.Close()
+                                          End Sub, "FileViewer")
+                Using viewer As New Debug.FileViewer()
+                    Assert.Equal(source, viewer.Transform(New ProfileConfiguration(Nothing), Nothing, source))
+                End Using
+            End Using
+            Assert.Contains("<root>shown</root>", shown)
+        End Sub
+
+        <Fact>
+        Public Sub FilterDesigner_ListsTablesAndStoresCheckedOnOK()
+            Dim db = Path.Combine(m_Dir, "demo.db")
+            Dim storage As New SqliteConnectionStorage(db)
+            Using con = storage.CreateConnection(), cmd = con.CreateCommand()
+                cmd.CommandText = "CREATE TABLE Patient (ID INTEGER PRIMARY KEY, Name TEXT); CREATE TABLE Termin (ID INTEGER PRIMARY KEY, Datum TEXT)"
+                cmd.ExecuteNonQuery()
+            End Using
+            Dim profile As New ProfileConfiguration(New RennovexFramework(storage))
+            Dim listed As New List(Of String)
+            Using tm = New WhenShown(Of RennovexId.ProfileFilterEditor)(
+                Sub(f)
+                    ' The tables are loaded by a background worker: wait for the grid to be bound.
+                    Dim grid = DirectCast(f.Controls.Find("gridData", True)(0), DataGridView)
+                    Dim watch = Stopwatch.StartNew()
+                    While grid.DataSource Is Nothing AndAlso watch.ElapsedMilliseconds < 10000
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(20)
+                    End While
+                    For Each r As DataRowView In DirectCast(grid.DataSource, DataView)
+                        listed.Add(CStr(r("TABLE_NAME")))
+                        If CStr(r("TABLE_NAME")) = "Termin" Then r("CHECKED") = True
+                    Next
+                    DirectCast(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                End Sub)
+                Using designer As New RennovexId.ProfileDataFilter()
+                    Assert.True(designer.EditFilter(Nothing, profile))
+                End Using
+            End Using
+            Assert.Contains("Patient", listed)
+            Assert.Equal({"Termin"}, profile.DataFilter.Config.ValidatedTables.Select(Function(t) t.Name).ToArray())
+        End Sub
+
+        <Fact>
+        Public Sub ProfileChooser_ListsStoredProfilesAndReturnsTheChosenOne()
+            Using con = New SqliteConnectionStorage(Path.Combine(m_Dir, "profiles.db")).CreateConnection()
+                Using cmd = con.CreateCommand()
+                    cmd.CommandText = "CREATE TABLE RENNOVEX_Profil (ProfilName TEXT, ProfilDaten TEXT); INSERT INTO RENNOVEX_Profil VALUES ('Zweites', '<ProfileConfiguration/>'), ('Demo', '<ProfileConfiguration><Section name=""General""><Item key=""Description"">Demo export</Item></Section></ProfileConfiguration>')"
+                    cmd.ExecuteNonQuery()
+                End Using
+                Dim listed As String() = Nothing
+                Using dlg As New RennovexId.ProfileChooser(con)
+                    Using tm = New WhenShown(Of RennovexId.ProfileChooser)(
+                        Sub(f)
+                            Dim cb = DirectCast(f.Controls.Find("cbProfiles", True)(0), ComboBox)
+                            listed = cb.Items.Cast(Of String)().ToArray()
+                            cb.SelectedItem = "Demo"
+                            DirectCast(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                        End Sub)
+                        Assert.Equal(DialogResult.OK, dlg.ShowDialog())
+                    End Using
+                    Assert.Equal({"Demo", "Zweites"}, listed)
+                    Assert.Equal("Demo", dlg.ProfileName)
+                    Assert.Equal("Demo export", dlg.Profile.Description)
+                End Using
+            End Using
+        End Sub
+
+    End Class
+
+End Namespace
