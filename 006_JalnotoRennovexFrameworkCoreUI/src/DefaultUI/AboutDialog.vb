@@ -62,8 +62,12 @@ Namespace DefaultUI
             Me.Name = "AboutDialog"
 
             Dim version As Version = GetType(AboutDialog).Assembly.GetName().Version
-            Me.Text = My.Resources.AboutDialog_Title
-            Me.lbTitle.Text = My.Resources.AboutDialog_Title
+            Dim product As String = GetType(RennovexFramework).Assembly.GetName().Name
+            Dim attrs As Object() = GetType(RennovexFramework).Assembly.GetCustomAttributes(GetType(System.Reflection.AssemblyProductAttribute), False)
+            If attrs.Length > 0 Then product = CType(attrs(0), System.Reflection.AssemblyProductAttribute).Product
+            Me.txDescription.TabStop = False
+            Me.Text = String.Format(My.Resources.AboutDialog_Title, product)
+            Me.lbTitle.Text = Me.Text
             Me.lbVersion.Text = String.Format(My.Resources.AboutDialog_Version, version)
             Me.txDescription.Text = My.Resources.AboutDialog_Description
             Me.ResumeLayout(False)

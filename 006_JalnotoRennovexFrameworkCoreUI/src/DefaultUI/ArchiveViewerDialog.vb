@@ -446,7 +446,7 @@ Public Class ArchiveViewerDialog
         For Each t As Table In arch.Tables
             group.Nodes.Add(New TreeNode(t.Name) With {.Tag = t, .ImageKey = "table", .SelectedImageKey = "table"})
         Next
-        UpdateNodeCount(group)
+        group.Text = String.Concat(My.Resources.ArchiveViewerDialog_Tables, " (", group.GetNodeCount(False).ToString(), ")")
 
         group = NewGroupNode(My.Resources.ArchiveViewerDialog_Relations, arch.Relations, parent)
         For Each r As Relation In arch.Relations
@@ -454,13 +454,13 @@ Public Class ArchiveViewerDialog
             If r.ParentTable IsNot Nothing AndAlso r.ChildTable IsNot Nothing Then text = String.Format("{0} ({1} - {2})", r.Name, r.ParentTable.Name, r.ChildTable.Name)
             group.Nodes.Add(New TreeNode(text) With {.Tag = r, .ImageKey = "collection", .SelectedImageKey = "collection"})
         Next
-        group.Text = String.Concat(My.Resources.ArchiveViewerDialog_Relations, " (", group.GetNodeCount(False), ")")
+        group.Text = String.Concat(My.Resources.ArchiveViewerDialog_Relations, " (", group.GetNodeCount(False).ToString(), ")")
 
         group = NewGroupNode(My.Resources.ArchiveViewerDialog_Entries, arch.Entries, parent)
         For Each ae As ArchiveEntry In arch.Entries
             group.Nodes.Add(New TreeNode(ae.Name) With {.Tag = ae, .ImageKey = "entry", .SelectedImageKey = "entry"})
         Next
-        UpdateNodeCount(group)
+        group.Text = String.Concat(My.Resources.ArchiveViewerDialog_Entries, " (", group.GetNodeCount(False).ToString(), ")")
     End Sub
 
     Private Shared Function NewGroupNode(ByVal text As String, ByVal tag As Object, ByVal parent As TreeNode) As TreeNode
@@ -643,7 +643,7 @@ Public Class ArchiveViewerDialog
             End If
 
             ''SHELL TABLE NODES
-            tnTable.Text = String.Concat(tnTable.Text, " (", tnTable.GetNodeCount(False), ")")
+            tnTable.Text = String.Concat(tnTable.Text, " (", tnTable.GetNodeCount(False).ToString(), ")")
             For Each tnRecord As TreeNode In tnTable.Nodes
                 Dim field As String = tnRecord.Text
 
@@ -753,16 +753,17 @@ Public Class ArchiveViewerDialog
             html = String.Concat("<html><body><pre>", System.Net.WebUtility.HtmlEncode(ae.DataSet.GetXml()), "</pre></body></html>")
         End If
 
-        IO.File.WriteAllText(file, html, System.Text.Encoding.UTF8)
+        ' The style sheet output was written to a String (UTF-16); the file is UTF-8.
+        IO.File.WriteAllText(file, html.Replace("charset=utf-16", "charset=utf-8"), System.Text.Encoding.UTF8)
         wbData.Navigate(System.IO.Path.GetFullPath(file))
     End Sub
 
     Private Shared Sub UpdateNodeCount(ByVal node As TreeNode)
-        node.Text = String.Concat(node.Text.Split(" "c).First, " (", node.GetNodeCount(False), ")")
+        node.Text = String.Concat(node.Text.Split(" "c).First, " (", node.GetNodeCount(False).ToString(), ")")
 
         If node.Parent IsNot Nothing Then
             For Each sibling As TreeNode In node.Parent.Nodes
-                sibling.Text = String.Concat(sibling.Text.Split(" "c).First, " (", sibling.GetNodeCount(False), ")")
+                sibling.Text = String.Concat(sibling.Text.Split(" "c).First, " (", sibling.GetNodeCount(False).ToString(), ")")
             Next
         End If
     End Sub

@@ -48,11 +48,44 @@ Partial Public Class ObjectViewerDialog
     Private Sub tvObject_BeforeExpand(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs) Handles tvObject.BeforeExpand
         If e.Node IsNot Nothing AndAlso e.Node.Nodes.Count = 1 AndAlso e.Node.Nodes(0).Tag Is c_DummyNode Then
             e.Node.Nodes.Clear()
-            For Each n As TreeNode In CType(e.Node.Tag, TreeNode).Nodes
+            For Each n As TreeNode In BuildSubNodes(e.Node.Tag)
                 e.Node.Nodes.Add(n)
             Next
         End If
     End Sub
+
+    ''' <summary>
+    ''' The children of an object: the items of a list, else its readable properties. A property
+    ''' that fails to read shows the exception message.
+    ''' </summary>
+    Private Shared Function BuildSubNodes(ByVal obj As Object) As List(Of TreeNode)
+        Dim nodes As New List(Of TreeNode)
+        If obj Is Nothing OrElse IsSimple(obj) Then Return nodes
+
+        If TypeOf obj Is IEnumerable Then
+            Dim i As Integer = 0
+            For Each item As Object In CType(obj, IEnumerable)
+                nodes.Add(NewTreeNode(String.Format("[{0}] {1}", i, item), item))
+                i += 1
+            Next
+            Return nodes
+        End If
+
+        For Each p As System.ComponentModel.PropertyDescriptor In System.ComponentModel.TypeDescriptor.GetProperties(obj)
+            Dim value As Object
+            Try
+                value = p.GetValue(obj)
+            Catch ex As Exception
+                value = If(ex.InnerException, ex).Message
+            End Try
+            nodes.Add(NewTreeNode(String.Format("{0} = {1}", p.Name, value), value))
+        Next
+        Return nodes
+    End Function
+
+    Private Shared Function IsSimple(ByVal obj As Object) As Boolean
+        Return obj.GetType().IsPrimitive OrElse obj.GetType().IsEnum OrElse TypeOf obj Is String OrElse TypeOf obj Is Decimal OrElse TypeOf obj Is Date OrElse TypeOf obj Is Guid
+    End Function
 
 
     Private Sub splitMain_SplitterMoved(ByVal sender As Object, ByVal e As SplitterEventArgs) Handles splitMain.SplitterMoved
@@ -133,7 +166,7 @@ Partial Public Class ObjectViewerDialog
         node.Tag = obj
         ' Every new node gets one placeholder child so the tree shows an expand button before any
         ' real children exist.
-        node.Nodes.Add(c_DummyNode.ToString())
+        If obj IsNot Nothing AndAlso Not IsSimple(obj) Then node.Nodes.Add(c_DummyNode.ToString()).Tag = c_DummyNode
         Return node
     End Function
 
@@ -141,8 +174,10 @@ Partial Public Class ObjectViewerDialog
 
         If node IsNot Nothing Then
             propGrid.SelectedObject = node.Tag
+            txValue.Text = Convert.ToString(node.Tag)
         Else
             propGrid.SelectedObject = Nothing
+            txValue.Text = String.Empty
         End If
     End Sub
 
@@ -188,8 +223,8 @@ Partial Public Class ObjectViewerDialog
     End Sub
 
     Private Function SelectObject(ByVal node As TreeNode, ByVal obj As Object) As Boolean
-        If CType(node.Tag, TreeNode).Tag Is obj Then
-            tvObject.SelectedNode = CType(node.Tag, TreeNode)
+        If node.Tag Is obj Then
+            tvObject.SelectedNode = node
             Return True
         Else
             For Each n As TreeNode In node.Nodes

@@ -343,7 +343,7 @@ Namespace DefaultUI
       Dim plugIn As IConfigurablePlugIn = Me.SelectedPlugIn
       Dim page As Control = Nothing
       If plugIn IsNot Nothing Then page = TryCast(plugIn.ConfigurationUI, Control)
-      If page IsNot Nothing AndAlso Me.groupDetail.Controls.Contains(page) Then Me.DetailText = plugIn.Name : Exit Sub
+      If page IsNot Nothing AndAlso m_CurrentUI Is plugIn.ConfigurationUI AndAlso Me.groupDetail.Controls.Contains(page) Then Me.DetailText = plugIn.Name : Exit Sub
 
       Me.SaveConfiguration()
       m_CurrentUI = Nothing

@@ -165,6 +165,9 @@ Public Class ProfileConfigurationDialog
 
         ' The filling list is docked after the search box and button above it.
         Me.listProfiles.BringToFront()
+
+        ' The list takes the selection it got before it was shown.
+        If Me.ViewModel IsNot Nothing Then Me.SelectProfileModel(Me.ViewModel.SelectedProfile)
     End Sub
 
 #End Region
@@ -201,7 +204,9 @@ Public Class ProfileConfigurationDialog
         Me.wbData.Navigate(New Uri("about:blank"))
 
         '====================================================================================
-        InitProfileBinding()
+        ' Mono keeps a removed binding attached to its source, so the placeholders would go on
+        ' writing into the fields; there the bindings are made by UpdateBindings alone.
+        If Type.GetType("Mono.Runtime") Is Nothing Then InitProfileBinding()
 
         ' InitProfileBinding adds placeholder bindings to PROFILETABLE. UpdateBindings then
         ' replaces each one by property name, so both methods must bind the same properties
@@ -279,12 +284,17 @@ Public Class ProfileConfigurationDialog
 
         binding = New Binding("Text", Me.m_SelectedProfile, "Name", True)
 
+        ' The field shows the profile; edits go to it through txEdit_TextChanged.
+        binding.DataSourceUpdateMode = DataSourceUpdateMode.Never
+
         ReplaceBinding(component, binding)
 
         'DESCRIPTION
         component = Me.txDescription
 
         binding = New Binding("Text", Me.m_SelectedProfile, "Description", True)
+
+        binding.DataSourceUpdateMode = DataSourceUpdateMode.Never
 
         ReplaceBinding(component, binding)
 
@@ -659,14 +669,20 @@ Public Class ProfileConfigurationDialog
 
         ' The list shows the model's profiles again (the tracked sources do not all pass on
         ' list changes under Mono).
-        If model.ModelSource IsNot Nothing Then model.ModelSource.ResetBindings(False)
-        If Me.m_ModelSources IsNot Nothing Then
-            For Each source As BindingSource In Me.m_ModelSources
-                source.ResetBindings(False)
-            Next
-        End If
+        Dim selected As ProfileConfigurationModel = model.SelectedProfile
+        m_SelectingProfile = True
+        Try
+            If model.ModelSource IsNot Nothing Then model.ModelSource.ResetBindings(False)
+            If Me.m_ModelSources IsNot Nothing Then
+                For Each source As BindingSource In Me.m_ModelSources
+                    source.ResetBindings(False)
+                Next
+            End If
+        Finally
+            m_SelectingProfile = False
+        End Try
 
-        SelectProfileModel(model.SelectedProfile)
+        SelectProfileModel(selected)
 
         Me.txName.Enabled = model.ContainsData
         Me.splitParameter.Panel2.Enabled = model.ContainsData
@@ -723,16 +739,35 @@ Public Class ProfileConfigurationDialog
 
         If Me.m_SelectedProfile Is Nothing Then Exit Sub
 
-        ' Mono does not validate, so the edited texts are written to the profile here.
-        For Each b As Binding In Me.txName.DataBindings
-            b.WriteValue()
-        Next
-        For Each b As Binding In Me.txDescription.DataBindings
-            b.WriteValue()
-        Next
 
         Me.listTransform.SaveConfiguration()
         Me.listCommunication.SaveConfiguration()
+
+        Me.CommitParameterValue()
+    End Sub
+
+    ''' <summary>
+    ''' Writes the value box into the selected parameter.
+    ''' </summary>
+    Private Sub CommitParameterValue()
+        If m_SelectingProfile OrElse Me.m_SelectedProfile Is Nothing OrElse Not Me.txParamValue.Enabled Then Exit Sub
+
+        Me.m_SelectedProfile.ParameterValue = Me.txParamValue.Text
+    End Sub
+
+    ''' <summary>
+    ''' Edits of name and description reach the profile at once, so Save follows them (Mono
+    ''' does not validate, and its replaced bindings stay attached to their old profile).
+    ''' </summary>
+    Private Sub txEdit_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txName.TextChanged, txDescription.TextChanged
+        ' Only what the user types counts; values shown by the bindings are not written back.
+        If m_SelectingProfile OrElse Me.m_SelectedProfile Is Nothing OrElse Not CType(sender, Control).Focused Then Exit Sub
+
+        If sender Is Me.txName Then
+            Me.m_SelectedProfile.Name = Me.txName.Text
+        Else
+            Me.m_SelectedProfile.Description = Me.txDescription.Text
+        End If
     End Sub
 
     Private Sub UpdateParameterDetails()
@@ -756,15 +791,17 @@ Public Class ProfileConfigurationDialog
     Private Sub listParameter_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles listParameter.SelectedIndexChanged
         If Me.m_SelectedProfile Is Nothing Then Exit Sub
 
+        Me.CommitParameterValue()
+
         Me.m_SelectedProfile.SelectedParameterName = TryCast(Me.listParameter.SelectedItem, String)
 
         Me.UpdateParameterDetails()
     End Sub
 
-    Private Sub txParamValue_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles txParamValue.Validated
+    Private Sub txParamValue_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles txParamValue.Validated, txParamValue.Leave
         If m_SelectingProfile OrElse Me.m_SelectedProfile Is Nothing OrElse Not Me.txParamValue.Enabled Then Exit Sub
 
-        Me.m_SelectedProfile.ParameterValue = Me.txParamValue.Text
+        Me.CommitParameterValue()
 
         Me.ckParamDefault.Checked = Me.m_SelectedProfile.ParameterIsDefault
     End Sub

@@ -74,6 +74,7 @@ Partial Class ReferenceTable
     Me.gridData.TabStop = False
     Me.gridData.ShowCellToolTips = False
     Me.gridData.AllowUserToOrderColumns = False
+    Me.gridData.AllowUserToAddRows = False
     Me.gridData.AllowUserToResizeColumns = False
     Me.gridData.AllowUserToResizeRows = False
     Me.gridData.BackgroundColor = Color.White
@@ -101,6 +102,7 @@ Partial Class ReferenceTable
     '~~ lbName
     '
     Me.lbName.Anchor = AnchorStyles.Left Or AnchorStyles.Right
+    Me.lbName.Dock = DockStyle.Fill
     Me.lbName.AutoEllipsis = True
     Me.lbName.AutoSize = False
     Me.lbName.ImageAlign = ContentAlignment.MiddleLeft

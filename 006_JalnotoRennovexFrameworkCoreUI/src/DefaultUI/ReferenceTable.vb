@@ -182,17 +182,20 @@ Partial Friend Class ReferenceTable
     Me.dtData.Columns(1).ColumnName = IIf(Me.ReferenceType Is Nothing, Me.dtData.Columns(1).ColumnName, Me.ReferenceType.TypeColumn)
 
     'Set Size
-    Me.gridData.ColumnHeadersHeight = Me.Font.Height
-    Me.gridData.RowTemplate.Height = Me.Font.Height
-    ' For example, a font height of 13 gives minimum widths of 13 and 26 pixels.
+    Me.gridData.ColumnHeadersHeight = Me.Font.Height + 6
+    Me.gridData.RowTemplate.Height = Me.Font.Height + 6
+    ' For example, a font height of 13 gives minimum widths of 13 and 26 pixels. The grid makes
+    ' its columns only once it is bound (shown), so they may not exist yet.
+    If Me.gridData.Columns.Count > 1 Then
     Me.gridData.Columns(0).MinimumWidth = Me.Font.Height
     Me.gridData.Columns(1).MinimumWidth = (Me.Font.Height * 2)
     Me.gridData.Columns(0).SortMode = DataGridViewColumnSortMode.NotSortable
     Me.gridData.Columns(1).SortMode = DataGridViewColumnSortMode.NotSortable
+    End If
     Me.gridData.ResumeLayout()
 
     Me.lbName.Font = Me.Font
-    Me.panelHeader.Height = Me.Font.Height
+    Me.panelHeader.Height = Me.Font.Height + 6
     Me.ResumeLayout()
   End Sub
 
@@ -231,7 +234,7 @@ Partial Friend Class ReferenceTable
     Me.lbName.Font = Me.Font
     Me.gridData.Font = Me.Font
 
-    If Me.ReferenceType IsNot Nothing Then
+    If Me.ReferenceType IsNot Nothing AndAlso Me.gridData.Columns.Count > 1 Then
       Me.gridData.Columns(0).MinimumWidth = MeasureDisplayStringWidth(Me.CreateGraphics, _
           Me.ReferenceType.LinkColumn.Trim, Me.Font)
       Me.gridData.Columns(1).MinimumWidth = MeasureDisplayStringWidth(Me.CreateGraphics,
@@ -243,8 +246,10 @@ Partial Friend Class ReferenceTable
     CType(Me.gridData, ISupportInitialize).EndInit()
     CType(Me.gridData, ISupportInitialize).BeginInit()
     Me.gridData.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
+    If Me.gridData.Columns.Count > 1 Then
     Me.gridData.Columns(0).Width += 7
     Me.gridData.Columns(1).Width += 7
+    End If
     CType(Me.gridData, ISupportInitialize).EndInit()
   End Sub
 

@@ -188,6 +188,7 @@ Namespace Model
             Dim name As String = AskProfileName(My.Resources.ProfileConfigurationDialog_Message_NewProfile_Text, _
                                                 My.Resources.ProfileConfigurationDialog_Message_NewProfile_Title, _
                                                 My.Resources.ProfileConfigurationDialog_Message_NewProfile_Value)
+            name = If(name, String.Empty).Trim()
             If String.IsNullOrEmpty(name) Then Return
 
             Dim profile As New ProfileConfiguration(m_Framework)
@@ -201,6 +202,7 @@ Namespace Model
             Dim name As String = AskProfileName(String.Format(My.Resources.ProfileConfigurationDialog_Message_CloneProfile_Text, source), _
                                                 String.Format(My.Resources.ProfileConfigurationDialog_Message_CloneProfile_Title, source), _
                                                 String.Format(My.Resources.ProfileConfigurationDialog_Message_CloneProfile_Value, source))
+            name = If(name, String.Empty).Trim()
             If String.IsNullOrEmpty(name) Then Return
 
             AddAndSelect(m_SelectedProfile.Clone(name))
@@ -262,11 +264,7 @@ Namespace Model
         ''' Asks for a profile name; Nothing when cancelled or left empty.
         ''' </summary>
         Protected Overridable Function AskProfileName(ByVal text As String, ByVal title As String, ByVal value As String) As String
-            Dim name As String = DefaultUI.NameInputDialog.Ask(m_Owner, text, title, value)
-            If name Is Nothing Then Return Nothing
-            name = name.Trim()
-            If name.Length = 0 Then Return Nothing
-            Return name
+            Return DefaultUI.NameInputDialog.Ask(m_Owner, text, title, value)
         End Function
 
         Protected Overridable Function AskSaveChanges() As DialogResult

@@ -108,7 +108,7 @@ Namespace Model
                 Return m_Profile.Name
             End Get
             Set(ByVal value As String)
-                If String.Equals(m_Profile.Name, value) Then Return
+                If String.Equals(If(m_Profile.Name, String.Empty), If(value, String.Empty)) Then Return
                 m_Profile.Name = value
                 OnModelChanged("Name")
             End Set
@@ -119,7 +119,7 @@ Namespace Model
                 Return m_Profile.Description
             End Get
             Set(ByVal value As String)
-                If String.Equals(m_Profile.Description, value) Then Return
+                If String.Equals(If(m_Profile.Description, String.Empty), If(value, String.Empty)) Then Return
                 m_Profile.Description = value
                 OnModelChanged("Description")
             End Set
@@ -128,27 +128,6 @@ Namespace Model
         Public Overrides Function ToString() As String
             Return Me.Name
         End Function
-
-        ''' <summary>
-        ''' Member of the placeholder bindings the dialog makes before a profile is selected: an
-        ''' empty list that shows as empty text.
-        ''' </summary>
-        <System.ComponentModel.Browsable(False)> _
-        Public ReadOnly Property PROFILETABLE() As Object
-            Get
-                Return c_EmptyTable
-            End Get
-        End Property
-
-        Private Shared ReadOnly c_EmptyTable As New EmptyTable
-
-        Private Class EmptyTable
-            Inherits List(Of String)
-
-            Public Overrides Function ToString() As String
-                Return String.Empty
-            End Function
-        End Class
 
         ''' <summary>
         ''' Names of the import and export plug-ins, bound as "Input.Import" and "Input.Export".
@@ -233,8 +212,9 @@ Namespace Model
             End Get
             Set(ByVal value As String)
                 If String.IsNullOrEmpty(m_SelectedParameterName) Then Return
-                If String.Equals(ParameterValue, value) Then Return
-                m_Profile.Parameter(m_SelectedParameterName) = value
+                If String.Equals(If(ParameterValue, String.Empty), If(value, String.Empty)) Then Return
+                ' Add keeps the value with the profile's saved parameters.
+                m_Profile.Add(m_SelectedParameterName, value)
                 OnModelChanged("ParameterValue")
             End Set
         End Property

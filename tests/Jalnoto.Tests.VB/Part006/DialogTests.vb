@@ -1,0 +1,321 @@
+Imports System.Windows.Forms
+Imports Jalnoto.Rennovex.Framework.Common
+Imports Jalnoto.Rennovex.Framework.Core
+Imports Jalnoto.Rennovex.Framework.Core.Interfaces
+Imports Jalnoto.Rennovex.Framework.Core.UI.DefaultUI
+Imports Jalnoto.Rennovex.Framework.Core.UI.Model
+
+Namespace Part006
+
+    ''' <summary>Profile storage of the dialog tests: profiles in memory, nothing else.</summary>
+    Public Class Part006DialogStorage
+        Implements IStorage
+
+        Public ReadOnly Profiles As New Dictionary(Of String, String)
+
+        Public Function LoadProfileConfiguration(ByVal name As String) As String Implements IStorage.LoadProfileConfiguration
+            Dim data As String = Nothing
+            Return If(Profiles.TryGetValue(name, data), data, String.Empty)
+        End Function
+
+        Public Sub SaveProfileConfiguration(ByVal name As String, ByVal data As String) Implements IStorage.SaveProfileConfiguration
+            Profiles(name) = data
+        End Sub
+
+        Public Sub DeleteProfileConfiguration(ByVal name As String) Implements IStorage.DeleteProfileConfiguration
+            Profiles.Remove(name)
+        End Sub
+
+        Public Function ListProfileConfigurations() As String() Implements IStorage.ListProfileConfigurations
+            Return Profiles.Keys.ToArray()
+        End Function
+
+        Public Sub SaveSetting(ByVal section As String, ByVal key As String, ByVal value As String) Implements IStorage.SaveSetting
+        End Sub
+
+        Public Function ReadSetting(ByVal section As String, ByVal key As String, ByVal defaultValue As String) As String Implements IStorage.ReadSetting
+            Return defaultValue
+        End Function
+
+        Public Function ListSettings(ByVal section As String) As IList(Of String) Implements IStorage.ListSettings
+            Return New List(Of String)
+        End Function
+
+        Public Sub DeleteSetting(ByVal section As String, ByVal key As String) Implements IStorage.DeleteSetting
+        End Sub
+
+        Public Sub InitializeNewArchive(ByVal profile As ProfileConfiguration, ByVal arch As Archive) Implements IStorage.InitializeNewArchive
+        End Sub
+
+        Public Sub StartExport(ByVal profile As ProfileConfiguration, ByVal arch As Archive) Implements IStorage.StartExport
+        End Sub
+
+        Public Sub FinishExport(ByVal profile As ProfileConfiguration, ByVal arch As Archive, ByVal success As Boolean) Implements IStorage.FinishExport
+        End Sub
+
+        Public Function LoadData(ByVal profile As ProfileConfiguration, ByVal arch As Archive, ByVal tableDefinition As Table, ByVal currentData As DataTable, ByVal relationData As DataTable, ByVal sourceRelation As Relation) As DataTable Implements IStorage.LoadData
+            Return Nothing
+        End Function
+
+        Public Sub AddAnnex(ByVal profile As ProfileConfiguration, ByVal arch As Archive) Implements IStorage.AddAnnex
+        End Sub
+
+        Public Sub StartImport(ByVal profile As ProfileConfiguration, ByVal arch As Archive) Implements IStorage.StartImport
+        End Sub
+
+        Public Sub FinishImport(ByVal profile As ProfileConfiguration, ByVal arch As Archive, ByVal success As Boolean) Implements IStorage.FinishImport
+        End Sub
+
+        Public Sub StoreData(ByVal profile As ProfileConfiguration, ByVal arch As Archive, ByVal tableDefinition As Table, ByVal currentData As DataTable, ByVal relationData As DataTable, ByVal sourceRelation As Relation) Implements IStorage.StoreData
+        End Sub
+
+        Public Sub StoreAnnex(ByVal profile As ProfileConfiguration, ByVal arch As Archive) Implements IStorage.StoreAnnex
+        End Sub
+    End Class
+
+    ''' <summary>A communicator the profile dialog can add; it sends nothing.</summary>
+    Public Class Part006DialogCommunicator
+        Implements ICommunicator
+
+        Public ReadOnly Property ConfigurationUI As IConfigurationUI Implements IExtensionComponent.ConfigurationUI
+            Get
+                Return Nothing
+            End Get
+        End Property
+
+        Public ReadOnly Property Name As String Implements IPlugIn.Name
+            Get
+                Return "Part006 communicator"
+            End Get
+        End Property
+
+        Public ReadOnly Property Description As String Implements IPlugIn.Description
+            Get
+                Return "Sends nothing."
+            End Get
+        End Property
+
+        Public Function Send(ByVal profile As ProfileConfiguration, ByVal originalData As Archive, ByVal transformedData As String) As Boolean Implements ICommunicator.Send
+            Return True
+        End Function
+
+        Public Function Receive(ByVal profile As ProfileConfiguration) As String Implements ICommunicator.Receive
+            Return Nothing
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    ''' <summary>The dialog's model with the name prompt answered by the test.</summary>
+    Friend Class AnsweringDialogModel
+        Inherits ProfileConfigurationDialogModel
+
+        Public Answer As String
+
+        Public Sub New(ByVal framework As RennovexFramework)
+            MyBase.New(framework)
+        End Sub
+
+        Protected Overrides Function AskProfileName(ByVal text As String, ByVal title As String, ByVal value As String) As String
+            Return Answer
+        End Function
+    End Class
+
+    ''' <summary>The archive viewer with its error messages kept instead of shown.</summary>
+    Friend Class RecordingArchiveViewer
+        Inherits ArchiveViewerDialog
+
+        Public ReadOnly Errors As New List(Of String)
+
+        Protected Overrides Sub ShowErrorMessage(ByVal text As String)
+            Errors.Add(text)
+        End Sub
+    End Class
+
+    Public Class DialogTests
+
+        ''' <summary>Runs check on the first tick of the modal loop of the next form shown, then closes it.</summary>
+        Private Shared Sub OnShown(ByVal check As Action(Of Form))
+            Dim timer As New Timer With {.Interval = 300}
+            AddHandler timer.Tick, Sub()
+                                       timer.Stop()
+                                       Dim frm As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault()
+                                       Try
+                                           If frm IsNot Nothing Then check(frm)
+                                       Finally
+                                           If frm IsNot Nothing AndAlso frm.DialogResult = DialogResult.None Then frm.Close()
+                                           timer.Dispose()
+                                       End Try
+                                   End Sub
+            timer.Start()
+        End Sub
+
+        Private Shared Function FindControl(Of T As Control)(ByVal frm As Form, ByVal name As String) As T
+            Return DirectCast(frm.Controls.Find(name, True).First(), T)
+        End Function
+
+        <Fact>
+        Public Sub ProfileModel_NewProfileWithCommunicator_IsSavedAndListedAgain()
+            Dim storage As New Part006DialogStorage
+            Dim fw As New RennovexFramework(storage)
+            Dim model As New AnsweringDialogModel(fw) With {.Answer = "Daily"}
+            model.Refresh()
+
+            model.NewProfile()
+            model.SelectedProfile.CommunicatorStackModel.Add(New Part006DialogCommunicator)
+            model.Save()
+
+            Assert.True(storage.Profiles.ContainsKey("Daily"))
+            Dim reopened As New AnsweringDialogModel(fw)
+            reopened.Refresh()
+            Dim profile As ProfileConfigurationModel = reopened.Profiles.Single()
+            Assert.Equal("Daily", profile.Name)
+            Assert.IsType(Of Part006DialogCommunicator)(profile.CommunicatorStackModel.PlugIns.Single())
+            Assert.False(reopened.HasChanges)
+        End Sub
+
+        <Fact>
+        Public Sub ProfileModel_CancelledOrEmptyName_CreatesNoProfile()
+            Dim model As New AnsweringDialogModel(New RennovexFramework(New Part006DialogStorage))
+            model.Refresh()
+
+            model.Answer = Nothing
+            model.NewProfile()
+            model.Answer = "   "
+            model.NewProfile()
+
+            Assert.Empty(model.Profiles)
+            Assert.Null(model.SelectedProfile)
+        End Sub
+
+        <Fact>
+        Public Sub ProfileModel_CloneIsSavedUnderItsNameAndDeleted()
+            Dim storage As New Part006DialogStorage
+            Dim fw As New RennovexFramework(storage)
+            Dim source As New ProfileConfiguration(fw) With {.Name = "Daily", .Description = "every day"}
+            storage.Profiles("Daily") = source.ConfigurationData
+            Dim model As New AnsweringDialogModel(fw) With {.Answer = "Weekly"}
+            model.Refresh()
+
+            model.CloneProfile()
+            model.Save()
+            Assert.Equal("every day", New ProfileConfiguration(fw, storage.Profiles("Weekly")).Description)
+
+            model.Delete()
+            Assert.False(storage.Profiles.ContainsKey("Weekly"))
+            Assert.True(storage.Profiles.ContainsKey("Daily"))
+            Assert.Equal("Daily", model.SelectedProfile.Name)
+        End Sub
+
+        <Fact>
+        Public Sub ManageProfiles_DialogListsStoredProfiles()
+            Dim storage As New Part006DialogStorage
+            Dim fw As New RennovexFramework(storage)
+            storage.Profiles("Daily") = New ProfileConfiguration(fw) With {.Name = "Daily"}.ConfigurationData
+            Dim listed As New List(Of String)
+            Dim shownName As String = Nothing
+
+            OnShown(Sub(frm)
+                        For Each item As Object In FindControl(Of ListBox)(frm, "listProfiles").Items
+                            listed.Add(item.ToString())
+                        Next
+                        shownName = FindControl(Of TextBox)(frm, "txName").Text
+                    End Sub)
+            fw.ManageProfileConfigurations(Nothing)
+
+            Assert.Equal(New String() {"Daily"}, listed.ToArray())
+            Assert.Equal("Daily", shownName)
+        End Sub
+
+        <Fact>
+        Public Sub PlugInChooser_ReturnsTheChosenPlugIn()
+            Dim first As New Part006DialogCommunicator
+            Dim second As New Part006DialogCommunicator
+            Dim shown As Integer = 0
+
+            Dim chosen As ICommunicator
+            Using dlg As New PlugInChooserDialog
+                OnShown(Sub(frm)
+                            Dim view As ListView = FindControl(Of ListView)(frm, "viewPlugIns")
+                            shown = view.Items.Count
+                            view.Items(1).Selected = True
+                            FindControl(Of Button)(frm, "cmdOK").PerformClick()
+                        End Sub)
+                chosen = dlg.ShowDialog(Of ICommunicator)(Nothing, New List(Of ICommunicator) From {first, second})
+            End Using
+
+            Assert.Equal(2, shown)
+            Assert.Same(second, chosen)
+        End Sub
+
+        Private Shared Function WriteArchive(ByVal file As String) As String
+            Using arch As New Archive
+                arch.LoadStructure("<structure><table name=""Person""><column name=""ID"" type=""Int"" allowNull=""false"" /><column name=""Name"" type=""String"" length=""50"" /></table></structure>")
+                Dim ds As New DataSet("RennovexData")
+                Dim dt As DataTable = ds.Tables.Add("Person")
+                dt.Columns.Add("ID", GetType(Integer))
+                dt.Columns.Add("Name", GetType(String))
+                dt.Rows.Add(1, "Muster")
+                dt.Rows.Add(2, "Beispiel")
+                Dim sw As New StringWriter
+                ds.WriteXml(sw, XmlWriteMode.WriteSchema)
+                arch.AddDataEx(sw.ToString(), "Person", "Person")
+                arch.SaveToFile(file)
+            End Using
+            Return file
+        End Function
+
+        <Fact>
+        Public Sub ArchiveViewer_ShowsTableRowsAndWritesPreview()
+            Dim file As String = WriteArchive(Path.Combine(Path.GetTempPath(), "Part006Viewer.smx"))
+            Dim previewRoot As String = Path.Combine(Path.GetTempPath(), "RennovexFramework")
+            If Directory.Exists(previewRoot) Then
+                For Each stale As String In Directory.GetFiles(previewRoot, "ArchiveViewer.html", SearchOption.AllDirectories)
+                    IO.File.Delete(stale)
+                Next
+            End If
+            Dim rows As Integer = -1
+            Dim preview As String = Nothing
+            Dim tree As New List(Of String)
+
+            Using dlg As New RecordingArchiveViewer
+                OnShown(Sub(frm)
+                            Dim tv As TreeView = FindControl(Of TreeView)(frm, "tvArchive")
+                            For Each n As TreeNode In tv.Nodes(0).Nodes
+                                tree.Add(n.Text)
+                            Next
+                            tv.SelectedNode = tv.Nodes(0).Nodes(0).Nodes(0)
+                            rows = FindControl(Of DataGridView)(frm, "gridData").RowCount
+                            preview = String.Join("", Directory.GetFiles(previewRoot, "ArchiveViewer.html", SearchOption.AllDirectories).Select(Function(f) IO.File.ReadAllText(f)))
+                        End Sub)
+                dlg.ShowDialog(Nothing, New RennovexFramework(New Part006DialogStorage), New Archive With {.Path = file})
+                Assert.Empty(dlg.Errors)
+            End Using
+
+            ' Tables, relations and entries of the archive, with their counts.
+            Assert.Equal(3, tree.Count)
+            Assert.EndsWith("(1)", tree(0))
+            Assert.EndsWith("(0)", tree(1))
+            Assert.EndsWith("(1)", tree(2))
+            Assert.Equal(2, rows)
+            Assert.Contains("<td>Beispiel</td>", preview)
+        End Sub
+
+        <Fact>
+        Public Sub ArchiveViewer_NonArchiveFile_ShowsInvalidFileMessage()
+            Dim file As String = Path.Combine(Path.GetTempPath(), "Part006NoArchive.smx")
+            IO.File.WriteAllText(file, "no archive")
+
+            Using dlg As New RecordingArchiveViewer
+                OnShown(Sub(frm)
+                        End Sub)
+                dlg.ShowDialog(Nothing, New RennovexFramework(New Part006DialogStorage), New Archive With {.Path = file})
+                Assert.Single(dlg.Errors)
+                Assert.Contains(file, dlg.Errors(0))
+            End Using
+        End Sub
+
+    End Class
+
+End Namespace
