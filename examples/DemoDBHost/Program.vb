@@ -87,11 +87,8 @@ Public Module Program
     End Function
 
     Private Function View(ByVal file As String) As Integer
-        If Not IO.File.Exists(file) Then
-            Throw New IO.FileNotFoundException("Archive not found: " & file, file)
-        End If
-        Using arch As New Archive()
-            arch.ResetFromFile(file)
+        ' The viewer opens the file itself and shows its own message for a missing or invalid one.
+        Using arch As New Archive() With {.Path = IO.Path.GetFullPath(file)}
             Using viewer As IArchiveViewerDialog = DirectCast(UIFactory.Singleton.GetUI(GetType(IArchiveViewerDialog)), IArchiveViewerDialog)
                 viewer.ShowDialog(Nothing, Nothing, arch)
             End Using
