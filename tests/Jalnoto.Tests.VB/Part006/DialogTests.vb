@@ -7,72 +7,6 @@ Imports Jalnoto.Rennovex.Framework.Core.UI.Model
 
 Namespace Part006
 
-    ''' <summary>Profile storage of the dialog tests: profiles in memory, nothing else.</summary>
-    Public Class Part006DialogStorage
-        Implements IStorage
-
-        Public ReadOnly Profiles As New Dictionary(Of String, String)
-
-        Public Function LoadProfileConfiguration(ByVal name As String) As String Implements IStorage.LoadProfileConfiguration
-            Dim data As String = Nothing
-            Return If(Profiles.TryGetValue(name, data), data, String.Empty)
-        End Function
-
-        Public Sub SaveProfileConfiguration(ByVal name As String, ByVal data As String) Implements IStorage.SaveProfileConfiguration
-            Profiles(name) = data
-        End Sub
-
-        Public Sub DeleteProfileConfiguration(ByVal name As String) Implements IStorage.DeleteProfileConfiguration
-            Profiles.Remove(name)
-        End Sub
-
-        Public Function ListProfileConfigurations() As String() Implements IStorage.ListProfileConfigurations
-            Return Profiles.Keys.ToArray()
-        End Function
-
-        Public Sub SaveSetting(ByVal section As String, ByVal key As String, ByVal value As String) Implements IStorage.SaveSetting
-        End Sub
-
-        Public Function ReadSetting(ByVal section As String, ByVal key As String, ByVal defaultValue As String) As String Implements IStorage.ReadSetting
-            Return defaultValue
-        End Function
-
-        Public Function ListSettings(ByVal section As String) As IList(Of String) Implements IStorage.ListSettings
-            Return New List(Of String)
-        End Function
-
-        Public Sub DeleteSetting(ByVal section As String, ByVal key As String) Implements IStorage.DeleteSetting
-        End Sub
-
-        Public Sub InitializeNewArchive(ByVal profile As ProfileConfiguration, ByVal arch As Archive) Implements IStorage.InitializeNewArchive
-        End Sub
-
-        Public Sub StartExport(ByVal profile As ProfileConfiguration, ByVal arch As Archive) Implements IStorage.StartExport
-        End Sub
-
-        Public Sub FinishExport(ByVal profile As ProfileConfiguration, ByVal arch As Archive, ByVal success As Boolean) Implements IStorage.FinishExport
-        End Sub
-
-        Public Function LoadData(ByVal profile As ProfileConfiguration, ByVal arch As Archive, ByVal tableDefinition As Table, ByVal currentData As DataTable, ByVal relationData As DataTable, ByVal sourceRelation As Relation) As DataTable Implements IStorage.LoadData
-            Return Nothing
-        End Function
-
-        Public Sub AddAnnex(ByVal profile As ProfileConfiguration, ByVal arch As Archive) Implements IStorage.AddAnnex
-        End Sub
-
-        Public Sub StartImport(ByVal profile As ProfileConfiguration, ByVal arch As Archive) Implements IStorage.StartImport
-        End Sub
-
-        Public Sub FinishImport(ByVal profile As ProfileConfiguration, ByVal arch As Archive, ByVal success As Boolean) Implements IStorage.FinishImport
-        End Sub
-
-        Public Sub StoreData(ByVal profile As ProfileConfiguration, ByVal arch As Archive, ByVal tableDefinition As Table, ByVal currentData As DataTable, ByVal relationData As DataTable, ByVal sourceRelation As Relation) Implements IStorage.StoreData
-        End Sub
-
-        Public Sub StoreAnnex(ByVal profile As ProfileConfiguration, ByVal arch As Archive) Implements IStorage.StoreAnnex
-        End Sub
-    End Class
-
     ''' <summary>A communicator the profile dialog can add; it sends nothing.</summary>
     Public Class Part006DialogCommunicator
         Implements ICommunicator
@@ -157,7 +91,7 @@ Namespace Part006
 
         <Fact>
         Public Sub ProfileModel_NewProfileWithCommunicator_IsSavedAndListedAgain()
-            Dim storage As New Part006DialogStorage
+            Dim storage As New Part007.Part007Storage
             Dim fw As New RennovexFramework(storage)
             Dim model As New AnsweringDialogModel(fw) With {.Answer = "Daily"}
             model.Refresh()
@@ -177,7 +111,7 @@ Namespace Part006
 
         <Fact>
         Public Sub ProfileModel_CancelledOrEmptyName_CreatesNoProfile()
-            Dim model As New AnsweringDialogModel(New RennovexFramework(New Part006DialogStorage))
+            Dim model As New AnsweringDialogModel(New RennovexFramework(New Part007.Part007Storage))
             model.Refresh()
 
             model.Answer = Nothing
@@ -191,7 +125,7 @@ Namespace Part006
 
         <Fact>
         Public Sub ProfileModel_CloneIsSavedUnderItsNameAndDeleted()
-            Dim storage As New Part006DialogStorage
+            Dim storage As New Part007.Part007Storage
             Dim fw As New RennovexFramework(storage)
             Dim source As New ProfileConfiguration(fw) With {.Name = "Daily", .Description = "every day"}
             storage.Profiles("Daily") = source.ConfigurationData
@@ -210,7 +144,7 @@ Namespace Part006
 
         <Fact>
         Public Sub ManageProfiles_DialogListsStoredProfiles()
-            Dim storage As New Part006DialogStorage
+            Dim storage As New Part007.Part007Storage
             Dim fw As New RennovexFramework(storage)
             storage.Profiles("Daily") = New ProfileConfiguration(fw) With {.Name = "Daily"}.ConfigurationData
             Dim listed As New List(Of String)
@@ -289,7 +223,7 @@ Namespace Part006
                             rows = FindControl(Of DataGridView)(frm, "gridData").RowCount
                             preview = String.Join("", Directory.GetFiles(previewRoot, "ArchiveViewer.html", SearchOption.AllDirectories).Select(Function(f) IO.File.ReadAllText(f)))
                         End Sub)
-                dlg.ShowDialog(Nothing, New RennovexFramework(New Part006DialogStorage), New Archive With {.Path = file})
+                dlg.ShowDialog(Nothing, New RennovexFramework(New Part007.Part007Storage), New Archive With {.Path = file})
                 Assert.Empty(dlg.Errors)
             End Using
 
@@ -310,7 +244,7 @@ Namespace Part006
             Using dlg As New RecordingArchiveViewer
                 OnShown(Sub(frm)
                         End Sub)
-                dlg.ShowDialog(Nothing, New RennovexFramework(New Part006DialogStorage), New Archive With {.Path = file})
+                dlg.ShowDialog(Nothing, New RennovexFramework(New Part007.Part007Storage), New Archive With {.Path = file})
                 Assert.Single(dlg.Errors)
                 Assert.Contains(file, dlg.Errors(0))
             End Using

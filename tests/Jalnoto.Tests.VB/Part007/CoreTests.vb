@@ -12,7 +12,7 @@ Namespace Part007
         Public ReadOnly Source As New DataSet
         Public ReadOnly Stored As New Dictionary(Of String, List(Of Object()))
         Public ReadOnly Calls As New List(Of String)
-        Private ReadOnly m_Profiles As New Dictionary(Of String, String)
+        Public ReadOnly Profiles As New Dictionary(Of String, String)
 
         Public Sub New()
             Dim person As DataTable = Source.Tables.Add("Person")
@@ -31,19 +31,19 @@ Namespace Part007
 
         Public Function LoadProfileConfiguration(ByVal name As String) As String Implements IStorage.LoadProfileConfiguration
             Dim data As String = Nothing
-            Return If(m_Profiles.TryGetValue(name, data), data, String.Empty)
+            Return If(Profiles.TryGetValue(name, data), data, String.Empty)
         End Function
 
         Public Sub SaveProfileConfiguration(ByVal name As String, ByVal data As String) Implements IStorage.SaveProfileConfiguration
-            m_Profiles(name) = data
+            Profiles(name) = data
         End Sub
 
         Public Sub DeleteProfileConfiguration(ByVal name As String) Implements IStorage.DeleteProfileConfiguration
-            m_Profiles.Remove(name)
+            Profiles.Remove(name)
         End Sub
 
         Public Function ListProfileConfigurations() As String() Implements IStorage.ListProfileConfigurations
-            Return m_Profiles.Keys.ToArray()
+            Return Profiles.Keys.ToArray()
         End Function
 
         Public Sub SaveSetting(ByVal section As String, ByVal key As String, ByVal value As String) Implements IStorage.SaveSetting
