@@ -3,14 +3,15 @@ Imports Jalnoto.Rennovex.Framework.Core.Interfaces
 
 ''' <summary>
 ''' Configuration UI of the FileCommunicator: edits FileName and Path of a profile through a
-''' FileConfigurationModel. The boxes are bound to the model, so every change is written to the
-''' profile at once.
+''' FileConfigurationModel. The boxes are filled by ReadConfiguration and written by SaveConfiguration
+''' (no data binding: Mono keeps cleared bindings alive, so one page shared by all profiles would write
+''' into every profile read before).
 ''' </summary>
 ''' <remarks></remarks>
 Public Class FileConfigurationUI
     Implements IConfigurationUI
 
-    Private m_Model As FileConfigurationModel
+    Private WithEvents m_Model As FileConfigurationModel
 
     ''' <summary>
     ''' The model of the profile last read, or Nothing before ReadConfiguration.
@@ -22,14 +23,12 @@ Public Class FileConfigurationUI
     End Property
 
     ''' <summary>
-    ''' Binds the boxes to FileName and Path of the profile.
+    ''' Shows FileName and Path of the profile; a missing value empties its box.
     ''' </summary>
     Public Overridable Sub ReadConfiguration(ByVal profile As ProfileConfiguration) Implements IConfigurationUI.ReadConfiguration
         Me.m_Model = New FileConfigurationModel(profile, GetType(ICommunicator))
-        Me.txFileName.DataBindings.Clear()
-        Me.txPath.DataBindings.Clear()
-        Me.txFileName.DataBindings.Add("Text", Me.m_Model, FileConfigurationModel.c_FileName, True, DataSourceUpdateMode.OnPropertyChanged, String.Empty)
-        Me.txPath.DataBindings.Add("Text", Me.m_Model, FileConfigurationModel.c_Path, True, DataSourceUpdateMode.OnPropertyChanged, String.Empty)
+        Me.txFileName.Text = Me.m_Model.FileName
+        Me.txPath.Text = Me.m_Model.Path
     End Sub
 
     ''' <summary>
@@ -54,6 +53,13 @@ Public Class FileConfigurationUI
         If Me.m_Model IsNot Nothing Then
             Me.m_Model.ChoosePath()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows the values chosen through the model (ChoosePath).
+    ''' </summary>
+    Private Sub m_Model_PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Handles m_Model.PropertyChanged
+        If e.PropertyName = FileConfigurationModel.c_FileName Then Me.txFileName.Text = Me.m_Model.FileName Else Me.txPath.Text = Me.m_Model.Path
     End Sub
 
 End Class

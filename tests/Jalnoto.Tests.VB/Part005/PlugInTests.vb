@@ -148,6 +148,25 @@ Namespace Part005
         End Sub
 
         <Fact>
+        Public Sub FileConfigurationUI_SavesTypedValuesAndShowsEachProfilesOwn()
+            Dim demo As New ProfileConfiguration(Nothing), host As New ProfileConfiguration(Nothing)
+            demo.Add(FileConfigurationModel.c_FileName, "Demo.smx")
+            Using comm As New FileCommunicator(), f As New Form()
+                ' One page for all profiles, as the profile dialog shows it: read, type, save.
+                Dim ui = DirectCast(comm.ConfigurationUI, FileConfigurationUI)
+                f.Controls.Add(ui)
+                f.Show()
+                ui.ReadConfiguration(demo)
+                ui.ReadConfiguration(host)
+                Assert.Equal(String.Empty, ui.Controls("txFileName").Text)
+                ui.Controls("txFileName").Text = "host1.smx"
+                ui.Controls("txPath").Text = "/tmp/x"
+                ui.SaveConfiguration(host)
+            End Using
+            Assert.Equal({"host1.smx", "/tmp/x", "Demo.smx"}, {host.Get(FileConfigurationModel.c_FileName), host.Get(FileConfigurationModel.c_Path), demo.Get(FileConfigurationModel.c_FileName)})
+        End Sub
+
+        <Fact>
         Public Sub FileViewer_ShowsTheFileAndPassesItOn()
             Dim source = Path.Combine(m_Dir, "data.xml")
             File.WriteAllText(source, "<root>shown</root>")
