@@ -747,12 +747,20 @@ Public Class ProfileConfigurationDialog
     End Sub
 
     ''' <summary>
-    ''' Writes the value box into the selected parameter.
+    ''' The value the box showed when its parameter was selected.
+    ''' </summary>
+    Private m_ShownParamValue As String
+
+    ''' <summary>
+    ''' Writes the value box into the selected parameter when the user changed it, so a value
+    ''' that a configuration page set meanwhile is not overwritten with the one shown before.
     ''' </summary>
     Private Sub CommitParameterValue()
         If m_SelectingProfile OrElse Me.m_SelectedProfile Is Nothing OrElse Not Me.txParamValue.Enabled Then Exit Sub
+        If Me.txParamValue.Text = m_ShownParamValue Then Exit Sub
 
         Me.m_SelectedProfile.ParameterValue = Me.txParamValue.Text
+        m_ShownParamValue = Me.txParamValue.Text
     End Sub
 
     ''' <summary>
@@ -785,6 +793,7 @@ Public Class ProfileConfigurationDialog
             Me.ckParamDefault.Checked = Me.m_SelectedProfile.ParameterIsDefault
             Me.txParamValue.Enabled = True
         End If
+        m_ShownParamValue = Me.txParamValue.Text
         m_SelectingProfile = False
     End Sub
 
