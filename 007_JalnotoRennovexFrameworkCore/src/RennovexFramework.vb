@@ -142,6 +142,7 @@ Public Class RennovexFramework
     Public Overridable Function Export(ByVal owner As IWin32Window, ByVal profile As ProfileConfiguration) As Boolean
         InitializeExport(profile)
         OnExportStarted(New ProfileEventArgs(profile))
+        OnProgressChanged(New ProgressChangedEventArgs(0, New ProgressState(profile, "Export started")))
         Dim arch As Archive = Nothing
         Try
             arch = ExportData(profile)
@@ -162,6 +163,7 @@ Public Class RennovexFramework
     Public Overridable Function Import(ByVal owner As IWin32Window, ByVal profile As ProfileConfiguration) As Boolean
         InitializeImport(profile)
         OnImportStarted(New ProfileEventArgs(profile))
+        OnProgressChanged(New ProgressChangedEventArgs(0, New ProgressState(profile, "Import started")))
         Dim arch As Archive = Nothing
         Try
             Dim input As String = CommunicateImport(profile)
@@ -183,13 +185,11 @@ Public Class RennovexFramework
     Protected Overridable Sub InitializeExport(ByVal profile As ProfileConfiguration)
         CheckProfile(profile)
         RennovexCounters.ExportCount.Increment()
-        OnProgressChanged(New ProgressChangedEventArgs(0, New ProgressState(profile, "Export started")))
     End Sub
 
     Protected Overridable Sub InitializeImport(ByVal profile As ProfileConfiguration)
         CheckProfile(profile)
         RennovexCounters.ImportCount.Increment()
-        OnProgressChanged(New ProgressChangedEventArgs(0, New ProgressState(profile, "Import started")))
     End Sub
 
     ''' <summary>
