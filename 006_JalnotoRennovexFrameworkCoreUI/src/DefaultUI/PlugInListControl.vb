@@ -133,6 +133,7 @@ Namespace DefaultUI
         m_CurrentUI = Nothing
         m_ProfileModel = value
         Me.InitializeBindings()
+        Me.UpdateConfigurationUI()
         OnProfileModelChanged(EventArgs.Empty)
       End Set
     End Property

@@ -697,8 +697,7 @@ Public Class ProfileConfigurationDialog
         m_SelectingProfile = True
         Try
             If Me.m_SelectedProfile IsNot Nothing AndAlso Me.m_SelectedProfile IsNot profile Then
-                Me.listTransform.SaveConfiguration()
-                Me.listCommunication.SaveConfiguration()
+                Me.SaveConfigurationPages()
             End If
 
             Me.m_SelectedProfile = profile
@@ -740,10 +739,17 @@ Public Class ProfileConfigurationDialog
         If Me.m_SelectedProfile Is Nothing Then Exit Sub
 
 
-        Me.listTransform.SaveConfiguration()
-        Me.listCommunication.SaveConfiguration()
+        Me.SaveConfigurationPages()
 
         Me.CommitParameterValue()
+    End Sub
+
+    ''' <summary>
+    ''' Writes the shown configuration pages of the transformers and communicators into the profile.
+    ''' </summary>
+    Private Sub SaveConfigurationPages()
+        Me.listTransform.SaveConfiguration()
+        Me.listCommunication.SaveConfiguration()
     End Sub
 
     ''' <summary>
@@ -759,8 +765,14 @@ Public Class ProfileConfigurationDialog
         If m_SelectingProfile OrElse Me.m_SelectedProfile Is Nothing OrElse Not Me.txParamValue.Enabled Then Exit Sub
         If Me.txParamValue.Text = m_ShownParamValue Then Exit Sub
 
+        ' The pages write what they show first and then show the new value, so neither overwrites
+        ' the other on Save.
+        Me.SaveConfigurationPages()
         Me.m_SelectedProfile.ParameterValue = Me.txParamValue.Text
         m_ShownParamValue = Me.txParamValue.Text
+        For Each list As PlugInListControl In New PlugInListControl() {Me.listTransform, Me.listCommunication}
+            If list.SelectedPlugIn IsNot Nothing AndAlso list.SelectedPlugIn.ConfigurationUI IsNot Nothing Then list.SelectedPlugIn.ConfigurationUI.ReadConfiguration(Me.m_SelectedProfile.Profile)
+        Next
     End Sub
 
     ''' <summary>
@@ -930,6 +942,24 @@ Public Class ProfileConfigurationDialog
         If Not Me.ViewModel.ConfirmDiscard() Then e.Cancel = True
     End Sub
 
+    ''' <summary>
+    ''' The configuration pages write into the profile only when asked and raise no change, so they
+    ''' are written before the menu opens and Save is offered for their edits.
+    ''' </summary>
+    Private Sub mFile_DropDownOpening(ByVal sender As Object, ByVal e As EventArgs) Handles mFile.DropDownOpening
+        If Me.m_SelectedProfile Is Nothing Then Exit Sub
+
+        Me.SaveConfigurationPages()
+        Me.m_SaveProxy.Bind(Me.m_SelectedProfile, "Save")
+    End Sub
+
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+        ' The Save shortcut reaches only an enabled item, so the pages are written first here too.
+        If keyData = Me.miSave.ShortcutKeys Then mFile_DropDownOpening(Me, EventArgs.Empty)
+
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
+
     Private Sub miClose_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miClose.Click
         Me.Close()
     End Sub
@@ -1087,6 +1117,12 @@ Public Class ProfileConfigurationDialog
 
     Private Sub tabEdit_SelectedIndexChanged(sender As Object, e As EventArgs) Handles tabEdit.SelectedIndexChanged
         If Me.tabEdit.SelectedTab Is Me.tpDebug Then Me.UpdateXML()
+
+        ' The parameter tab shows the values the configuration pages hold.
+        If Me.tabEdit.SelectedTab Is Me.tpParameter AndAlso Me.m_SelectedProfile IsNot Nothing Then
+            Me.SaveConfigurationPages()
+            Me.UpdateParameterDetails()
+        End If
     End Sub
 #End Region
 
