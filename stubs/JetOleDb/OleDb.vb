@@ -175,70 +175,29 @@ End Class
 Public NotInheritable Class OleDbParameter
     Inherits DbParameter
 
-    Private m_Name As String
-    Private m_Value As Object
-    Private m_DbType As DbType = DbType.Object
-    Private m_Direction As ParameterDirection = ParameterDirection.Input
-    Private m_SourceColumn As String = String.Empty
-
     Public Sub New(ByVal name As String, ByVal value As Object)
-        m_Name = name
-        m_Value = value
+        Me.ParameterName = name
+        Me.Value = value
     End Sub
 
-    Public Overrides Property DbType() As DbType
-        Get
-            Return m_DbType
-        End Get
-        Set(ByVal value As DbType)
-            m_DbType = value
-        End Set
-    End Property
+    Public Overrides Property DbType() As DbType = DbType.Object
 
-    Public Overrides Property Direction() As ParameterDirection
-        Get
-            Return m_Direction
-        End Get
-        Set(ByVal value As ParameterDirection)
-            m_Direction = value
-        End Set
-    End Property
+    Public Overrides Property Direction() As ParameterDirection = ParameterDirection.Input
 
     Public Overrides Property IsNullable() As Boolean
 
     Public Overrides Property ParameterName() As String
-        Get
-            Return m_Name
-        End Get
-        Set(ByVal value As String)
-            m_Name = value
-        End Set
-    End Property
 
     Public Overrides Property Size() As Integer
 
-    Public Overrides Property SourceColumn() As String
-        Get
-            Return m_SourceColumn
-        End Get
-        Set(ByVal value As String)
-            m_SourceColumn = value
-        End Set
-    End Property
+    Public Overrides Property SourceColumn() As String = String.Empty
 
     Public Overrides Property SourceColumnNullMapping() As Boolean
 
     Public Overrides Property Value() As Object
-        Get
-            Return m_Value
-        End Get
-        Set(ByVal value As Object)
-            m_Value = value
-        End Set
-    End Property
 
     Public Overrides Sub ResetDbType()
-        m_DbType = DbType.Object
+        Me.DbType = DbType.Object
     End Sub
 
 End Class
