@@ -152,14 +152,6 @@ Public Class Column
         End Select
     End Function
 
-    '''<summary>Column type of a .NET type (String when there is none).</summary>
-    Friend Shared Function FromSystemType(ByVal type As System.Type) As ColumnType
-        For Each ct As ColumnType In [Enum].GetValues(GetType(ColumnType))
-            If Column.ToSystemType(ct) Is type Then Return ct
-        Next
-        Return ColumnType.String
-    End Function
-
 End Class
 
 '''<summary>

@@ -8,7 +8,7 @@
 '''</summary>
 Public NotInheritable Class FileHelper
 
-    Private Shared ReadOnly s_MimeTypes As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
+    Private Shared ReadOnly m_MimeTypes As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
         {".bmp", "image/bmp"}, {".gif", "image/gif"}, {".jpg", "image/jpeg"}, {".jpeg", "image/jpeg"},
         {".png", "image/png"}, {".tif", "image/tiff"}, {".tiff", "image/tiff"}, {".ico", "image/x-icon"},
         {".svg", "image/svg+xml"}, {".txt", "text/plain"}, {".csv", "text/csv"}, {".htm", "text/html"},
@@ -29,7 +29,7 @@ Public NotInheritable Class FileHelper
         If String.IsNullOrEmpty(extension) Then Return "application/octet-stream"
         If Not extension.StartsWith(".", StringComparison.Ordinal) Then extension = "." & extension
         Dim mime As String = Nothing
-        If s_MimeTypes.TryGetValue(extension, mime) Then Return mime
+        If m_MimeTypes.TryGetValue(extension, mime) Then Return mime
         Return "application/octet-stream"
     End Function
 

@@ -61,10 +61,10 @@ Public NotInheritable Class LogFacade
     '''<summary>Category of the overloads without one.</summary>
     Public Const DefaultCategory As String = "Jalnoto.Rennovex.Framework"
 
-    Private Shared ReadOnly s_Lock As New Object
-    Private Shared ReadOnly s_Sources As New Dictionary(Of String, TraceSource)(StringComparer.Ordinal)
-    Private Shared ReadOnly s_Listeners As New List(Of TraceListener)
-    Private Shared s_Level As SourceLevels = SourceLevels.Warning
+    Private Shared ReadOnly m_Lock As New Object
+    Private Shared ReadOnly m_Sources As New Dictionary(Of String, TraceSource)(StringComparer.Ordinal)
+    Private Shared ReadOnly m_Listeners As New List(Of TraceListener)
+    Private Shared m_Level As SourceLevels = SourceLevels.Warning
 
     Private Sub New()
     End Sub
@@ -72,12 +72,12 @@ Public NotInheritable Class LogFacade
     '''<summary>Level of every category; the default logs warnings and worse.</summary>
     Public Shared Property Level() As SourceLevels
         Get
-            Return s_Level
+            Return m_Level
         End Get
         Set(ByVal value As SourceLevels)
-            SyncLock s_Lock
-                s_Level = value
-                For Each ts As TraceSource In s_Sources.Values
+            SyncLock m_Lock
+                m_Level = value
+                For Each ts As TraceSource In m_Sources.Values
                     ts.Switch.Level = value
                 Next
             End SyncLock
@@ -87,24 +87,24 @@ Public NotInheritable Class LogFacade
     '''<summary>True when Level lets informations through.</summary>
     Public Shared ReadOnly Property IsInfoEnabled() As Boolean
         Get
-            Return (s_Level And SourceLevels.Information) = SourceLevels.Information
+            Return (m_Level And SourceLevels.Information) = SourceLevels.Information
         End Get
     End Property
 
     '''<summary>True when Level lets debug (verbose) messages through.</summary>
     Public Shared ReadOnly Property IsDebugEnabled() As Boolean
         Get
-            Return (s_Level And SourceLevels.Verbose) = SourceLevels.Verbose
+            Return (m_Level And SourceLevels.Verbose) = SourceLevels.Verbose
         End Get
     End Property
 
     '''<summary>Adds a listener to every category (present and future).</summary>
     Public Shared Sub Register(ByVal listener As TraceListener)
         If listener Is Nothing Then Return
-        SyncLock s_Lock
-            If s_Listeners.Contains(listener) Then Return
-            s_Listeners.Add(listener)
-            For Each ts As TraceSource In s_Sources.Values
+        SyncLock m_Lock
+            If m_Listeners.Contains(listener) Then Return
+            m_Listeners.Add(listener)
+            For Each ts As TraceSource In m_Sources.Values
                 ts.Listeners.Add(listener)
             Next
         End SyncLock
@@ -113,16 +113,12 @@ Public NotInheritable Class LogFacade
     '''<summary>Removes a listener from every category.</summary>
     Public Shared Sub Unregister(ByVal listener As TraceListener)
         If listener Is Nothing Then Return
-        SyncLock s_Lock
-            s_Listeners.Remove(listener)
-            For Each ts As TraceSource In s_Sources.Values
+        SyncLock m_Lock
+            m_Listeners.Remove(listener)
+            For Each ts As TraceSource In m_Sources.Values
                 ts.Listeners.Remove(listener)
             Next
         End SyncLock
-    End Sub
-
-    Public Shared Sub LogDebug(ByVal message As String)
-        LogDebug(DefaultCategory, message)
     End Sub
 
     Public Shared Sub LogDebug(ByVal category As String, ByVal message As String)
@@ -152,10 +148,6 @@ Public NotInheritable Class LogFacade
         If ts.Switch.ShouldTrace(TraceEventType.Error) Then ts.TraceData(TraceEventType.Error, 0, ex)
     End Sub
 
-    Public Shared Sub LogCritical(ByVal message As String)
-        LogCritical(DefaultCategory, message)
-    End Sub
-
     Public Shared Sub LogCritical(ByVal category As String, ByVal message As String)
         Trace(category, TraceEventType.Critical, message)
     End Sub
@@ -177,16 +169,16 @@ Public NotInheritable Class LogFacade
     '''<summary>The TraceSource of a category, holding the registered listeners.</summary>
     Private Shared Function GetSource(ByVal category As String) As TraceSource
         If String.IsNullOrEmpty(category) Then category = DefaultCategory
-        SyncLock s_Lock
+        SyncLock m_Lock
             Dim ts As TraceSource = Nothing
-            If Not s_Sources.TryGetValue(category, ts) Then
-                ts = New TraceSource(category, s_Level)
-                ts.Switch.Level = s_Level
+            If Not m_Sources.TryGetValue(category, ts) Then
+                ts = New TraceSource(category, m_Level)
+                ts.Switch.Level = m_Level
                 ts.Listeners.Clear()
-                For Each l As TraceListener In s_Listeners
+                For Each l As TraceListener In m_Listeners
                     ts.Listeners.Add(l)
                 Next
-                s_Sources.Add(category, ts)
+                m_Sources.Add(category, ts)
             End If
             Return ts
         End SyncLock

@@ -107,11 +107,6 @@ End Class
 Public Class RelationCollection
     Inherits System.Collections.ObjectModel.Collection(Of Relation)
 
-    '''<summary>Relation by name (case-insensitive; Nothing when there is none).</summary>
-    Public Function Find(ByVal name As String) As Relation
-        Return Me.FirstOrDefault(Function(r) String.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase))
-    End Function
-
     '''<summary>Relations whose child is the table.</summary>
     Public Function GetParentRelations(ByVal child As Table) As List(Of Relation)
         Return Me.Where(Function(r) r.ChildTable Is child).ToList()

@@ -214,11 +214,4 @@ Public Class TableCollection
         Return Me.FirstOrDefault(Function(t) match(t))
     End Function
 
-    '''<summary>Adds several tables.</summary>
-    Public Sub AddRange(ByVal tables As IEnumerable(Of Table))
-        For Each t As Table In tables
-            Me.Add(t)
-        Next
-    End Sub
-
 End Class

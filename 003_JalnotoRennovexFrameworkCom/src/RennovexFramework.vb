@@ -37,11 +37,11 @@ Public NotInheritable Class RennovexFramework
     ''' <param name="storage">The storage the COM client implements.</param>
     ''' <exception cref="InvalidOperationException">if the framework is already initialised</exception>
     Public Sub Initialize(ByVal storage As Core.IStorage)
-        If Not Me.m_Framework Is Nothing Then
-            Throw New InvalidOperationException(My.Resources.RennovexFramework_Error_AlreadyInitialized)
-        End If
-
         Try
+            If Not Me.m_Framework Is Nothing Then
+                Throw New InvalidOperationException(My.Resources.RennovexFramework_Error_AlreadyInitialized)
+            End If
+
             Me.m_Storage = New Core.StorageAdapter(Me, storage)
             Me.m_Framework = New Framework.Core.RennovexFramework(Me.m_Storage)
         Catch ex As Exception

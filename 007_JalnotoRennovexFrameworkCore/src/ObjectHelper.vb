@@ -15,7 +15,13 @@ Public NotInheritable Class ObjectHelper
   Public Shared Function GetProperty(ByVal name As String, ByVal o As Object) As Object
     If o Is Nothing OrElse String.IsNullOrEmpty(name) Then Return Nothing
     Try
-      Dim info As PropertyInfo = o.GetType().GetProperty(name, BindingFlags.Public Or BindingFlags.Instance)
+      ' A property hidden by a derived class (Shadows) resolves to the most derived one
+      Dim info As PropertyInfo = Nothing
+      Dim t As Type = o.GetType()
+      Do While info Is Nothing AndAlso t IsNot Nothing
+        info = t.GetProperty(name, BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.DeclaredOnly)
+        t = t.BaseType
+      Loop
       If info Is Nothing OrElse Not info.CanRead OrElse info.GetIndexParameters().Length > 0 Then Return Nothing
       Return info.GetValue(o, Nothing)
     Catch ex As TargetInvocationException

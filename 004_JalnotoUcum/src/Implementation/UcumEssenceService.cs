@@ -38,15 +38,6 @@ namespace Jalnoto.Ucum.Implementation
             if (!result.Success)
                 throw new UcumDefinitionException("The UCUM definitions are invalid: " + String.Join("; ", result.GetValidationErrorsAsArray()));
             m_Canonicalizer = new Canonicalizer(m_Model);
-            // every unit must reduce to base units, so each listed unit can be used
-            foreach (string code in GetAllKnownUnits()) {
-                try {
-                    m_Canonicalizer.GetCanonical(m_Canonicalizer.Parse(code));
-                }
-                catch (UcumBusinessException ex) {
-                    throw new UcumDefinitionException(String.Format("The UCUM definition of {0} is invalid: {1}", code, ex.Message), ex);
-                }
-            }
         }
         #endregion
 

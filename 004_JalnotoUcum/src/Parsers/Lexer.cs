@@ -101,7 +101,7 @@ namespace Jalnoto.Ucum.Parsers
 
         internal static UcumParsingException Error(string expression, string format, int position)
         {
-            return new UcumParsingException(String.Format("Unit '{0}': {1}", expression, String.Format(format, position + 1)));
+            return new UcumParsingException(String.Format("Unit '{0}': {1}", expression, format.Replace("{0}", (position + 1).ToString())));
         }
     }
 }

@@ -27,12 +27,6 @@ namespace Jalnoto.Ucum.SpecialUnits
             m_Handlers[handler.Code] = handler;
         }
 
-        /// <summary>Whether a handler exists for the code.</summary>
-        public bool Exists(string code)
-        {
-            return code != null && m_Handlers.ContainsKey(code);
-        }
-
         /// <summary>The handler of the code, or null.</summary>
         public ISpecialUnitHandler Get(string code)
         {

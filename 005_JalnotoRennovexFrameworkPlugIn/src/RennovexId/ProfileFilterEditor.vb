@@ -32,11 +32,8 @@ Partial Public Class ProfileFilterEditor
     Private m_Archive As Archive
 
     ''' <summary>
-    ''' Runs the saves one at a time and in the order they were started, so a later selection is
-    ''' never overwritten by an earlier one. m_SaveTask is the last save started.
+    ''' The last save started; OK waits for it.
     ''' </summary>
-    Private ReadOnly m_SaveScheduler As TaskScheduler = New ConcurrentExclusiveSchedulerPair().ExclusiveScheduler
-
     Private m_SaveTask As Task
 
 #End Region
@@ -312,16 +309,16 @@ Partial Public Class ProfileFilterEditor
                                   ' row with CHECKED > 0. TableType is copied when m_Archive has a
                                   ' table with the same catalog, schema and name.
                                   Me.Profile.DataFilter.Config = ProfileFilterWorker.CreateConfig(data.Table.Select("CHECKED > 0").Select(Function(r) As Table
-                                                                                                                                              Dim tbl = New Table() With {.CatalogName = TryCast(r("TABLE_CAT"), String), _
-                                                                                                                                                                          .Schema = TryCast(r("TABLE_SCHEMA"), String), _
-                                                                                                                                                                          .Name = TryCast(r("TABLE_NAME"), String)}
+                                                                                                                                              Dim tbl = New Table() With {.CatalogName = DirectCast(r("TABLE_CAT"), String), _
+                                                                                                                                                                          .Schema = DirectCast(r("TABLE_SCHEMA"), String), _
+                                                                                                                                                                          .Name = DirectCast(r("TABLE_NAME"), String)}
                                                                                                                                               Dim el = Me.m_Archive.Tables.Find(Function(t) t.CatalogName = tbl.CatalogName AndAlso t.Schema = tbl.Schema AndAlso t.Name = tbl.Name)
                                                                                                                                               If el IsNot Nothing Then
                                                                                                                                                   tbl.TableType = el.TableType
                                                                                                                                               End If
                                                                                                                                               Return tbl
                                                                                                                                           End Function))
-                              End Sub, Threading.CancellationToken.None, TaskCreationOptions.None, m_SaveScheduler)
+                              End Sub)
 
     End Sub
 
@@ -344,7 +341,7 @@ Partial Public Class ProfileFilterEditor
     End Sub
 
     Private Sub CheckParents(ByVal row As DataRow)
-        Dim parents = SearchParents(Me.m_Archive.Tables.Find(Function(t) t.CatalogName = TryCast(row("TABLE_CAT"), String) AndAlso t.Schema = TryCast(row("TABLE_SCHEMA"), String) AndAlso t.Name = TryCast(row("TABLE_NAME"), String)))
+        Dim parents = SearchParents(Me.m_Archive.Tables.Find(Function(t) t.CatalogName = DirectCast(row("TABLE_CAT"), String) AndAlso t.Schema = DirectCast(row("TABLE_SCHEMA"), String) AndAlso t.Name = DirectCast(row("TABLE_NAME"), String)))
         If parents Is Nothing Then Exit Sub
         For Each tbl In parents
             SetChecked(tbl, True)
@@ -352,7 +349,7 @@ Partial Public Class ProfileFilterEditor
     End Sub
 
     Private Sub UncheckChildren(ByVal row As DataRow)
-        Dim children = SearchChildren(Me.m_Archive.Tables.Find(Function(t) t.CatalogName = TryCast(row("TABLE_CAT"), String) AndAlso t.Schema = TryCast(row("TABLE_SCHEMA"), String) AndAlso t.Name = TryCast(row("TABLE_NAME"), String)))
+        Dim children = SearchChildren(Me.m_Archive.Tables.Find(Function(t) t.CatalogName = DirectCast(row("TABLE_CAT"), String) AndAlso t.Schema = DirectCast(row("TABLE_SCHEMA"), String) AndAlso t.Name = DirectCast(row("TABLE_NAME"), String)))
         If children Is Nothing Then Exit Sub
         For Each tbl In children
             SetChecked(tbl, False)

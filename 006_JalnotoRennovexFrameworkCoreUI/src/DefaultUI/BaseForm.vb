@@ -28,7 +28,6 @@ Public Class BaseForm
             If m_Model IsNot Nothing Then
                 AddHandler m_Model.PropertyChanged, AddressOf m_Model_PropertyChanged
             End If
-            UpdateStatusText()
         End Set
     End Property
 
@@ -101,11 +100,8 @@ Public Class BaseForm
     End Function
 
     Protected Overridable Sub DeleteSetting(ByVal key As String)
-        Try
-            Interaction.DeleteSetting(c_SettingsApplication, SettingsSection, key)
-        Catch ex As ArgumentException
-            ' The setting was never saved
-        End Try
+
+
     End Sub
 
     Protected Overridable Sub RestoreSettings()
@@ -125,10 +121,10 @@ Public Class BaseForm
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         ' The status strip docks before the controls of derived forms
         ssMain.SendToBack()
-        MyBase.OnLoad(e)
+        ' Restored before the Load handlers run, so what they set is not undone
         RestoreSettings()
+        MyBase.OnLoad(e)
         UpdateDate()
-        UpdateStatusText()
     End Sub
 
     Private Sub BaseForm_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.EnabledChanged
@@ -197,16 +193,12 @@ Public Class BaseForm
     End Sub
 
     Protected Overridable Sub ModelPropertyChanged(ByVal name As String)
-        UpdateStatusText()
     End Sub
     Protected Overridable Sub UpdateDate()
         tslDate.Text = DateTime.Now.ToString("g")
     End Sub
 
     Protected Overridable Sub UpdateStatusText()
-        If m_Model IsNot Nothing Then
-            tslState.Text = m_Model.StatusText
-        End If
     End Sub
 End Class
 End Namespace

@@ -35,10 +35,7 @@ Public Class BaseWindow
     End Sub
 
     Protected Overridable Sub SetDefaultShortcut(ByVal item As System.Windows.Forms.ToolStripMenuItem, ByVal shortcut As System.Windows.Forms.Keys)
-        ' A shortcut set in the designer wins
-        If item IsNot Nothing AndAlso item.ShortcutKeys = Keys.None Then
-            item.ShortcutKeys = shortcut
-        End If
+
     End Sub
     Protected Overridable Sub RegisterOwner(ByVal owner As System.Windows.Forms.IWin32Window)
         UnregisterOwner()

@@ -12,7 +12,7 @@ Namespace DefaultUI
         ''' The description of a type; unknown keys get the default description.
         ''' </summary>
         Public Function Provide(ByVal key As String) As MimeType
-            Return New MimeType(key)
+            Return New MimeType()
         End Function
 
         Public Function GetEnumerator() As IEnumerator(Of String) Implements IEnumerable(Of String).GetEnumerator
@@ -26,21 +26,9 @@ Namespace DefaultUI
     End Class
 
     ''' <summary>
-    ''' One entry type: its key and the icon shown for it.
+    ''' One entry type: the icon shown for it.
     ''' </summary>
     Public Class MimeType
-
-        Private m_Key As String
-
-        Public Sub New(ByVal key As String)
-            m_Key = key
-        End Sub
-
-        Public ReadOnly Property Key() As String
-            Get
-                Return m_Key
-            End Get
-        End Property
 
         ''' <summary>
         ''' No art exists for the types, so every type shows the unknown-document icon.

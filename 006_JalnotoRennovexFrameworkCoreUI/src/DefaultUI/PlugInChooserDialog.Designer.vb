@@ -71,7 +71,7 @@ Partial Class PlugInChooserDialog
         Me.cmdCancel.Name = "cmdCancel"
         Me.cmdCancel.Size = New System.Drawing.Size(74, 23)
         Me.cmdCancel.TabIndex = 1
-        Me.cmdCancel.Text = "Cancel"
+        Me.cmdCancel.Text = "Annuler"
         Me.cmdCancel.UseVisualStyleBackColor = True
         '
         'viewPlugIns

@@ -327,9 +327,8 @@ Namespace DefaultUI
 
       End With
 
-      ' The view wraps a copy of the table and sorts rows by Name, so the list shows plug-ins
-      ' alphabetically rather than in model order. Later changes to the model do not reach it
-      ' until the list is bound again.
+      ' The view wraps a copy of the table in model order, so the list shows plug-ins in the order
+      ' they run. Later changes to the model do not reach it until the list is bound again.
       Return New DataView(CType(plugInTable.Copy(), DataTable), Nothing, Nothing, DataViewRowState.CurrentRows)
 
     End Function

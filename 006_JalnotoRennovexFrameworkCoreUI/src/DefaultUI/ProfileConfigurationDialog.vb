@@ -928,7 +928,13 @@ Public Class ProfileConfigurationDialog
     Private Sub Save_Click(ByVal sender As Object, ByVal e As EventArgs) Handles miSave.Click, tsbSave.Click
         Me.CommitEdits()
 
-        Me.ViewModel.Save()
+        ' Mono runs the Save shortcut outside the window procedure, so a failed save is handed to
+        ' Application.ThreadException here, as it is for a click.
+        Try
+            Me.ViewModel.Save()
+        Catch ex As Exception
+            Application.OnThreadException(ex)
+        End Try
     End Sub
 
     ''' <summary>
@@ -943,13 +949,13 @@ Public Class ProfileConfigurationDialog
     End Sub
 
     ''' <summary>
-    ''' The configuration pages write into the profile only when asked and raise no change, so they
-    ''' are written before the menu opens and Save is offered for their edits.
+    ''' The configuration pages and the parameter value write into the profile only when asked, so
+    ''' the pending edits are written before the menu opens and Save is offered for them.
     ''' </summary>
     Private Sub mFile_DropDownOpening(ByVal sender As Object, ByVal e As EventArgs) Handles mFile.DropDownOpening
+        Me.CommitEdits()
         If Me.m_SelectedProfile Is Nothing Then Exit Sub
 
-        Me.SaveConfigurationPages()
         Me.m_SaveProxy.Bind(Me.m_SelectedProfile, "Save")
     End Sub
 

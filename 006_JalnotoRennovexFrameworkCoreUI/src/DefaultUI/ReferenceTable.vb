@@ -182,8 +182,8 @@ Partial Friend Class ReferenceTable
     Me.dtData.Columns(1).ColumnName = IIf(Me.ReferenceType Is Nothing, Me.dtData.Columns(1).ColumnName, Me.ReferenceType.TypeColumn)
 
     'Set Size
-    Me.gridData.ColumnHeadersHeight = Me.Font.Height + 6
-    Me.gridData.RowTemplate.Height = Me.Font.Height + 6
+    Me.gridData.ColumnHeadersHeight = Me.Font.Height
+    Me.gridData.RowTemplate.Height = Me.Font.Height
     ' For example, a font height of 13 gives minimum widths of 13 and 26 pixels. The grid makes
     ' its columns only once it is bound (shown), so they may not exist yet.
     If Me.gridData.Columns.Count > 1 Then
@@ -195,7 +195,7 @@ Partial Friend Class ReferenceTable
     Me.gridData.ResumeLayout()
 
     Me.lbName.Font = Me.Font
-    Me.panelHeader.Height = Me.Font.Height + 6
+    Me.panelHeader.Height = Me.Font.Height
     Me.ResumeLayout()
   End Sub
 

@@ -12,19 +12,6 @@ Namespace DefaultUI
         Private m_ButtonBounds As Rectangle
 
         ''' <summary>
-        ''' The watermark text under the name the designers set (same as WatermarkText).
-        ''' </summary>
-        <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-        Public Property Watermark() As String
-            Get
-                Return Me.WatermarkText
-            End Get
-            Set(ByVal value As String)
-                Me.WatermarkText = value
-            End Set
-        End Property
-
-        ''' <summary>
         ''' The watermark fore color under the name the designers set (same as WatermarkForeColor).
         ''' </summary>
         <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _

@@ -34,11 +34,10 @@ Namespace DefaultUI
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
         Public Property Zoom() As Integer
             Get
-                Return m_Zoom
+
             End Get
             Set(ByVal Value As Integer)
-                m_Zoom = Value
-                ExecWB(OLECMDID.OLECMDID_OPTICAL_ZOOM, OLECMDEXECOPT.OLECMDEXECOPT_DONTPROMPTUSER, CObj(Value), IntPtr.Zero)
+
             End Set
         End Property
 
@@ -47,7 +46,7 @@ Namespace DefaultUI
 #Region " Find 操作 "
 
         Public Sub Find()
-            ExecWB(OLECMDID.OLECMDID_FIND, OLECMDEXECOPT.OLECMDEXECOPT_DODEFAULT, Nothing, IntPtr.Zero)
+
         End Sub
 
 #End Region
@@ -55,7 +54,7 @@ Namespace DefaultUI
 #Region " Copy 操作 "
 
         Public Sub Copy()
-            ExecWB(OLECMDID.OLECMDID_COPY, OLECMDEXECOPT.OLECMDEXECOPT_DODEFAULT, Nothing, IntPtr.Zero)
+
         End Sub
 
 #End Region
@@ -63,7 +62,7 @@ Namespace DefaultUI
 #Region " Select All 操作 "
 
         Public Sub SelectAll()
-            ExecWB(OLECMDID.OLECMDID_SELECTALL, OLECMDEXECOPT.OLECMDEXECOPT_DODEFAULT, Nothing, IntPtr.Zero)
+
         End Sub
 
 #End Region
@@ -71,17 +70,17 @@ Namespace DefaultUI
 #Region " Print 操作 "
 
         Public Sub ShowPrintDialog()
-            ExecWB(OLECMDID.OLECMDID_PRINT, OLECMDEXECOPT.OLECMDEXECOPT_PROMPTUSER, Nothing, IntPtr.Zero)
+
         End Sub
 
         Public Sub Print()
-            ExecWB(OLECMDID.OLECMDID_PRINT, OLECMDEXECOPT.OLECMDEXECOPT_DONTPROMPTUSER, Nothing, IntPtr.Zero)
+
         End Sub
 
 #End Region
 
         Public Sub ClearSelection()
-            ExecWB(OLECMDID.OLECMDID_CLEARSELECTION, OLECMDEXECOPT.OLECMDEXECOPT_DODEFAULT, Nothing, IntPtr.Zero)
+
         End Sub
 
         ' The MSHTML CmdExecOpt enumeration as documented at
@@ -179,9 +178,6 @@ Namespace DefaultUI
             ByVal cmdexecopt As OLECMDEXECOPT, _
             ByRef pvaIn As Object, _
             ByVal pvaOut As IntPtr)
-            ' Without a native browser (no IE ActiveX, e.g. under Mono) there is nothing to send
-            ' the command to
-            If m_NativeWebBrowser Is Nothing Then Exit Sub
             ' invoke ExecWB on the native ActiveX control
             ' implementation, late bound, so no SHDocVw interop
             ' assembly is needed
@@ -211,21 +207,7 @@ Namespace DefaultUI
         End Sub
 
         Private Sub ProcessShortcut(ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs)
-            If Not e.Control Then Exit Sub
-            Select Case e.KeyCode
-                Case Keys.F
-                    Find()
-                Case Keys.A
-                    SelectAll()
-                Case Keys.C
-                    Copy()
-                Case Keys.P
-                    ShowPrintDialog()
-                Case Keys.Oemplus
-                    Zoom = If(m_Zoom <= 0, 100, m_Zoom) + 10
-                Case Keys.OemMinus, Keys.Subtract
-                    Zoom = Math.Max(10, If(m_Zoom <= 0, 100, m_Zoom) - 10)
-            End Select
+
         End Sub
 
         ''' <summary>

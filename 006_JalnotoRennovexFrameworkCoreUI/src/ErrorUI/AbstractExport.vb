@@ -59,7 +59,8 @@ Namespace ErrorUI
         End Function
 
         ''' <summary>
-        ''' Overridable. The base version returns True.
+        ''' Overridable. Runs ExportSTA (on the UI thread or a new STA thread), then ExportMTA; True
+        ''' when both succeed.
         ''' </summary>
         Public Overridable Function [Export](ByVal owner As System.Windows.Forms.IWin32Window, ByVal ds As System.Data.DataSet, ByVal ex As System.Exception) As Boolean Implements IErrorExport.Export
             m_Owner = owner

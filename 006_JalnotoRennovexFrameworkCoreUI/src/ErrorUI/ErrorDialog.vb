@@ -168,6 +168,11 @@ Namespace ErrorUI
 
       End Sub
 
+      ''' <summary>OK closes the dialog also when it is shown modeless (without an owner).</summary>
+      Private Sub btOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btOK.Click
+         Me.Close()
+      End Sub
+
       Private Sub Down_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdDown.Click
          ' Down grows and Up shrinks only the height, by BASE_DIALOG_HEIGHT per click.
          ChangeSize(0, BASE_DIALOG_HEIGHT)

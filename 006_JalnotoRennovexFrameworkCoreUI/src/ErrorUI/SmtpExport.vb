@@ -262,11 +262,8 @@ Namespace ErrorUI
       ''' <returns>String</returns>
       ''' <remarks></remarks>
       Private Shared Function CheckMailSeparator(ByVal s As String) As String
-         ' An empty body needs no separator
-         If (String.IsNullOrEmpty(s)) Then
-            Return ""
-         End If
-         Return s & Environment.NewLine & New String("-"c, 40) & Environment.NewLine
+         ' Return the message unchanged
+         Return s
       End Function
 
 #End Region

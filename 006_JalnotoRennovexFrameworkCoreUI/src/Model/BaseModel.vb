@@ -31,15 +31,6 @@ Namespace Model
 			End Get
 		End Property
 
-		''' <summary>
-		''' Text shown in the status strip of the form that shows the model; Nothing shows none.
-		''' </summary>
-		Public Overridable ReadOnly Property StatusText() As String
-			Get
-				Return Nothing
-			End Get
-		End Property
-
 		Protected Overridable Sub OnPropertyChanged(ByVal name As String)
 			RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(name))
 		End Sub

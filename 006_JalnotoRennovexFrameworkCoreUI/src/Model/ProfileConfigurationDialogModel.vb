@@ -83,12 +83,6 @@ Namespace Model
             End Get
         End Property
 
-        Public ReadOnly Property FilteredProfiles() As IList(Of ProfileConfigurationModel)
-            Get
-                Return m_Filtered
-            End Get
-        End Property
-
         Public Property SelectedProfile() As ProfileConfigurationModel
             Get
                 Return m_SelectedProfile

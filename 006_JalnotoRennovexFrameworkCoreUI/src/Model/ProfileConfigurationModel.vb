@@ -248,12 +248,6 @@ Namespace Model
             End Get
         End Property
 
-        Public ReadOnly Property StoredName() As String
-            Get
-                Return m_StoredName
-            End Get
-        End Property
-
         Public ReadOnly Property HasChanges() As Boolean
             Get
                 If m_Profile Is Nothing Then Return False

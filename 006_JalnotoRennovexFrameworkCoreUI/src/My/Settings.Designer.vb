@@ -19,7 +19,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(), _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
-         Global.System.Configuration.DefaultSettingValueAttribute("800, 600")> _
+         Global.System.Configuration.DefaultSettingValueAttribute("0, 0")> _
         Public Property ProfileConfigurationDialogSize() As Global.System.Drawing.Size
             Get
                 Return CType(Me("ProfileConfigurationDialogSize"), Global.System.Drawing.Size)

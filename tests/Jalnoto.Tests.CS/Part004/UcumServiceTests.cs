@@ -29,6 +29,8 @@ namespace Jalnoto.Tests.Part004
         {
             Assert.Throws<UcumConversionException>(() => service.Convert(1m, "kg", "m"));
             Assert.Throws<UcumParsingException>(() => service.Convert(1m, "foo", "m"));
+            UcumParsingException brace = Assert.Throws<UcumParsingException>(() => service.Convert(1m, "m}", "m"));
+            Assert.Contains("unexpected character '}' at position 2", brace.Message);
             Assert.Throws<UcumHandlerException>(() => service.Convert(1m, "Cel/h", "K/h"));
             Assert.Throws<UcumHandlerException>(() => service.Convert(0m, "mol/L", "[pH]"));
         }

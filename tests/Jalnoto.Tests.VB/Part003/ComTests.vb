@@ -90,7 +90,7 @@ Namespace Part003
             Using framework As New RennovexFramework()
                 framework.Initialize(New MemoryStorage())
                 Dim ex As InvalidOperationException = Assert.Throws(Of InvalidOperationException)(Sub() framework.Initialize(New MemoryStorage()))
-                Assert.False(String.IsNullOrEmpty(ex.Message))
+                Assert.Contains(ex.Message, framework.GetLastExceptionInformation())
             End Using
         End Sub
 

@@ -21,6 +21,17 @@ Namespace Part006
         End Sub
     End Class
 
+    ''' <summary>An exception that hides a base property, as database exceptions hide ErrorCode.</summary>
+    Friend Class HidingErrorCodeException
+        Inherits Runtime.InteropServices.ExternalException
+
+        Public Shadows ReadOnly Property ErrorCode As String
+            Get
+                Return "Constraint"
+            End Get
+        End Property
+    End Class
+
     ''' <summary>One-connection SMTP listener on the loopback address that keeps the mail data it receives.</summary>
     Friend Class LoopbackSmtpListener
         Private ReadOnly m_Listener As New TcpListener(IPAddress.Loopback, 0)
@@ -153,6 +164,9 @@ Namespace Part006
                 Dim ds As DataSet = DirectCast(GetType(ErrorDialog).GetField("m_Data", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), DataSet)
                 Assert.Equal(3, ds.Tables.Count)
                 Assert.Contains("disk full", ds.GetXml())
+                ' Shown without an owner, the dialog is modeless: OK closes it all the same
+                DirectCast(frm.Controls("btOK"), Button).PerformClick()
+                Assert.True(frm.IsDisposed)
             Finally
                 frm.Dispose()
             End Try
@@ -166,6 +180,11 @@ Namespace Part006
             Next
             Return result
         End Function
+
+        <Fact>
+        Public Sub ErrorHelper_HiddenProperty_ShowsTheDerivedValue()
+            Assert.Contains("ErrorCode: Constraint", ErrorHelper.CreateString(New HidingErrorCodeException(), False))
+        End Sub
 
         <Fact>
         Public Sub FileExport_Export_WritesTheChainAsXml()

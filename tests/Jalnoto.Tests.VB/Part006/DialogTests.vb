@@ -212,9 +212,11 @@ Namespace Part006
             Dim rows As Integer = -1
             Dim preview As String = Nothing
             Dim tree As New List(Of String)
+            Dim title As String = Nothing
 
             Using dlg As New RecordingArchiveViewer
                 OnShown(Sub(frm)
+                            title = frm.Text
                             Dim tv As TreeView = FindControl(Of TreeView)(frm, "tvArchive")
                             For Each n As TreeNode In tv.Nodes(0).Nodes
                                 tree.Add(n.Text)
@@ -228,6 +230,7 @@ Namespace Part006
             End Using
 
             ' Tables, relations and entries of the archive, with their counts.
+            Assert.StartsWith("Part006Viewer.smx", title)
             Assert.Equal(3, tree.Count)
             Assert.EndsWith("(1)", tree(0))
             Assert.EndsWith("(0)", tree(1))
