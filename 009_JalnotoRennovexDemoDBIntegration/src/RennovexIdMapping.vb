@@ -372,12 +372,13 @@ Friend NotInheritable Class RennovexIdMapping
     ''' <param name="tbl">This table configuration node.</param>
     ''' <returns>The processed SQL.</returns>
     Private Shared Function ReplaceParameterNames(ByVal sql As String, ByVal profile As ProfileConfiguration, ByVal tbl As Table) As String
-        'Parameters
+        'Parameters: {rennovexId} becomes @paramN, N the key's index in ParameterValues
+        Dim iIndex As Integer
         For Each rennovexId As String In profile.ParameterKeys
             If Not profile.Parameter(rennovexId) Is Nothing Then
-                sql = sql.Replace("{" & rennovexId & "}", _
-                                  Convert.ToString(profile.Parameter(rennovexId), Globalization.CultureInfo.InvariantCulture))
+                sql = sql.Replace("{" & rennovexId & "}", "@param" & CStr(iIndex))
             End If
+            iIndex += 1
         Next
 
         'Columns
@@ -389,6 +390,14 @@ Friend NotInheritable Class RennovexIdMapping
         sql = sql.Replace("[" & tbl.RennovexId & "]", tbl.Name)
 
         Return sql
+    End Function
+
+    ''' <summary>
+    ''' The values of the profile's parameters in the order of ParameterKeys, bound to the
+    ''' @paramN placeholders that ReplaceParameterNames writes.
+    ''' </summary>
+    Friend Shared Function ParameterValues(ByVal profile As ProfileConfiguration) As Object()
+        Return profile.ParameterKeys.Select(Function(key) profile.Parameter(key)).ToArray()
     End Function
 
     ''' <summary>

@@ -231,9 +231,8 @@ Friend Class StorageHandler
         Dim paramIndex As Integer
         If parameters IsNot Nothing Then
             For Each param As Object In ReorderParameters(sql, parameters)
-                If param IsNot Nothing Then
-                    cmd.Parameters.Add(BuildParameter("param" & paramIndex, param))
-                End If
+                ' Nothing is bound as DBNull, so each later value keeps its position.
+                cmd.Parameters.Add(BuildParameter("param" & paramIndex, If(param, DBNull.Value)))
                 paramIndex += 1
             Next
         End If
@@ -246,6 +245,8 @@ Friend Class StorageHandler
             ' stack trace.
             ex.Data("SQL") = sql
             Throw
+        Finally
+            cmd.Dispose()
         End Try
     End Function
 
@@ -267,9 +268,8 @@ Friend Class StorageHandler
         Dim paramIndex As Integer
         If parameters IsNot Nothing Then
             For Each param As Object In ReorderParameters(sql, parameters)
-                If param IsNot Nothing Then
-                    cmd.Parameters.Add(BuildParameter("param" & paramIndex, param))
-                End If
+                ' Nothing is bound as DBNull, so each later value keeps its position.
+                cmd.Parameters.Add(BuildParameter("param" & paramIndex, If(param, DBNull.Value)))
                 paramIndex += 1
             Next
         End If
@@ -283,6 +283,8 @@ Friend Class StorageHandler
         Catch ex As System.Exception
             ex.Data("SQL") = sql
             Throw
+        Finally
+            cmd.Dispose()
         End Try
 
     End Function
@@ -451,7 +453,7 @@ Friend Class StorageHandler
                         End If
                         ExecuteSub(data, currentSQL)
                     Else
-                        newData = ExecuteReader(currentSQL)
+                        newData = ExecuteReader(currentSQL, RennovexIdMapping.ParameterValues(profile))
                         If newData.Rows.Count > 0 Then
                             ' Types are aligned first so that Merge meets the same column
                             ' types as in currentData.

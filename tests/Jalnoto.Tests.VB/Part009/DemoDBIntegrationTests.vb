@@ -84,6 +84,22 @@ Namespace Part009
         End Sub
 
         <Fact>
+        Public Sub FilteredExportBindsTheParameterValue()
+            Dim db As New DemoDatabase()
+            Using wrapper As New FrameworkWrapper()
+                wrapper.Database = db.File
+                wrapper.ExportEx(0, "Demo", {"Path=" & db.Folder, "2.16.756.5.30.1.106.1.10.10.103.101=Muster"})
+            End Using
+
+            Using arch As New Archive
+                arch.ResetFromFile(Path.Combine(db.Folder, "Demo.smx"))
+                Dim patients As DataTable = arch.Entries.Find("Patient", EntryType.Data).DataSet.Tables(0)
+                Assert.Equal(1001, CInt(patients.Rows.Cast(Of DataRow)().Single()("PatientNr")))
+            End Using
+            Directory.Delete(db.Folder, True)
+        End Sub
+
+        <Fact>
         Public Sub LogLevelSetsTheLogFacadeLevel()
             Dim before As SourceLevels = LogFacade.Level
             Try
