@@ -108,9 +108,7 @@ namespace Jalnoto.UcumDemo
 
                     foreach (string item in validationResult.ValidationErrors)
                     {
-                        // Only "\n" is appended here, while the unit name list uses "\r\n". A
-                        // multiline Windows TextBox may therefore not break these lines.
-                        errMsg.Append(item).Append("\n");
+                        errMsg.Append(item).Append("\r\n");
                     }
 
                     txtValResult.Text = errMsg.ToString();
@@ -148,7 +146,7 @@ namespace Jalnoto.UcumDemo
                     
                     foreach (string item in matchResult.ValidationErrors)
                     {
-                        errMsg.Append(item).Append("\n");                        
+                        errMsg.Append(item).Append("\r\n");                        
                     }
 
                     txtMatchResult.Text = errMsg.ToString();

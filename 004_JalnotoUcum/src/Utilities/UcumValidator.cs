@@ -87,21 +87,20 @@ namespace Jalnoto.Ucum.Utilities
 		/// non-primary is reported even if the other checks pass.
 		/// </summary>
 		private void checkUnitCode(string code, bool primary) {
-			// SpecialUnits, BaseUnits, Dimensions and Prefixes are dereferenced here without the
-			// null checks used by the callers.
-			if (m_Model.SpecialUnits.ContainsCode(code) && !primary)
+			// A collection the model lacks (null, as the callers allow) contains no code.
+			if (m_Model.SpecialUnits?.ContainsCode(code) == true && !primary)
 				m_Result.AddError("Special Units must be Primary");
 
 			if (primary) {
-				if ((!m_Model.BaseUnits.ContainsCode(code))
-					&& (!m_Model.Dimensions.ContainsCode(code))
-					&& (!m_Model.SpecialUnits.ContainsCode(code)))
+				if ((m_Model.BaseUnits?.ContainsCode(code) != true)
+					&& (m_Model.Dimensions?.ContainsCode(code) != true)
+					&& (m_Model.SpecialUnits?.ContainsCode(code) != true))
 				{
 					m_Result.AddError(String.Format("Unit {0} is a Primary Unit but won't be used", new object[] { code }));
 				}
 			}
 			else {
-				if (!m_Model.Prefixes.ContainsCode(code)) {
+				if (m_Model.Prefixes?.ContainsCode(code) != true) {
 					m_Result.AddError(String.Format("{0} does not exist as Primary Unit", new object[] { code }));
 				}
 			}
