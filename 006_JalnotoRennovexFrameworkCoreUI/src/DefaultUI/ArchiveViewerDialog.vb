@@ -226,10 +226,12 @@ Public Class ArchiveViewerDialog
     End Sub
 
     Private Sub miRearrange_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miRearrange.Click
-        With New PropertiesForm
-            .DataContext = ViewModel.Options
-            If Not .ShowDialog(Me) = Windows.Forms.DialogResult.OK Then Exit Sub
-        End With
+        Using dlg As New PropertiesForm
+            With dlg
+                .DataContext = ViewModel.Options
+                If Not .ShowDialog(Me) = Windows.Forms.DialogResult.OK Then Exit Sub
+            End With
+        End Using
     End Sub
 
     Private Sub refViewer_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles refViewer.DoubleClick
@@ -371,12 +373,13 @@ Public Class ArchiveViewerDialog
 
         ''Set the selected row count header of a DataGrid.
         gridData.AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.AllCellsExceptHeaders
-        ResizeNumberedRowHeader()
         gridData.AllowUserToOrderColumns = True
 
         gridData.VirtualMode = True
 
         gridData.RowCount = dt.Rows.Count
+        ''THE HEADER WIDTH FITS THE NEW ROW COUNT
+        ResizeNumberedRowHeader()
 
         gridData.ClearSelection()
 
@@ -585,8 +588,10 @@ Public Class ArchiveViewerDialog
                 Dim n As TreeNode = node
 
                 Dim inner As TreeNode = n.FirstNode
+                Dim nodeReference As TreeNode = Nothing
 
                 While inner IsNot Nothing
+                    Dim nextInner As TreeNode = inner.NextNode
                     ''TABLE DOESNT HAVE THE PROPER RELATION ENTRY
                     Select Case relation.Item1
                         Case Rennovex.Tables.RennovexTable.BitWord, Rennovex.Tables.RennovexTable.BitArray, Rennovex.Tables.RennovexTable.DataType
@@ -604,18 +609,20 @@ Public Class ArchiveViewerDialog
                             End If
 
                             ''MOVE node with relationship key to its parent
-                            parent.Nodes.Remove(inner)
+                            n.Nodes.Remove(inner)
 
-                            Dim nodeReference As New TreeNode
-                            nodeReference.Tag = relation.Item1.ToString
-                            nodeReference.Text = String.Concat(relation.Item1.ToString, " (0)")
-                            nodeReference.ImageKey = "table"
-                            parent.Nodes.Add(nodeReference)
+                            If nodeReference Is Nothing Then
+                                nodeReference = New TreeNode
+                                nodeReference.Tag = relation.Item1.ToString
+                                nodeReference.Text = String.Concat(relation.Item1.ToString, " (0)")
+                                nodeReference.ImageKey = "table"
+                                parent.Nodes.Add(nodeReference)
+                            End If
 
                             nodeReference.Nodes.Add(inner)
                     End Select
 
-                    inner = inner.NextNode
+                    inner = nextInner
                     Application.DoEvents()
                 End While
                 node = node.NextNode()
@@ -624,15 +631,15 @@ Public Class ArchiveViewerDialog
     End Sub
 
     ''' <summary>
-    ''' The table name is parsed from the node text, so this must run while the text is still the
-    ''' bare enum name. It then appends the direct child count: "Reference" with 12 entries becomes
-    ''' "Reference (12)". A table with no entry gets " (0)".
+    ''' The table name is parsed from the node's Tag. The text becomes its first word and the direct
+    ''' child count: "Reference" with 12 entries becomes "Reference (12)", as does a node of
+    ''' ReloadRelations whose text ends in " (0)". A table with no entry gets " (0)".
     ''' </summary>
     Private Shared Sub ReloadEntries(ByVal arch As Archive, ByVal parent As TreeNode)
         ''FILL TABLE NODES
         For Each tnTable As TreeNode In parent.Nodes
             ''REFERENCE AN ENTRY
-            Dim reference As ArchiveEntry = arch.GetArchiveEntry(CType(System.Enum.Parse(GetType(Rennovex.Tables.RennovexTable), tnTable.Text), Rennovex.Tables.RennovexTable))
+            Dim reference As ArchiveEntry = arch.GetArchiveEntry(ParseTable(tnTable.Tag))
             tnTable.Tag = ParseTable(tnTable.Tag).ToString
             tnTable.ImageKey = "table"
 
@@ -643,7 +650,7 @@ Public Class ArchiveViewerDialog
             End If
 
             ''SHELL TABLE NODES
-            tnTable.Text = String.Concat(tnTable.Text, " (", tnTable.GetNodeCount(False).ToString(), ")")
+            tnTable.Text = String.Concat(tnTable.Text.Split(" "c).First, " (", tnTable.GetNodeCount(False).ToString(), ")")
             For Each tnRecord As TreeNode In tnTable.Nodes
                 Dim field As String = tnRecord.Text
 
@@ -794,8 +801,8 @@ Public Class ArchiveViewerDialog
 
     ''' <summary>
     ''' The reference tab is selected and messages pumped before refViewer.SelectObject, so the
-    ''' tab's controls are shown first. Tree nodes are matched with Is, by reference identity, so
-    ''' obj must be the very object stored in a Tag. An equal value boxed separately does not match.
+    ''' tab's controls are shown first. Tree nodes are matched with Object.Equals, so a reference id
+    ''' boxed anew matches the Tag that holds the same id; objects match by identity.
     ''' </summary>
     Private Sub SelectObject(ByVal obj As Object)
         If tabMain.SelectedTab Is tpReference Then
@@ -814,7 +821,7 @@ Public Class ArchiveViewerDialog
     End Sub
 
     Private Function SelectObject(ByVal node As TreeNode, ByVal obj As Object) As Boolean
-        If node.Tag Is obj Then
+        If Object.Equals(node.Tag, obj) Then
             tvArchive.SelectedNode = node
             Return True
         Else

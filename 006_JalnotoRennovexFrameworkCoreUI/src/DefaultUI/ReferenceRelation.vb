@@ -118,10 +118,10 @@ Friend Partial Class ReferenceRelation
     Dim path As GraphicsPath
     Dim pI As New PenInfo
 
-    '~~ Get head and tail points
-    p1 = Me.m_Table1.Location
+    '~~ Get head and tail points, in this control's coordinates
+    p1 = Me.m_Table1.Location - New Size(Me.Location)
     Me.m_LeftTop = p1.X > .5
-    p2 = Me.m_Table2.Location
+    p2 = Me.m_Table2.Location - New Size(Me.Location)
 
     '~~ Get explicit waypoints
     If Me.m_Table1.ReferenceType.IsOutgoingReference Then
@@ -147,11 +147,12 @@ Friend Partial Class ReferenceRelation
     If Me.m_Table2.ReferenceType.IsOutgoingReference Then
       'Line from Middle1 to Link1 => Link2 to Middle2
       Dim p21 As Point
-      p1.X += Me.m_Table1.ReferenceType.LeftOffset
+      ' The offsets are added once, here only when the branch above has not added them.
+      If Not Me.m_Table1.ReferenceType.IsOutgoingReference Then p1.X += Me.m_Table1.ReferenceType.LeftOffset
       p21 = p1
       p21.X += ReferenceTypeInfo.BREAK_LENGTH
       Dim p12 As Point
-      p2.X += Me.m_Table2.ReferenceType.LeftOffset
+      If Not Me.m_Table1.ReferenceType.IsOutgoingReference Then p2.X += Me.m_Table2.ReferenceType.LeftOffset
       p12 = p2
       p12.X -= ReferenceTypeInfo.BREAK_LENGTH
 

@@ -10,6 +10,7 @@ Partial Friend Class ReferenceTable
   Private m_Table As Common.Table
   Private m_TableType As ReferenceType
   Private m_StartPoint As Point
+  Private m_ExpandedHeight As Integer
 
 #End Region
 
@@ -86,8 +87,9 @@ Partial Friend Class ReferenceTable
   End Property
 
   ''' <summary>
-  ''' There is no backing field. The state is read from the grid height, and the setter refreshes
-  ''' only when that state differs, autosizing the columns first when it expands.
+  ''' There is no backing field. The state is read from the grid height, and the setter acts only
+  ''' when that state differs: collapsing shrinks the control to its header (the grid fills the
+  ''' rest), expanding autosizes the columns and restores the height it had before collapsing.
   ''' </summary>
   Public Property Collapsed() As Boolean
     Get
@@ -99,6 +101,8 @@ Partial Friend Class ReferenceTable
 
       If Me.Collapsed <> Value Then
         If Not Value Then Me.AutoSizeContent()
+        If Value Then Me.m_ExpandedHeight = Me.Height
+        Me.Height = IIf(Value, Me.Height - Me.gridData.Height, Me.m_ExpandedHeight)
         Me.Refresh()
       End If
     End Set
@@ -235,10 +239,12 @@ Partial Friend Class ReferenceTable
     Me.gridData.Font = Me.Font
 
     If Me.ReferenceType IsNot Nothing AndAlso Me.gridData.Columns.Count > 1 Then
-      Me.gridData.Columns(0).MinimumWidth = MeasureDisplayStringWidth(Me.CreateGraphics, _
-          Me.ReferenceType.LinkColumn.Trim, Me.Font)
-      Me.gridData.Columns(1).MinimumWidth = MeasureDisplayStringWidth(Me.CreateGraphics,
-          Me.ReferenceType.TypeColumn.Trim, Me.Font)
+      Using g As Graphics = Me.CreateGraphics
+        Me.gridData.Columns(0).MinimumWidth = MeasureDisplayStringWidth(g, _
+            Me.ReferenceType.LinkColumn.Trim, Me.Font)
+        Me.gridData.Columns(1).MinimumWidth = MeasureDisplayStringWidth(g,
+            Me.ReferenceType.TypeColumn.Trim, Me.Font)
+      End Using
     End If
     CType(Me.gridData, ISupportInitialize).BeginInit()
     Me.gridData.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells

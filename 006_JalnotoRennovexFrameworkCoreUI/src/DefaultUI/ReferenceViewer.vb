@@ -163,13 +163,17 @@ Public Partial Class ReferenceViewer
   End Sub
 
   ''' <summary>
-  ''' All existing child controls are removed, then one ReferenceTable is created for each related
+  ''' All existing child controls are disposed, then one ReferenceTable is created for each related
   ''' table, starting with the primary table.
   ''' </summary>
   Protected Overridable Sub UpdateReferences()
     If Me.Archive Is Nothing OrElse Me.PrimaryTable Is Nothing Then Exit Sub
 
     Me.SuspendLayout()
+    ' The old table controls are released, not only removed.
+    For Each c As Control In Me.Controls.Cast(Of Control)().ToArray()
+      c.Dispose()
+    Next
     Me.Controls.Clear()
 
     Dim allTable, showTable As New List(Of Common.Table)
@@ -180,7 +184,10 @@ Public Partial Class ReferenceViewer
     Dim tbl As Common.Table
     showTable.AddRange(Me.PrimaryTable.ReferenceFrom)
     Dim relationList As List(Of ReferenceTable) = New List(Of ReferenceTable)
-    For i As Integer = 1 To showTable.Count
+    ' showTable grows while it is walked, so the bound is read on every pass.
+    Dim i As Integer = 0
+    Do While i < showTable.Count
+      i += 1
       tbl = showTable.Item(i - 1)
       ' Every control gets its own new ReferencedThroughReferenceType instance.
       relationList.Add(ReferenceViewer.NewTable(tbl, New Common.ReferencedThroughReferenceType))
@@ -202,7 +209,7 @@ Public Partial Class ReferenceViewer
       For Each tblRefBy As Common.Table In refBy
         If Not showTable.Contains(tblRefBy) Then showTable.Add(tblRefBy)
       Next
-    Next
+    Loop
 
     Me.Controls.AddRange(relationList.ToArray)
 
@@ -213,8 +220,9 @@ Public Partial Class ReferenceViewer
 
   Private Shared Function NewTable(ByVal tbl As Common.Table, ByVal type As ReferenceType) As ReferenceTable
     Dim ctrl As New ReferenceTable
-    ctrl.Table = tbl
+    ' The Table setter builds the rows with the reference type's column names.
     ctrl.ReferenceType = type
+    ctrl.Table = tbl
     Return ctrl
   End Function
 

@@ -102,7 +102,8 @@ Namespace Model
             If (String.IsNullOrEmpty(Path.GetDirectoryName(value))) Then
                ' A bare file name keeps the previous directory. Example: stored "C:\data\a.xml"
                ' and new value "b.xml" give "C:\data\b.xml".
-               m_LastFile = CStr(CommonUIOperation.IsNull(Path.GetDirectoryName(m_LastFile), "") + System.IO.Path.DirectorySeparatorChar + value)
+               ' Without a stored directory the bare name stays relative.
+               m_LastFile = Path.Combine(CStr(CommonUIOperation.IsNull(Path.GetDirectoryName(m_LastFile), "")), value)
             Else
                ' A value with its own directory replaces the stored path completely.
                m_LastFile = value
@@ -276,6 +277,11 @@ Namespace Model
             Return ""
          End Function
 
+         Protected Overridable Function GetPattern(ByVal col As Column) As String
+            ' The structure holds no pattern; a subclass may supply one
+            Return ""
+         End Function
+
 #Region "IDisposable Support"
          ' IDisposable
          Public Sub Dispose() Implements IDisposable.Dispose
@@ -386,11 +392,11 @@ Namespace Model
             Dim sb As New Text.StringBuilder
 
             ' Build the table header
-            sb.Append("    <column")
+            sb.Append("    <column>")
 
-            ' Write the name if requested
+            ' Write the description (the column's comment) if requested
             If (friendlyName) Then
-               sb.Append(BuildTableMember(""">", col.Name, "</desc>"))
+               sb.Append(BuildTableMember("<desc>", col.Comment, "</desc>"))
             End If
 
             If (name) Then
@@ -406,12 +412,16 @@ Namespace Model
                sb.Append(BuildTableMember("<type>", GetDataType(col), "</type>"))
             End If
 
+            If (pattern) Then
+               sb.Append(BuildTableMember("<pattern>", GetPattern(col), "</pattern>"))
+            End If
+
             If (flags) Then
                sb.Append(BuildTableMember("<flags>", GetFlags(col), "</flags>"))
             End If
 
-            ' The element is self-closing; the members are appended in front of "/>".
-            sb.Append("/>")
+            ' The members are child elements between the open and the close tag.
+            sb.Append("</column>")
             Return sb.ToString()
          End Function
 

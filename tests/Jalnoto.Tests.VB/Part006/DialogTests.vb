@@ -239,6 +239,93 @@ Namespace Part006
             Assert.Contains("<td>Beispiel</td>", preview)
         End Sub
 
+        ''' <summary>
+        ''' Reference tables: the rows of Reference point at DataType rows 1 and 2 (its column
+        ''' Reference), DataType belongs to BitWord, which has no rows.
+        ''' </summary>
+        Private Shared Function WriteReferenceArchive(ByVal file As String) As String
+            Using arch As New Archive
+                arch.LoadStructure("<structure>" &
+                    "<table name=""Reference""><column name=""REFERENCE_TEXT"" type=""String"" length=""20"" /><column name=""REFERENCE_ID"" type=""Int"" /><column name=""Reference"" type=""Int"" /></table>" &
+                    "<table name=""DataType""><column name=""REFERENCE_TEXT"" type=""String"" length=""20"" /><column name=""REFERENCE_ID"" type=""Int"" /><column name=""BitWord"" type=""Int"" /></table>" &
+                    "<table name=""BitWord""><column name=""REFERENCE_TEXT"" type=""String"" length=""20"" /><column name=""REFERENCE_ID"" type=""Int"" /></table>" &
+                    "<relation name=""ReferenceType"" parent=""DataType"" child=""Reference""><key parent=""REFERENCE_ID"" child=""Reference"" /></relation>" &
+                    "<relation name=""TypeWord"" parent=""BitWord"" child=""DataType""><key parent=""REFERENCE_ID"" child=""BitWord"" /></relation>" &
+                    "</structure>")
+                For Each name As String In New String() {"Reference", "DataType"}
+                    Dim ds As New DataSet("RennovexData")
+                    Dim dt As DataTable = arch.Tables.Find(name).CreateDataTable()
+                    ds.Tables.Add(dt)
+                    For i As Integer = 1 To 3
+                        dt.Rows.Add(name & i, If(name = "Reference", 10 + i, i), If(name = "Reference", CObj(2 - i Mod 2), DBNull.Value))
+                    Next
+                    Dim sw As New StringWriter
+                    ds.WriteXml(sw, XmlWriteMode.WriteSchema)
+                    arch.AddDataEx(sw.ToString(), name, name)
+                Next
+                arch.SaveToFile(file)
+            End Using
+            Return file
+        End Function
+
+        <Fact>
+        Public Sub ArchiveViewer_ReferencedEntriesAreGroupedOnce()
+            Dim file As String = WriteReferenceArchive(Path.Combine(Path.GetTempPath(), "Part006Reference.smx"))
+            Dim tree As New List(Of String)
+            Dim rows As Integer = -1
+
+            Using dlg As New RecordingArchiveViewer
+                OnShown(Sub(frm)
+                            Dim tv As TreeView = FindControl(Of TreeView)(frm, "tvArchive")
+                            For Each n As TreeNode In tv.Nodes(0).Nodes
+                                tree.Add(n.Text)
+                            Next
+                            ' The DataType entry no Reference row points at.
+                            tv.SelectedNode = tv.Nodes(0).Nodes(1).Nodes(0)
+                            rows = FindControl(Of DataGridView)(frm, "gridData").RowCount
+                        End Sub)
+                dlg.ShowDialog(Nothing, New RennovexFramework(New Part007.Part007Storage), New Archive With {.Path = file})
+                Assert.Empty(dlg.Errors)
+            End Using
+
+            ' DataType 1 and 2 are moved together under one Reference node, DataType 3 stays.
+            Assert.Equal(New String() {"Reference (3)", "DataType (1)", "Reference (2)"}, tree.Take(3).ToArray())
+            Assert.Equal(3, rows)
+        End Sub
+
+        <Fact>
+        Public Sub ArchiveViewer_ReferenceDiagramShowsTablesReachedThroughOthers()
+            Dim file As String = WriteReferenceArchive(Path.Combine(Path.GetTempPath(), "Part006Diagram.smx"))
+            Dim tables As New List(Of Control)
+            Dim heights As New List(Of Integer)
+
+            Using dlg As New RecordingArchiveViewer
+                OnShown(Sub(frm)
+                            Dim tv As TreeView = FindControl(Of TreeView)(frm, "tvArchive")
+                            ' The structure's table Reference, which refers to DataType, which refers to BitWord.
+                            Dim group As TreeNode = tv.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) TypeOf n.Tag Is TableCollection)
+                            tv.SelectedNode = group.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "Reference")
+                            tables.AddRange(FindControl(Of Control)(frm, "refViewer").Controls.Cast(Of Control)())
+                            ' A double-click on the table's name collapses it, a second one expands it again.
+                            Dim header As Control = tables(0).Controls.Cast(Of Control)().First(Function(c) TypeOf c Is Panel)
+                            Dim name As Control = header.Controls.Cast(Of Control)().First(Function(c) c.Text = "Reference")
+                            Dim doubleClick As Reflection.MethodInfo = GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                            heights.Add(tables(0).Height)
+                            doubleClick.Invoke(name, New Object() {EventArgs.Empty})
+                            heights.Add(tables(0).Height)
+                            doubleClick.Invoke(name, New Object() {EventArgs.Empty})
+                            heights.Add(tables(0).Height)
+                        End Sub)
+                dlg.ShowDialog(Nothing, New RennovexFramework(New Part007.Part007Storage), New Archive With {.Path = file})
+                Assert.Empty(dlg.Errors)
+            End Using
+
+            Assert.Equal(3, tables.Count)
+            Assert.Equal(3, tables.Select(Function(t) t.Location).Distinct().Count())
+            Assert.True(heights(1) < heights(0))
+            Assert.Equal(heights(0), heights(2))
+        End Sub
+
         <Fact>
         Public Sub ArchiveViewer_NonArchiveFile_ShowsInvalidFileMessage()
             Dim file As String = Path.Combine(Path.GetTempPath(), "Part006NoArchive.smx")
