@@ -34,6 +34,8 @@ Namespace Debug
             viewer.ShowFile(lastTransform)
             ' ShowDialog is modal, so the transform step waits until the viewer window is closed.
             viewer.ShowDialog()
+            ' A form shown with ShowDialog is not disposed when it closes.
+            viewer.Dispose()
             ' The incoming result goes on unchanged, and profile and data are not touched.
             Return lastTransform
         End Function

@@ -91,6 +91,16 @@ Partial Public Class ProfileFilterEditor
     End Sub
 
     Private Sub bgLoad_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgLoad.RunWorkerCompleted
+        ' A form closed during the load binds nothing and releases the archive loaded for it.
+        If Me.IsDisposed Then
+            If e.Error Is Nothing Then DirectCast(e.Result, RebuildResult).Archive.Dispose()
+            Exit Sub
+        End If
+        ' A failed load leaves the grid unbound and shows its error in the status bar.
+        If e.Error IsNot Nothing Then
+            tslState.Text = e.Error.GetBaseException().Message
+            Exit Sub
+        End If
         Dim res = TryCast(e.Result, RebuildResult)
         ' m_Archive must be set before the grid is bound, because the check handlers and
         ' SaveFilterRules look up tables in it.
@@ -111,10 +121,11 @@ Partial Public Class ProfileFilterEditor
         ' Before loading finishes there is no DataSource, so typing is ignored.
         Dim data = DirectCast(gridData.DataSource, DataView)
         If data IsNot Nothing Then
-            ' Quotes are doubled for the RowFilter literal. Every word must occur in TABLE_NAME.
+            ' Quotes are doubled for the RowFilter literal, and the wildcards and brackets are put
+            ' in brackets, so they match as themselves. Every word must occur in TABLE_NAME.
             ' For example, "ord item" becomes TABLE_NAME LIKE '%ord%' AND TABLE_NAME LIKE
             ' '%item%'.
-            Dim txt = txFilter.Text.Trim.Replace("'", "''")
+            Dim txt = System.Text.RegularExpressions.Regex.Replace(txFilter.Text.Trim, "[\[\]*%]", "[$0]").Replace("'", "''")
             If txt.Length > 0 Then
                 Dim tmp() As String = Split(txt)
                 Dim filter = String.Format("TABLE_NAME LIKE '%{0}%'", String.Join("%' AND TABLE_NAME LIKE '%", tmp))
@@ -145,6 +156,8 @@ Partial Public Class ProfileFilterEditor
     End Sub
 
     Private Sub gridData_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles gridData.CellValueChanged
+        ' A header cell (row -1) has no row behind it.
+        If e.RowIndex < 0 Then Exit Sub
         Dim row = DirectCast(gridData.Rows(e.RowIndex).DataBoundItem, DataRowView).Row
         ' Commits the row edit, so the saves and the count, which read the table, see the new value.
         Me.BindingContext(gridData.DataSource).EndCurrentEdit()
@@ -304,11 +317,16 @@ Partial Public Class ProfileFilterEditor
     End Sub
 
     Private Sub SaveFilterRules(ByVal data As DataView)
+        ' The checked rows are taken here, on the thread that edits them, and each save waits for
+        ' the one before (also one that failed), so the newest selection is written last.
+        Dim rows = data.Table.Select("CHECKED = True")
+        Dim previous = m_SaveTask
         m_SaveTask = Task.Factory.StartNew(Sub()
+                                  If previous IsNot Nothing Then Task.WaitAny(previous)
                                   ' Runs on a thread-pool task. The config is rebuilt from every
-                                  ' row with CHECKED > 0. TableType is copied when m_Archive has a
+                                  ' checked row. TableType is copied when m_Archive has a
                                   ' table with the same catalog, schema and name.
-                                  Me.Profile.DataFilter.Config = ProfileFilterWorker.CreateConfig(data.Table.Select("CHECKED > 0").Select(Function(r) As Table
+                                  Me.Profile.DataFilter.Config = ProfileFilterWorker.CreateConfig(rows.Select(Function(r) As Table
                                                                                                                                               Dim tbl = New Table() With {.CatalogName = DirectCast(r("TABLE_CAT"), String), _
                                                                                                                                                                           .Schema = DirectCast(r("TABLE_SCHEMA"), String), _
                                                                                                                                                                           .Name = DirectCast(r("TABLE_NAME"), String)}

@@ -182,6 +182,34 @@ Namespace Part005
             Assert.Contains("<root>shown</root>", shown)
         End Sub
 
+        ''' <summary>A profile whose first filter write is slow, as on a busy machine.</summary>
+        Private NotInheritable Class SlowFilterProfile
+            Inherits ProfileConfiguration
+
+            Public ReadOnly Started As New Threading.ManualResetEventSlim()
+            Public ReadOnly Written As New Threading.ManualResetEventSlim()
+            Private m_Writes As Integer
+
+            Public Sub New(ByVal framework As RennovexFramework)
+                MyBase.New(framework)
+            End Sub
+
+            Public Overrides Property Item(ByVal section As String, ByVal key As String) As String
+                Get
+                    Return MyBase.Item(section, key)
+                End Get
+                Set(ByVal value As String)
+                    Dim first = key = c_KeyDataFilter AndAlso Threading.Interlocked.Increment(m_Writes) = 1
+                    If first Then
+                        Started.Set()
+                        Threading.Thread.Sleep(500)
+                    End If
+                    MyBase.Item(section, key) = value
+                    If first Then Written.Set()
+                End Set
+            End Property
+        End Class
+
         <Fact>
         Public Sub FilterDesigner_ListsTablesAndStoresCheckedOnOK()
             Dim db = Path.Combine(m_Dir, "demo.db")
@@ -190,7 +218,7 @@ Namespace Part005
                 cmd.CommandText = "CREATE TABLE Patient (ID INTEGER PRIMARY KEY, Name TEXT); CREATE TABLE Termin (ID INTEGER PRIMARY KEY, Datum TEXT)"
                 cmd.ExecuteNonQuery()
             End Using
-            Dim profile As New ProfileConfiguration(New RennovexFramework(storage))
+            Dim profile As New SlowFilterProfile(New RennovexFramework(storage))
             Dim listed As New List(Of String)
             Using tm = New WhenShown(Of RennovexId.ProfileFilterEditor)(
                 Sub(f)
@@ -201,18 +229,53 @@ Namespace Part005
                         Application.DoEvents()
                         Threading.Thread.Sleep(20)
                     End While
-                    For Each r As DataRowView In DirectCast(grid.DataSource, DataView)
+                    Dim view = DirectCast(grid.DataSource, DataView)
+                    For Each r As DataRowView In view
                         listed.Add(CStr(r("TABLE_NAME")))
-                        If CStr(r("TABLE_NAME")) = "Termin" Then r("CHECKED") = True
                     Next
+                    ' The first save is still running when the selection changes to Termin alone.
+                    grid.Rows(listed.IndexOf("Patient")).Cells("CHECKED").Value = True
+                    Assert.True(profile.Started.Wait(5000))
+                    grid.Rows(listed.IndexOf("Patient")).Cells("CHECKED").Value = False
+                    grid.Rows(listed.IndexOf("Termin")).Cells("CHECKED").Value = True
+                    ' A wildcard or bracket inside a word is searched as it is.
+                    Dim search = f.Controls.Find("txFilter", True)(0)
+                    search.Text = "Ter*min [x"
+                    Assert.Equal(0, view.Count)
+                    search.Text = String.Empty
                     DirectCast(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
                 End Sub)
                 Using designer As New RennovexId.ProfileDataFilter()
                     Assert.True(designer.EditFilter(Nothing, profile))
                 End Using
             End Using
+            Assert.True(profile.Written.Wait(5000))
             Assert.Contains("Patient", listed)
             Assert.Equal({"Termin"}, profile.DataFilter.Config.ValidatedTables.Select(Function(t) t.Name).ToArray())
+        End Sub
+
+        <Fact>
+        Public Sub FilterDesigner_ShowsAFailedLoadInItsStatusBar()
+            ' The database's folder is missing, so the worker cannot open it.
+            Dim storage As New SqliteConnectionStorage(Path.Combine(m_Dir, "missing", "demo.db"))
+            Dim expected = Assert.ThrowsAny(Of Exception)(Sub() storage.CreateConnection()).Message
+            Dim state As String = Nothing
+            Using tm = New WhenShown(Of RennovexId.ProfileFilterEditor)(
+                Sub(f)
+                    Dim label = DirectCast(f.Controls.Find("ssMain", True)(0), StatusStrip).Items("tslState")
+                    Dim watch = Stopwatch.StartNew()
+                    While label.Text <> expected AndAlso watch.ElapsedMilliseconds < 10000
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(20)
+                    End While
+                    state = label.Text
+                    DirectCast(f.Controls.Find("cmdCancel", True)(0), Button).PerformClick()
+                End Sub)
+                Using designer As New RennovexId.ProfileDataFilter()
+                    Assert.False(designer.EditFilter(Nothing, New ProfileConfiguration(New RennovexFramework(storage))))
+                End Using
+            End Using
+            Assert.Equal(expected, state)
         End Sub
 
         <Fact>
