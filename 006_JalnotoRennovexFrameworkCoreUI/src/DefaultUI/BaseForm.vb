@@ -124,6 +124,8 @@ Public Class BaseForm
         ' Restored before the Load handlers run, so what they set is not undone
         RestoreSettings()
         MyBase.OnLoad(e)
+        ' Closing stops the date timer; a form shown again starts it again
+        tmDate.Enabled = True
         UpdateDate()
     End Sub
 

@@ -54,8 +54,13 @@ Namespace DefaultUI
         End Sub
 
         Protected Overrides Sub OnParse(ByVal cevent As ConvertEventArgs)
-            ' Parsing applies the same not-null test to the control's value.
-            cevent.Value = Not (IsDBNull(cevent.Value) OrElse cevent.Value Is Nothing)
+            ' False clears the value (DBNull). True cannot give a value back, so the data source
+            ' keeps the one it holds.
+            If CBool(cevent.Value) Then
+                cevent.Value = BindingManagerBase.GetItemProperties().Find(BindingMemberInfo.BindingField, True).GetValue(BindingManagerBase.Current)
+            Else
+                cevent.Value = DBNull.Value
+            End If
         End Sub
 #End Region
 

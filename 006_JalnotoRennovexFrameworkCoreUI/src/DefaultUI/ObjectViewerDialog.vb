@@ -247,7 +247,8 @@ Partial Public Class ObjectViewerDialog
         If String.IsNullOrEmpty(txSearch.WatermarkText) Then
             startFromNode = tvObject.SelectedNode
             searchCriteria = CType(txSearch.Text, String)
-            found = SearchNextNode(startFromNode, searchCriteria, True)
+            ' Without a selected node the search starts at the root, which is checked as well
+            found = SearchNextNode(If(startFromNode, tvObject.Nodes(0)), searchCriteria, startFromNode IsNot Nothing)
         Else
             ' ReloadObject always adds exactly one root, so Nodes(0) exists once the dialog has
             ' been shown.
@@ -265,7 +266,8 @@ Partial Public Class ObjectViewerDialog
 
     ''' <summary>
     ''' Depth-first search. With ignoreCurrentNode the start node itself is skipped but its subtree
-    ''' is still searched; calls with False stop after their own subtree.
+    ''' is still searched, and the search goes on with the nodes after it; calls with False stop
+    ''' after their own subtree.
     ''' </summary>
     Private Shared Function SearchNextNode(ByVal currentNode As TreeNode, _
                                            ByVal criteria As String, _
@@ -280,7 +282,7 @@ Partial Public Class ObjectViewerDialog
             End If
 
             For Each n As TreeNode In node.Nodes
-                Dim res As TreeNode = SearchNextNode(n, criteria, ignoreCurrentNode)
+                Dim res As TreeNode = SearchNextNode(n, criteria, False)
                 If res IsNot Nothing Then
                     Return res
                 End If
@@ -291,13 +293,19 @@ Partial Public Class ObjectViewerDialog
             End If
         End If
 
-        Dim parent As TreeNode = If(node IsNot Nothing, node.Parent, Nothing)
+        ' The next node is the next sibling of the node or of its nearest parent that has one, so
+        ' the parent and the nodes before are not searched again.
+        Dim parent As TreeNode = node
+        While parent IsNot Nothing AndAlso parent.NextNode Is Nothing
+            parent = parent.Parent
+        End While
 
         If parent IsNot Nothing Then
-            Return SearchNextNode(parent, criteria, False)
+            If IsMatch(parent.NextNode, criteria) Then Return parent.NextNode
+            Return SearchNextNode(parent.NextNode, criteria, True)
         End If
 
-        ' A top-level node with no match below it wraps the search round to the first root.
+        ' The last node with no match after it wraps the search round to the first root.
         Return SearchNextNode(currentNode.TreeView.Nodes(0), criteria, False)
     End Function
 

@@ -70,17 +70,16 @@ Public Class PlugInChooserDialog
     End Function
 
     ''' <summary>
-    ''' The view must start empty. Then the loop counts list.Count, so 3 plug-ins give NbPlugIns =
-    ''' 3. If items are already present, the count stays 0 and the call throws.
+    ''' The view shows the given list only: the items of an earlier call are removed first. Then the
+    ''' loop counts list.Count, so 3 plug-ins give NbPlugIns = 3.
     ''' </summary>
     Private Sub InitializeList(Of T)(ByVal list As System.Collections.Generic.IList(Of T))
         Dim NbPlugIns As Integer = 0, startItem As Integer
         'Si on a déjà des éléments
         If viewPlugIns.Items.Count > 0 Then
-            'Nous partons de l'idée que ces éléments sont déjà bien ordonnés
-            'De plus, nous avons ajouté une sécurité au niveau de la fonction qui ajoute un plugin et de celle qui change le tri
-            'Nous avons donc, dans la ListView, pour chaque plugin, les mêmes valeurs que dans la liste
-            startItem = list.Count
+            ' Shown again: the items of the earlier call give way to the given list
+            viewPlugIns.Items.Clear()
+            startItem = 0
         Else
             'La ListView est vide,
             'nous démarrons l'ajout du premier élément

@@ -209,9 +209,7 @@ Namespace DefaultUI
       m_CurrentUI = Nothing
 
       If Me.Mode = PlugInType.Communicator Then
-        ' This requires an assigned model; with none, the member access throws
-        ' NullReferenceException. The list's SelectedIndex is passed unchanged and is -1 when
-        ' nothing is selected.
+        ' Reached only with an assigned model and a selected item (checked above).
         Me.m_ProfileModel.CommunicatorStackModel.RemoveAt(Me.SelectedIndex)
       Else
         Me.m_ProfileModel.TransformerStackModel.RemoveAt(Me.SelectedIndex)
@@ -307,7 +305,7 @@ Namespace DefaultUI
       With plugInTable
         .Columns.Add("Identifier")
         .Columns.Add("Name")
-        .Columns.Add("PlugIn")
+        .Columns.Add("PlugIn", GetType(IConfigurablePlugIn))
 
         Dim name As String
         For Each plugIn As IConfigurablePlugIn In list

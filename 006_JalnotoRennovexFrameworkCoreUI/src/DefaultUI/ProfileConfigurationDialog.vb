@@ -128,11 +128,12 @@ Public Class ProfileConfigurationDialog
                 Me.Height = settings.ProfileConfigurationDialogSize.Height
             End If
 
-            ' The saved distance is checked against the form width just restored above, so the
-            ' size has to be applied first. For example, with width 835 and the default minimum
-            ' panel sizes of 25, only 25 to 810 is accepted, because SplitterDistance throws
+            ' The saved distance is checked against the width of the split container, which
+            ' follows the form width just restored above, so the size has to be applied first. For
+            ' example, with a split container 827 wide, a splitter 4 wide and the default minimum
+            ' panel sizes of 25, only 25 to 798 is accepted, because SplitterDistance throws
             ' outside its range.
-            If settings.ProfileConfigurationSplitterDistance >= Me.splitMain.Panel1MinSize AndAlso settings.ProfileConfigurationSplitterDistance <= (Me.Width - Me.splitMain.Panel2MinSize) Then
+            If settings.ProfileConfigurationSplitterDistance >= Me.splitMain.Panel1MinSize AndAlso settings.ProfileConfigurationSplitterDistance <= (Me.splitMain.Width - Me.splitMain.Panel2MinSize - Me.splitMain.SplitterWidth) Then
                 Me.splitMain.SplitterDistance = settings.ProfileConfigurationSplitterDistance
             End If
 
@@ -226,35 +227,35 @@ Public Class ProfileConfigurationDialog
 
         binding = New Binding("Text", Me.ViewModel.ModelSource, "PROFILETABLE", True)
 
-        component.DataBindings.Add(binding)
+        ReplaceBinding(component, binding)
 
         'DESCRIPTION
         component = Me.txDescription
 
         binding = New Binding("Text", Me.ViewModel.ModelSource, "PROFILETABLE", True)
 
-        component.DataBindings.Add(binding)
+        ReplaceBinding(component, binding)
 
         'INPUT.IMPORT
         component = Me.lbImport
 
         binding = New Binding("Text", Me.ViewModel.ModelSource, "PROFILETABLE", True)
 
-        component.DataBindings.Add(binding)
+        ReplaceBinding(component, binding)
 
         'INPUT.EXPORT
         component = Me.lbExport
 
         binding = New Binding("Text", Me.ViewModel.ModelSource, "PROFILETABLE", True)
 
-        component.DataBindings.Add(binding)
+        ReplaceBinding(component, binding)
 
         'TRANSFORMSTEP.FILTER
         component = Me.lbFilterPlugIn
 
         binding = New Binding("Text", Me.ViewModel.ModelSource, "PROFILETABLE", True)
 
-        component.DataBindings.Add(binding)
+        ReplaceBinding(component, binding)
 
 
         'PARAMETER
@@ -262,7 +263,7 @@ Public Class ProfileConfigurationDialog
 
         binding = New Binding("DataSource", Me.ViewModel.ModelSource, "PROFILETABLE", True)
 
-        component.DataBindings.Add(binding)
+        ReplaceBinding(component, binding)
 
 
     End Sub

@@ -359,12 +359,14 @@ Partial Public Class WatermarkTextBox
    Private Sub DisplayWatermark()
 
       If (m_Watermark Is Nothing) OrElse (m_Watermark.IsDisposed) Then
+         ' The settings are taken from the label being replaced; a new label has only defaults
+         Dim previous As Label = If( m_Watermark, New Label With {.Text = DefaultWatermarkText, .Font = DefaultWatermarkFont, .ForeColor = DefaultWatermarkForeColor, .BackColor = DefaultWatermarkBackColor} )
          m_Watermark = New Label
          m_Watermark.Parent = Me
-         m_Watermark.Text = Me.WatermarkText
-         m_Watermark.Font = Me.WatermarkFont
-         m_Watermark.ForeColor = Me.WatermarkForeColor
-         m_Watermark.BackColor = Me.WatermarkBackColor
+         m_Watermark.Text = previous.Text
+         m_Watermark.Font = previous.Font
+         m_Watermark.ForeColor = previous.ForeColor
+         m_Watermark.BackColor = previous.BackColor
          m_Watermark.AutoSize = False
          m_Watermark.Dock = DockStyle.Fill
          m_Watermark.TextAlign = ContentAlignment.MiddleLeft

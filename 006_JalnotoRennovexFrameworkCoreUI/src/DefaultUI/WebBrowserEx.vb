@@ -233,6 +233,7 @@ Namespace DefaultUI
             End If
 
             subkey.SetValue(key, value)
+            subkey.Close()
         End Sub
 
         ''' <summary>
@@ -253,6 +254,7 @@ Namespace DefaultUI
 
             If Not subkey Is Nothing Then
                 subkey.DeleteValue(key, False)
+                subkey.Close()
             End If
         End Sub
 

@@ -330,12 +330,13 @@ Namespace ErrorUI
          End If
 
          ' Without an owner the form is modeless and ShowError returns at once; with one it blocks
-         ' until the form closes.
+         ' until the form closes, and is disposed then, as closing does not dispose a modal form.
          If (owner Is Nothing) Then
             frm.Show()
          Else
             ' Show the screen
             frm.ShowDialog(owner)
+            frm.Dispose()
          End If
 
       End Sub

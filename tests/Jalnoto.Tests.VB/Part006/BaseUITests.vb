@@ -142,6 +142,54 @@ Namespace Part006
         End Sub
 
         <Fact>
+        Public Sub BaseForm_DateTimer_UpdatesTheDateLabelEachTimeShown()
+            Dim frm As New BaseForm()
+            Dim updated As New List(Of Boolean)
+            Using frm
+                Dim dateLabel As ToolStripItem = DirectCast(frm.Controls("ssMain"), StatusStrip).Items("tslDate")
+                For i As Integer = 1 To 2
+                    ' Empties the label once shown, then waits up to 3 seconds for the timer to fill it
+                    Dim until As Date = Date.MaxValue
+                    Dim watch As New Timer With {.Interval = 100}
+                    AddHandler watch.Tick, Sub()
+                                               If until = Date.MaxValue Then
+                                                   dateLabel.Text = String.Empty
+                                                   until = Date.Now.AddSeconds(3)
+                                               ElseIf dateLabel.Text.Length > 0 OrElse Date.Now > until Then
+                                                   watch.Dispose()
+                                                   updated.Add(dateLabel.Text.Length > 0)
+                                                   frm.DialogResult = DialogResult.OK
+                                               End If
+                                           End Sub
+                    watch.Start()
+                    frm.ShowDialog()
+                Next
+            End Using
+            Assert.Equal({True, True}, updated.ToArray())
+            Assert.True(frm.IsDisposed)
+        End Sub
+
+        <Fact>
+        Public Sub IsNotNullBinding_UncheckedBox_ClearsTheValue()
+            Dim table As New DataTable
+            table.Columns.Add("Name", GetType(String))
+            table.Rows.Add("Muster")
+            ' The binding is internal to the part
+            Dim bindingType As Type = GetType(BaseForm).Assembly.GetType("Jalnoto.Rennovex.Framework.Core.UI.DefaultUI.IsNotNullBinding")
+            Using frm As New Form, box As New CheckBox
+                frm.Controls.Add(box)
+                Dim binding As Binding = DirectCast(Activator.CreateInstance(bindingType, "Checked", table, "Name"), Binding)
+                box.DataBindings.Add(binding)
+                frm.Show()
+                Assert.True(box.Checked)
+
+                box.Checked = False
+                binding.WriteValue()
+                Assert.True(IsDBNull(table.Rows(0)("Name")))
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ErrorDialog_ShowError_ShowsMessageChainAndData()
             Dim ex As New InvalidOperationException("outer", New InvalidOperationException("middle", New IO.IOException("disk full")))
             WithDefaultFactory(Sub() UIFactory.Singleton.ErrorDialog.ShowError("Saving failed", ex))

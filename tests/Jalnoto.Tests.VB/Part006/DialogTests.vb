@@ -163,24 +163,78 @@ Namespace Part006
         End Sub
 
         <Fact>
-        Public Sub PlugInChooser_ReturnsTheChosenPlugIn()
+        Public Sub PlugInChooser_ReturnsTheChosenPlugInEachTimeShown()
             Dim first As New Part006DialogCommunicator
             Dim second As New Part006DialogCommunicator
-            Dim shown As Integer = 0
+            Dim shown As New List(Of Integer)
+            Dim chosen As New List(Of ICommunicator)
 
-            Dim chosen As ICommunicator
-            Using dlg As New PlugInChooserDialog
-                OnShown(Sub(frm)
-                            Dim view As ListView = FindControl(Of ListView)(frm, "viewPlugIns")
-                            shown = view.Items.Count
-                            view.Items(1).Selected = True
-                            FindControl(Of Button)(frm, "cmdOK").PerformClick()
-                        End Sub)
-                chosen = dlg.ShowDialog(Of ICommunicator)(Nothing, New List(Of ICommunicator) From {first, second})
+            Dim dlg As New PlugInChooserDialog
+            Using dlg
+                For i As Integer = 1 To 2
+                    OnShown(Sub(frm)
+                                Dim view As ListView = FindControl(Of ListView)(frm, "viewPlugIns")
+                                shown.Add(view.Items.Count)
+                                view.Items(1).Selected = True
+                                FindControl(Of Button)(frm, "cmdOK").PerformClick()
+                            End Sub)
+                    chosen.Add(dlg.ShowDialog(Of ICommunicator)(Nothing, New List(Of ICommunicator) From {first, second}))
+                Next
             End Using
 
-            Assert.Equal(2, shown)
-            Assert.Same(second, chosen)
+            Assert.Equal({2, 2}, shown.ToArray())
+            Assert.Equal({second, second}, chosen.ToArray())
+            Assert.True(dlg.IsDisposed)
+        End Sub
+
+        <Fact>
+        Public Sub PlugInList_RemoveRebindsTheListAndNoSelectionDoesNothing()
+            Dim fw As New RennovexFramework(New Part007.Part007Storage)
+            Dim profile As New ProfileConfigurationModel(fw, New ProfileConfiguration(fw) With {.Name = "Daily"}, False)
+            profile.CommunicatorStackModel.Add(New Part006DialogCommunicator)
+            profile.CommunicatorStackModel.Add(New Part006DialogCommunicator)
+
+            Using frm As New Form, list As New PlugInListControl With {.Mode = PlugInListControl.PlugInType.Communicator}
+                frm.Controls.Add(list)
+                frm.Show()
+                ' Without a profile or a selection the buttons change nothing
+                For Each name As String In {"cmdRemove", "cmdUp", "cmdDown"}
+                    DirectCast(list.Controls.Find(name, True).First(), Button).PerformClick()
+                Next
+                list.Model = profile
+                list.SelectedIndex = 1
+                DirectCast(list.Controls.Find("cmdRemove", True).First(), Button).PerformClick()
+
+                Assert.Equal(1, DirectCast(list.Controls.Find("listItems", True).First(), ListBox).Items.Count)
+                Assert.Single(profile.CommunicatorStackModel.PlugIns)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ObjectViewer_SearchGoesOnFromTheSelectedNodeAndWrapsAround()
+            Dim found As New List(Of String)
+            Dim failure As Exception = Nothing
+
+            Using dlg As New ObjectViewerDialog
+                OnShown(Sub(frm)
+                            Try
+                                Dim search As WatermarkTextBox = FindControl(Of WatermarkTextBox)(frm, "txSearch")
+                                search.WatermarkText = String.Empty
+                                search.Text = "alpha"
+                                ' Nothing is selected at first
+                                For i As Integer = 1 To 3
+                                    FindControl(Of Button)(frm, "cmdSearch").PerformClick()
+                                    found.Add(FindControl(Of TreeView)(frm, "tvObject").SelectedNode.Text)
+                                Next
+                            Catch ex As Exception
+                                failure = ex
+                            End Try
+                        End Sub)
+                dlg.ShowDialog(Nothing, New RennovexFramework(New Part007.Part007Storage), New List(Of String) From {"alpha", "beta", "alpha2"})
+            End Using
+
+            Assert.Null(failure)
+            Assert.Equal({"[0] alpha", "[2] alpha2", "[0] alpha"}, found.ToArray())
         End Sub
 
         Private Shared Function WriteArchive(ByVal file As String) As String
