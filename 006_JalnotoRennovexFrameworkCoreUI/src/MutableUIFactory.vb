@@ -14,8 +14,6 @@ Public MustInherit Class MutableUIFactory
 	End Sub
 
 	Public Sub UnregisterUI(ByVal interfaceType As Type, ByVal implementationType As Type)
-		' Another implementation registered for the interface stays
-		If GetImplementation(interfaceType) IsNot implementationType Then Return
 		SetImplementation(interfaceType, Nothing)
 	End Sub
 

@@ -360,7 +360,7 @@ Partial Public Class WatermarkTextBox
 
       If (m_Watermark Is Nothing) OrElse (m_Watermark.IsDisposed) Then
          ' The settings are taken from the label being replaced; a new label has only defaults
-         Dim previous As Label = If( m_Watermark, New Label With {.Text = DefaultWatermarkText, .Font = DefaultWatermarkFont, .ForeColor = DefaultWatermarkForeColor, .BackColor = DefaultWatermarkBackColor} )
+         Dim previous As Label = If(m_Watermark, New Label With {.Text = DefaultWatermarkText, .Font = DefaultWatermarkFont, .ForeColor = DefaultWatermarkForeColor, .BackColor = DefaultWatermarkBackColor})
          m_Watermark = New Label
          m_Watermark.Parent = Me
          m_Watermark.Text = previous.Text
