@@ -191,7 +191,6 @@ Public Partial Class ReferenceViewer
       tbl = showTable.Item(i - 1)
       ' Every control gets its own new ReferencedThroughReferenceType instance.
       relationList.Add(ReferenceViewer.NewTable(tbl, New Common.ReferencedThroughReferenceType))
-      relationList(relationList.Count - 1).Table = tbl
       ' Room for the header and one line per column.
       relationList(relationList.Count - 1).Size = New Size(260, Math.Min(320, (tbl.Columns.Count + 2) * (Me.Font.Height + 6) + 24))
       AddHandler relationList(relationList.Count - 1).DoubleClick, AddressOf Me.table_DoubleClick
