@@ -1,12 +1,10 @@
 #!/usr/bin/env bash
-# Builds every part in the build (InParts in Directory.Build.props), the examples and the tests.
+# Builds every part (src/), the examples and the tests.
 #   ./build.sh         build
 #   ./build.sh test    build, then run all tests under Mono in an Xvfb display
 set -euo pipefail
 cd "$(dirname "$0")"
-parts=$(sed -n 's:.*<InParts>\(.*\)</InParts>.*:\1:p' Directory.Build.props | tr ',;' '  ')
-projects="tests/Jalnoto.Tests.VB/Jalnoto.Tests.VB.vbproj tests/Jalnoto.Tests.CS/Jalnoto.Tests.CS.csproj"
-for n in $parts; do projects="$projects $(ls ${n}_*/src/*.??proj)"; done
+projects="tests/Jalnoto.Tests.VB/Jalnoto.Tests.VB.vbproj tests/Jalnoto.Tests.CS/Jalnoto.Tests.CS.csproj $(ls src/*/*.??proj)"
 for e in examples/*/; do [ -d "$e" ] && projects="$projects $(ls $e*.??proj)"; done
 for p in $projects; do dotnet build "$p" -nologo -v q -clp:ErrorsOnly; done
 [ "${1:-}" = test ] || exit 0

@@ -1,4 +1,4 @@
--- Stand-in for the demo database (an Access .mdb file) that the DemoDB integration (part 009)
+-- Stand-in for the demo database (an Access .mdb file) that the DemoDB integration
 -- opens: the same tables as SQLite SQL, for the Access-engine stand-in stubs/JetOleDb.
 -- Make a fresh database file (from the repository root):
 --   rm -f demo.mdb && sqlite3 demo.mdb < stubs/DemoDB/demo.sql

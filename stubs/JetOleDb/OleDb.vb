@@ -1,7 +1,7 @@
 ' Stand-in for the Access database engine: System.Data.OleDb with the "Microsoft.Jet.OLEDB.4.0" /
 ' "Microsoft.ACE.OLEDB.12.0" provider, which Mono does not implement (every OleDb constructor
 ' throws "OleDb is not implemented"). The "mdb" file is a SQLite database, opened through
-' Mono.Data.Sqlite. Only what the DemoDB integration (part 009, StorageHandler) calls is here.
+' Mono.Data.Sqlite. Only what the DemoDB integration (StorageHandler) calls is here.
 '
 ' The types are public in the GLOBAL namespace, so the integration's unqualified names bind to them
 ' before its "Imports System.Data.OleDb" is looked at.
