@@ -127,8 +127,7 @@ Partial Public Class ProfileFilterEditor
             ' '%item%'.
             Dim txt = System.Text.RegularExpressions.Regex.Replace(txFilter.Text.Trim, "[\[\]*%]", "[$0]").Replace("'", "''")
             If txt.Length > 0 Then
-                Dim tmp() As String = Split(txt)
-                Dim filter = String.Format("TABLE_NAME LIKE '%{0}%'", String.Join("%' AND TABLE_NAME LIKE '%", tmp))
+                Dim filter = String.Format("TABLE_NAME LIKE '%{0}%'", String.Join("%' AND TABLE_NAME LIKE '%", Split(txt)))
                 data.RowFilter = filter
             Else
                 data.RowFilter = String.Empty
@@ -355,7 +354,7 @@ Partial Public Class ProfileFilterEditor
 
         End If
         ' Saving reads the whole table, so rows hidden by the search filter are saved too.
-        SaveFilterRules(CType(row.Table.DefaultView, DataView))
+        SaveFilterRules(row.Table.DefaultView)
     End Sub
 
     Private Sub CheckParents(ByVal row As DataRow)
