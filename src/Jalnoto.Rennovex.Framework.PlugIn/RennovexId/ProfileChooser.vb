@@ -46,8 +46,8 @@ Public Class ProfileChooser
     End Sub
 
     Private Sub LoadData()
-        For Each str As String In ProfileInformation.GetProfileNames(Connection)
-            cbProfiles.Items.Add(str)
+        For Each name As String In ProfileInformation.GetProfileNames(Connection)
+            cbProfiles.Items.Add(name)
         Next
     End Sub
 

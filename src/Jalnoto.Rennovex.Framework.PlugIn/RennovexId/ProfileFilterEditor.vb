@@ -329,9 +329,9 @@ Partial Public Class ProfileFilterEditor
                                                                                                                                               Dim tbl = New Table() With {.CatalogName = DirectCast(r("TABLE_CAT"), String), _
                                                                                                                                                                           .Schema = DirectCast(r("TABLE_SCHEMA"), String), _
                                                                                                                                                                           .Name = DirectCast(r("TABLE_NAME"), String)}
-                                                                                                                                              Dim el = Me.m_Archive.Tables.Find(Function(t) t.CatalogName = tbl.CatalogName AndAlso t.Schema = tbl.Schema AndAlso t.Name = tbl.Name)
-                                                                                                                                              If el IsNot Nothing Then
-                                                                                                                                                  tbl.TableType = el.TableType
+                                                                                                                                              Dim archiveTable = Me.m_Archive.Tables.Find(Function(t) t.CatalogName = tbl.CatalogName AndAlso t.Schema = tbl.Schema AndAlso t.Name = tbl.Name)
+                                                                                                                                              If archiveTable IsNot Nothing Then
+                                                                                                                                                  tbl.TableType = archiveTable.TableType
                                                                                                                                               End If
                                                                                                                                               Return tbl
                                                                                                                                           End Function))
