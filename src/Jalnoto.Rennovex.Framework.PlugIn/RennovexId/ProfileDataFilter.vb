@@ -1,6 +1,6 @@
 Imports Jalnoto.Rennovex.Framework.Core
 Imports Jalnoto.Rennovex.Framework.Core.Interfaces
-Imports JalnoTo.Rennovex.Framework.Common
+Imports Jalnoto.Rennovex.Framework.Common
 Imports System.Windows.Forms
 
 Namespace RennovexId

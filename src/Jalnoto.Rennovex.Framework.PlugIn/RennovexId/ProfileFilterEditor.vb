@@ -382,12 +382,12 @@ Partial Public Class ProfileFilterEditor
         End If
     End Sub
 
-    Private Sub SetChecked(ByVal [checked] As Boolean)
+    Private Sub SetChecked(ByVal checked As Boolean)
         Dim view = DirectCast(gridData.DataSource, DataView)
         If view Is Nothing Then Exit Sub
         ' Only rows visible through the current RowFilter are changed.
         For Each row As DataRowView In view
-            row("CHECKED") = If([checked], 1, 0)
+            row("CHECKED") = If(checked, 1, 0)
         Next
     End Sub
 
