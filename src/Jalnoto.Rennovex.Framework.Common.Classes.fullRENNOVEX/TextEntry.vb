@@ -62,7 +62,7 @@ Partial Public Class TextEntry
             ' A slot that already holds an Allergy is returned as is, whether it was stored
             ' directly or loaded by an earlier read.
             If (TypeOf (MyBase.GetValue(index)) Is Allergy) Then
-                Return CType(MyBase.GetValue(index), Allergy)
+                Return MyBase.GetValue(index)
             End If
             ' Insert and SetValue admit only an Allergy or a Guid, so a slot that is not an
             ' Allergy is taken to hold its key. Any other content would make this cast throw
@@ -72,7 +72,7 @@ Partial Public Class TextEntry
             ' find the object and skip construction. The call goes through MyBase so the type
             ' check in the SetValue override is not run again.
             MyBase.SetValue(index, New Allergy(lsPk))
-            Return CType(MyBase.GetValue(index), Allergy)
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -111,12 +111,12 @@ Partial Public Class TextEntry
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
             Dim lsPk As Guid
             If (TypeOf (MyBase.GetValue(index)) Is ClinicalResult) Then
-                Return CType(MyBase.GetValue(index), ClinicalResult)
+                Return MyBase.GetValue(index)
             End If
             lsPk = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded ClinicalResult, as in the Allergy collection.
             MyBase.SetValue(index, New ClinicalResult(lsPk))
-            Return CType(MyBase.GetValue(index), ClinicalResult)
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -154,12 +154,12 @@ Partial Public Class TextEntry
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
             Dim lsPk As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Credit) Then
-                Return CType(MyBase.GetValue(index), Credit)
+                Return MyBase.GetValue(index)
             End If
             lsPk = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Credit, as in the Allergy collection.
             MyBase.SetValue(index, New Credit(lsPk))
-            Return CType(MyBase.GetValue(index), Credit)
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -197,12 +197,12 @@ Partial Public Class TextEntry
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
             Dim lsPk As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Invoice) Then
-                Return CType(MyBase.GetValue(index), Invoice)
+                Return MyBase.GetValue(index)
             End If
             lsPk = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Invoice, as in the Allergy collection.
             MyBase.SetValue(index, New Invoice(lsPk))
-            Return CType(MyBase.GetValue(index), Invoice)
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -240,12 +240,12 @@ Partial Public Class TextEntry
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
             Dim lsPk As Guid
             If (TypeOf (MyBase.GetValue(index)) Is LabResult) Then
-                Return CType(MyBase.GetValue(index), LabResult)
+                Return MyBase.GetValue(index)
             End If
             lsPk = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded LabResult, as in the Allergy collection.
             MyBase.SetValue(index, New LabResult(lsPk))
-            Return CType(MyBase.GetValue(index), LabResult)
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -283,12 +283,12 @@ Partial Public Class TextEntry
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
             Dim lsPk As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Mcd) Then
-                Return CType(MyBase.GetValue(index), Mcd)
+                Return MyBase.GetValue(index)
             End If
             lsPk = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Mcd, as in the Allergy collection.
             MyBase.SetValue(index, New Mcd(lsPk))
-            Return CType(MyBase.GetValue(index), Mcd)
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -326,12 +326,12 @@ Partial Public Class TextEntry
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
             Dim lsPk As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Medication) Then
-                Return CType(MyBase.GetValue(index), Medication)
+                Return MyBase.GetValue(index)
             End If
             lsPk = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Medication, as in the Allergy collection.
             MyBase.SetValue(index, New Medication(lsPk))
-            Return CType(MyBase.GetValue(index), Medication)
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -370,12 +370,12 @@ Partial Public Class TextEntry
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
             Dim lsPk As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Unemployability) Then
-                Return CType(MyBase.GetValue(index), Unemployability)
+                Return MyBase.GetValue(index)
             End If
             lsPk = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Unemployability, as in the Allergy collection.
             MyBase.SetValue(index, New Unemployability(lsPk))
-            Return CType(MyBase.GetValue(index), Unemployability)
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -413,12 +413,12 @@ Partial Public Class TextEntry
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
             Dim lsPk As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Vaccination) Then
-                Return CType(MyBase.GetValue(index), Vaccination)
+                Return MyBase.GetValue(index)
             End If
             lsPk = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Vaccination, as in the Allergy collection.
             MyBase.SetValue(index, New Vaccination(lsPk))
-            Return CType(MyBase.GetValue(index), Vaccination)
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
