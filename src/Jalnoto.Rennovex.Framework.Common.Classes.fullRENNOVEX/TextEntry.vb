@@ -58,7 +58,7 @@ Partial Public Class TextEntry
         ''' object instead of the key.
         ''' </summary>
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             ' A slot that already holds an Allergy is returned as is, whether it was stored
             ' directly or loaded by an earlier read.
             If (TypeOf (MyBase.GetValue(index)) Is Allergy) Then
@@ -67,11 +67,11 @@ Partial Public Class TextEntry
             ' Insert and SetValue admit only an Allergy or a Guid, so a slot that is not an
             ' Allergy is taken to hold its key. Any other content would make this cast throw
             ' InvalidCastException.
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' The Guid in this slot is replaced by an Allergy built from it, so later reads
             ' find the object and skip construction. The call goes through MyBase so the type
             ' check in the SetValue override is not run again.
-            MyBase.SetValue(index, New Allergy(lsPk))
+            MyBase.SetValue(index, New Allergy(key))
             Return MyBase.GetValue(index)
         End Function
 
@@ -109,13 +109,13 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is ClinicalResult) Then
                 Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded ClinicalResult, as in the Allergy collection.
-            MyBase.SetValue(index, New ClinicalResult(lsPk))
+            MyBase.SetValue(index, New ClinicalResult(key))
             Return MyBase.GetValue(index)
         End Function
 
@@ -152,13 +152,13 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Credit) Then
                 Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Credit, as in the Allergy collection.
-            MyBase.SetValue(index, New Credit(lsPk))
+            MyBase.SetValue(index, New Credit(key))
             Return MyBase.GetValue(index)
         End Function
 
@@ -195,13 +195,13 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Invoice) Then
                 Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Invoice, as in the Allergy collection.
-            MyBase.SetValue(index, New Invoice(lsPk))
+            MyBase.SetValue(index, New Invoice(key))
             Return MyBase.GetValue(index)
         End Function
 
@@ -238,13 +238,13 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is LabResult) Then
                 Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded LabResult, as in the Allergy collection.
-            MyBase.SetValue(index, New LabResult(lsPk))
+            MyBase.SetValue(index, New LabResult(key))
             Return MyBase.GetValue(index)
         End Function
 
@@ -281,13 +281,13 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Mcd) Then
                 Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Mcd, as in the Allergy collection.
-            MyBase.SetValue(index, New Mcd(lsPk))
+            MyBase.SetValue(index, New Mcd(key))
             Return MyBase.GetValue(index)
         End Function
 
@@ -324,13 +324,13 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Medication) Then
                 Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Medication, as in the Allergy collection.
-            MyBase.SetValue(index, New Medication(lsPk))
+            MyBase.SetValue(index, New Medication(key))
             Return MyBase.GetValue(index)
         End Function
 
@@ -368,13 +368,13 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Unemployability) Then
                 Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Unemployability, as in the Allergy collection.
-            MyBase.SetValue(index, New Unemployability(lsPk))
+            MyBase.SetValue(index, New Unemployability(key))
             Return MyBase.GetValue(index)
         End Function
 
@@ -411,13 +411,13 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Vaccination) Then
                 Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Vaccination, as in the Allergy collection.
-            MyBase.SetValue(index, New Vaccination(lsPk))
+            MyBase.SetValue(index, New Vaccination(key))
             Return MyBase.GetValue(index)
         End Function
 
