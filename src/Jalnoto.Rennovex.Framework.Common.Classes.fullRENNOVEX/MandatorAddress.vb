@@ -1,6 +1,4 @@
 Imports System.Runtime.InteropServices
-Imports Jalnoto.Rennovex.Framework.Common.Database
-Imports Jalnoto.Rennovex.Framework.Common.Helper
 
 ''' <summary>
 ''' The three ComClass GUIDs are the class, interface and event identifiers that COM clients bind

@@ -1,6 +1,5 @@
 Imports Jalnoto.Rennovex.Framework.Common.Classes.vbclasses
 Imports Jalnoto.Rennovex.Framework.Common
-Imports Jalnoto.Rennovex.Framework.Common.Components
 
 <RennovexId("2.16.756.5.30.1.106.1.10.10.103.107.108.101.101")> _
 <ComClass("83bf1215-f008-42a2-b1c9-13bfb76d0179", "8f03a16c-5043-4faf-bda7-4e4fc2f22ed8", "f02fcc8f-51e0-4f20-9c29-7f81586908ba")> _
