@@ -1,6 +1,5 @@
 Imports Jalnoto.Rennovex.Framework.Common.Classes.vbclasses
 Imports Jalnoto.Rennovex.Framework.Common
-Imports Jalnoto.Rennovex.Framework.Common.Components
 
 <RennovexId("2.16.756.5.30.1.106.1.10.10.103.107.108.101.101")> _
 <ComClass("83bf1215-f008-42a2-b1c9-13bfb76d0179", "8f03a16c-5043-4faf-bda7-4e4fc2f22ed8", "f02fcc8f-51e0-4f20-9c29-7f81586908ba")> _
@@ -58,21 +57,21 @@ Partial Public Class TextEntry
         ''' object instead of the key.
         ''' </summary>
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             ' A slot that already holds an Allergy is returned as is, whether it was stored
             ' directly or loaded by an earlier read.
             If (TypeOf (MyBase.GetValue(index)) Is Allergy) Then
-                Return CType(MyBase.GetValue(index), Allergy)
+                Return MyBase.GetValue(index)
             End If
             ' Insert and SetValue admit only an Allergy or a Guid, so a slot that is not an
             ' Allergy is taken to hold its key. Any other content would make this cast throw
             ' InvalidCastException.
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' The Guid in this slot is replaced by an Allergy built from it, so later reads
             ' find the object and skip construction. The call goes through MyBase so the type
             ' check in the SetValue override is not run again.
-            MyBase.SetValue(index, New Allergy(lsPk))
-            Return CType(MyBase.GetValue(index), Allergy)
+            MyBase.SetValue(index, New Allergy(key))
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -109,14 +108,14 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is ClinicalResult) Then
-                Return CType(MyBase.GetValue(index), ClinicalResult)
+                Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded ClinicalResult, as in the Allergy collection.
-            MyBase.SetValue(index, New ClinicalResult(lsPk))
-            Return CType(MyBase.GetValue(index), ClinicalResult)
+            MyBase.SetValue(index, New ClinicalResult(key))
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -152,14 +151,14 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Credit) Then
-                Return CType(MyBase.GetValue(index), Credit)
+                Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Credit, as in the Allergy collection.
-            MyBase.SetValue(index, New Credit(lsPk))
-            Return CType(MyBase.GetValue(index), Credit)
+            MyBase.SetValue(index, New Credit(key))
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -195,14 +194,14 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Invoice) Then
-                Return CType(MyBase.GetValue(index), Invoice)
+                Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Invoice, as in the Allergy collection.
-            MyBase.SetValue(index, New Invoice(lsPk))
-            Return CType(MyBase.GetValue(index), Invoice)
+            MyBase.SetValue(index, New Invoice(key))
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -238,14 +237,14 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is LabResult) Then
-                Return CType(MyBase.GetValue(index), LabResult)
+                Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded LabResult, as in the Allergy collection.
-            MyBase.SetValue(index, New LabResult(lsPk))
-            Return CType(MyBase.GetValue(index), LabResult)
+            MyBase.SetValue(index, New LabResult(key))
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -281,14 +280,14 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Mcd) Then
-                Return CType(MyBase.GetValue(index), Mcd)
+                Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Mcd, as in the Allergy collection.
-            MyBase.SetValue(index, New Mcd(lsPk))
-            Return CType(MyBase.GetValue(index), Mcd)
+            MyBase.SetValue(index, New Mcd(key))
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -324,14 +323,14 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Medication) Then
-                Return CType(MyBase.GetValue(index), Medication)
+                Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Medication, as in the Allergy collection.
-            MyBase.SetValue(index, New Medication(lsPk))
-            Return CType(MyBase.GetValue(index), Medication)
+            MyBase.SetValue(index, New Medication(key))
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -368,14 +367,14 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Unemployability) Then
-                Return CType(MyBase.GetValue(index), Unemployability)
+                Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Unemployability, as in the Allergy collection.
-            MyBase.SetValue(index, New Unemployability(lsPk))
-            Return CType(MyBase.GetValue(index), Unemployability)
+            MyBase.SetValue(index, New Unemployability(key))
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
@@ -411,14 +410,14 @@ Partial Public Class TextEntry
             MyBase.SetValue(index, value)
         End Sub
         Protected Overrides Function GetValue(ByVal index As Integer) As Object
-            Dim lsPk As Guid
+            Dim key As Guid
             If (TypeOf (MyBase.GetValue(index)) Is Vaccination) Then
-                Return CType(MyBase.GetValue(index), Vaccination)
+                Return MyBase.GetValue(index)
             End If
-            lsPk = CType(MyBase.GetValue(index), System.Guid)
+            key = CType(MyBase.GetValue(index), System.Guid)
             ' Replaces the key with the loaded Vaccination, as in the Allergy collection.
-            MyBase.SetValue(index, New Vaccination(lsPk))
-            Return CType(MyBase.GetValue(index), Vaccination)
+            MyBase.SetValue(index, New Vaccination(key))
+            Return MyBase.GetValue(index)
         End Function
 
     End Class
