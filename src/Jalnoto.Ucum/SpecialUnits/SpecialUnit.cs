@@ -20,9 +20,9 @@ namespace Jalnoto.Ucum.SpecialUnits
         {
             List<string> errors = new List<string>();
             if (!model.SpecialUnits.ContainsCode(unit.Code))
-                errors.Add(String.Format("Special unit {0} is not defined", new object[] { unit.Code }));
+                errors.Add(String.Format("Special unit {0} is not defined", unit.Code));
             if (String.IsNullOrEmpty(unit.FunctionUnit))
-                errors.Add(String.Format("Special unit {0} has no function unit", new object[] { unit.Code }));
+                errors.Add(String.Format("Special unit {0} has no function unit", unit.Code));
             return errors.Count > 0 ? errors : null;
         }
     }

@@ -38,7 +38,7 @@ namespace Jalnoto.Ucum.Utilities
 			// The result is cached, so later calls neither repeat the checks nor reflect changes
 			// made to the model afterwards.
 			if (m_Result == null) {
-				System.Diagnostics.Trace.WriteLine(String.Format("{0} validating model.", new object[] { this.GetType().Name }));
+				System.Diagnostics.Trace.WriteLine(String.Format("{0} validating model.", this.GetType().Name));
 
 				m_Result = new ValidationResult();
 				// Prefix codes are checked before units, which fixes the order in which errors
@@ -96,12 +96,12 @@ namespace Jalnoto.Ucum.Utilities
 					&& (m_Model.Dimensions?.ContainsCode(code) != true)
 					&& (m_Model.SpecialUnits?.ContainsCode(code) != true))
 				{
-					m_Result.AddError(String.Format("Unit {0} is a Primary Unit but won't be used", new object[] { code }));
+					m_Result.AddError(String.Format("Unit {0} is a Primary Unit but won't be used", code));
 				}
 			}
 			else {
 				if (m_Model.Prefixes?.ContainsCode(code) != true) {
-					m_Result.AddError(String.Format("{0} does not exist as Primary Unit", new object[] { code }));
+					m_Result.AddError(String.Format("{0} does not exist as Primary Unit", code));
 				}
 			}
 		}
