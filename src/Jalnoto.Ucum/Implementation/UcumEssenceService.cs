@@ -130,7 +130,7 @@ namespace Jalnoto.Ucum.Implementation
         {
             foreach (BaseUnit unit in m_Model.BaseUnits.Items)
                 yield return unit;
-            foreach (DefinedUnit unit in m_Model.Dimensions.Items)
+            foreach (DefinedUnit unit in m_Model.DefinedUnits.Items)
                 yield return unit;
             foreach (AbstractSpecialUnit unit in m_Model.SpecialUnits.Items)
                 yield return unit;

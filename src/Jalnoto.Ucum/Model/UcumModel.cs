@@ -4,13 +4,13 @@ namespace Jalnoto.Ucum.Model
 
     /// <summary>
     /// The UCUM definitions loaded from an essence file: prefixes, base units, defined units
-    /// (Dimensions) and special units.
+    /// and special units.
     /// </summary>
     internal class UcumModel
     {
         ConceptCollection<Prefix> m_Prefixes = new ConceptCollection<Prefix>();
         ConceptCollection<BaseUnit> m_BaseUnits = new ConceptCollection<BaseUnit>();
-        ConceptCollection<DefinedUnit> m_Dimensions = new ConceptCollection<DefinedUnit>();
+        ConceptCollection<DefinedUnit> m_DefinedUnits = new ConceptCollection<DefinedUnit>();
         ConceptCollection<AbstractSpecialUnit> m_SpecialUnits = new ConceptCollection<AbstractSpecialUnit>();
 
         public UcumModel(UcumVersionDetails version)
@@ -29,8 +29,8 @@ namespace Jalnoto.Ucum.Model
             get { return m_BaseUnits; }
         }
         /// <summary>The units defined by a value and a unit expression (not special).</summary>
-        public ConceptCollection<DefinedUnit> Dimensions {
-            get { return m_Dimensions; }
+        public ConceptCollection<DefinedUnit> DefinedUnits {
+            get { return m_DefinedUnits; }
         }
         /// <summary>The special units, converted by a function rather than a factor.</summary>
         public ConceptCollection<AbstractSpecialUnit> SpecialUnits {
@@ -44,7 +44,7 @@ namespace Jalnoto.Ucum.Model
         {
             UnitConcept unit = m_BaseUnits.GetByCode(code);
             if (unit == null)
-                unit = m_Dimensions.GetByCode(code);
+                unit = m_DefinedUnits.GetByCode(code);
             if (unit == null)
                 unit = m_SpecialUnits.GetByCode(code);
             return unit;

@@ -100,7 +100,7 @@ namespace Jalnoto.Ucum.Parsers
                 unit = new DefinedUnit(code, metric);
                 unit.Unit = Attr(value, "Unit");
                 unit.Value = Number(element, value, "value");
-                model.Dimensions.Add(unit);
+                model.DefinedUnits.Add(unit);
             }
             Describe(unit, element);
             unit.Class = Attr(element, "class");

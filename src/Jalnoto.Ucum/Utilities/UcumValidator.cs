@@ -75,15 +75,15 @@ namespace Jalnoto.Ucum.Utilities
 					checkUnitCode(code, true);
 				}
 			}
-			if (m_Model.Dimensions != null) {
-				foreach (string code in m_Model.Dimensions.UnitCodes) 
+			if (m_Model.DefinedUnits != null) {
+				foreach (string code in m_Model.DefinedUnits.UnitCodes) 
 					checkUnitCode(code, true);
 			}
 		}
 
 		/// <summary>
 		/// Non-primary codes are only accepted if they exist among the prefixes; primary codes must
-		/// exist among base units, dimensions or special units. A special unit checked as
+		/// exist among base units, defined units or special units. A special unit checked as
 		/// non-primary is reported even if the other checks pass.
 		/// </summary>
 		private void checkUnitCode(string code, bool primary) {
@@ -93,7 +93,7 @@ namespace Jalnoto.Ucum.Utilities
 
 			if (primary) {
 				if ((m_Model.BaseUnits?.ContainsCode(code) != true)
-					&& (m_Model.Dimensions?.ContainsCode(code) != true)
+					&& (m_Model.DefinedUnits?.ContainsCode(code) != true)
 					&& (m_Model.SpecialUnits?.ContainsCode(code) != true))
 				{
 					m_Result.AddError(String.Format("Unit {0} is a Primary Unit but won't be used", code));
