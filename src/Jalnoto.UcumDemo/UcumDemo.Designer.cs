@@ -96,7 +96,7 @@ namespace Jalnoto.UcumDemo
             resources.ApplyResources(this.btnConvConvert, "btnConvConvert");
             this.btnConvConvert.Name = "btnConvConvert";
             this.btnConvConvert.UseVisualStyleBackColor = true;
-            this.btnConvConvert.Click += new System.EventHandler(this.btnConvert_Click);
+            this.btnConvConvert.Click += new System.EventHandler(this.btnConvConvert_Click);
             // 
             // lblConvToUnit
             // 

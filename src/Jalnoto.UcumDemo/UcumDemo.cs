@@ -49,7 +49,7 @@ namespace Jalnoto.UcumDemo
         /// result box unchanged. Library business errors keep the form open and return focus to the
         /// input value. Technical errors dispose the whole form.
         /// </summary>
-        private void btnConvert_Click(object sender, EventArgs e)
+        private void btnConvConvert_Click(object sender, EventArgs e)
         {
             decimal convVal = new decimal(0);
             decimal convertedVal;

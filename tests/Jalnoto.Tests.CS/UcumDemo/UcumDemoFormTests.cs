@@ -31,7 +31,7 @@ namespace Jalnoto.Tests.UcumDemo
                 Field(form, "txtConvFromVal").Text = "100";
                 Field(form, "cboConvFromUnit").Text = "Cel";
                 Field(form, "cboConvToUnit").Text = "[degF]";
-                Click(form, "btnConvert_Click");
+                Click(form, "btnConvConvert_Click");
                 Assert.Equal("212", Field(form, "txtConvToVal").Text);
 
                 Field(form, "txtValUnit").Text = "kg/";
