@@ -75,16 +75,16 @@ namespace Jalnoto.UcumDemo
 
             catch (FormatException)
             {
-                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_InvalidValue, this.txtConvFromVal.Text), String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Caption_Error), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_InvalidValue, this.txtConvFromVal.Text), Jalnoto.UcumDemo.Properties.Resources.Caption_Error, MessageBoxButtons.OK, MessageBoxIcon.Warning);
             }
             catch (UcumBusinessException ex)
             {
-                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_ConversionError, ex.Message), String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Caption_ConversionError), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_ConversionError, ex.Message), Jalnoto.UcumDemo.Properties.Resources.Caption_ConversionError, MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 this.txtConvFromVal.Focus();
             }
             catch (UcumTechnicalException tex)
             {
-                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_TechnicalException, tex.Message), String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Caption_TechnicalError), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_TechnicalException, tex.Message), Jalnoto.UcumDemo.Properties.Resources.Caption_TechnicalError, MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 this.Dispose();
             }
         }
@@ -100,7 +100,7 @@ namespace Jalnoto.UcumDemo
                 Jalnoto.Ucum.Utilities.ValidationResult validationResult = this.ucumService.Validate(this.txtValUnit.Text);
                 if (validationResult.Success == true)
                 {
-                    txtValResult.Text = String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Info_ValidUnit);
+                    txtValResult.Text = Jalnoto.UcumDemo.Properties.Resources.Info_ValidUnit;
                 }
                 else
                 {
@@ -116,12 +116,12 @@ namespace Jalnoto.UcumDemo
             }
             catch (UcumBusinessException ex)
             {
-                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_ConversionError, ex.Message), String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Caption_ConversionError), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_ConversionError, ex.Message), Jalnoto.UcumDemo.Properties.Resources.Caption_ConversionError, MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 this.txtValUnit.Focus();
             }
             catch (Ucum.Exceptions.UcumTechnicalException tex)
             {
-                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_TechnicalException, tex.Message), String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Caption_TechnicalError), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_TechnicalException, tex.Message), Jalnoto.UcumDemo.Properties.Resources.Caption_TechnicalError, MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 this.Dispose();
             }
         }
@@ -138,7 +138,7 @@ namespace Jalnoto.UcumDemo
                 
                 if (matchResult.Success == true)
                 {
-                    txtMatchResult.Text = String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Info_Convertable);
+                    txtMatchResult.Text = Jalnoto.UcumDemo.Properties.Resources.Info_Convertable;
                 }
                 else
                 {
@@ -154,12 +154,12 @@ namespace Jalnoto.UcumDemo
             }
             catch (UcumBusinessException ex)
             {
-                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_ConversionError, ex.Message), String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Caption_ConversionError), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_ConversionError, ex.Message), Jalnoto.UcumDemo.Properties.Resources.Caption_ConversionError, MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 this.cboMatchUnit1.Focus();
             }
             catch (UcumTechnicalException tex)
             {
-                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_TechnicalException, tex.Message), String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Caption_TechnicalError), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                MessageBox.Show(String.Format(CultureInfo.InvariantCulture, Jalnoto.UcumDemo.Properties.Resources.Error_TechnicalException, tex.Message), Jalnoto.UcumDemo.Properties.Resources.Caption_TechnicalError, MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 this.Dispose();
             }
         }
