@@ -51,7 +51,7 @@ namespace Jalnoto.UcumDemo
         /// </summary>
         private void btnConvConvert_Click(object sender, EventArgs e)
         {
-            decimal convVal = new decimal(0);
+            decimal convVal = 0m;
             decimal convertedVal;
             int numberOfPoints = 2;
 
