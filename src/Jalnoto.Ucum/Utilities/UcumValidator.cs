@@ -38,7 +38,7 @@ namespace Jalnoto.Ucum.Utilities
 			// The result is cached, so later calls neither repeat the checks nor reflect changes
 			// made to the model afterwards.
 			if (m_Result == null) {
-				System.Diagnostics.Trace.WriteLine(String.Format("{0} validating model.", new object[] { this.GetType().Name }));
+				System.Diagnostics.Trace.WriteLine(String.Format("{0} validating model.", this.GetType().Name));
 
 				m_Result = new ValidationResult();
 				// Prefix codes are checked before units, which fixes the order in which errors
@@ -75,15 +75,15 @@ namespace Jalnoto.Ucum.Utilities
 					checkUnitCode(code, true);
 				}
 			}
-			if (m_Model.Dimensions != null) {
-				foreach (string code in m_Model.Dimensions.UnitCodes) 
+			if (m_Model.DefinedUnits != null) {
+				foreach (string code in m_Model.DefinedUnits.UnitCodes) 
 					checkUnitCode(code, true);
 			}
 		}
 
 		/// <summary>
 		/// Non-primary codes are only accepted if they exist among the prefixes; primary codes must
-		/// exist among base units, dimensions or special units. A special unit checked as
+		/// exist among base units, defined units or special units. A special unit checked as
 		/// non-primary is reported even if the other checks pass.
 		/// </summary>
 		private void checkUnitCode(string code, bool primary) {
@@ -93,15 +93,15 @@ namespace Jalnoto.Ucum.Utilities
 
 			if (primary) {
 				if ((m_Model.BaseUnits?.ContainsCode(code) != true)
-					&& (m_Model.Dimensions?.ContainsCode(code) != true)
+					&& (m_Model.DefinedUnits?.ContainsCode(code) != true)
 					&& (m_Model.SpecialUnits?.ContainsCode(code) != true))
 				{
-					m_Result.AddError(String.Format("Unit {0} is a Primary Unit but won't be used", new object[] { code }));
+					m_Result.AddError(String.Format("Unit {0} is a Primary Unit but won't be used", code));
 				}
 			}
 			else {
 				if (m_Model.Prefixes?.ContainsCode(code) != true) {
-					m_Result.AddError(String.Format("{0} does not exist as Primary Unit", new object[] { code }));
+					m_Result.AddError(String.Format("{0} does not exist as Primary Unit", code));
 				}
 			}
 		}
