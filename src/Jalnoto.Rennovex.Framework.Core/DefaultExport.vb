@@ -117,7 +117,7 @@ Public Class DefaultExport
     If value IsNot Nothing Then arch.Author = value
     value = profile.Item(ProfileConfiguration.c_SectionGeneral, ProfileConfiguration.c_KeyGeneratorRennovexId)
     If value IsNot Nothing Then arch.GeneratorRennovexId = value
-    value = profile.Item(ProfileConfiguration.c_SectionGeneral, ProfileConfiguration.c_KeyTemlateRennovexId)
+    value = profile.Item(ProfileConfiguration.c_SectionGeneral, ProfileConfiguration.c_KeyTemplateRennovexId)
     If value IsNot Nothing Then arch.TemplateRennovexId = value
     Dim archiveDate As Date
     value = profile.Item(ProfileConfiguration.c_SectionGeneral, ProfileConfiguration.c_KeyDate)

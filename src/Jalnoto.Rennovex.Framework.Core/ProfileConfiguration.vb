@@ -26,7 +26,7 @@ Public Class ProfileConfiguration
   Public Const c_KeyDate As String = "date"
   Public Const c_KeyAuthor As String = "author"
   Public Const c_KeyGeneratorRennovexId As String = "generatorId"
-  Public Const c_KeyTemlateRennovexId As String = "templateId"
+  Public Const c_KeyTemplateRennovexId As String = "templateId"
   Public Const c_KeyCommunicators As String = "Communicators"
   Public Const c_KeyTransformers As String = "Transformers"
 
