@@ -16,16 +16,16 @@ Public Class TableHierarchyNode
     Private m_Relation As Jalnoto.Rennovex.Framework.Common.Relation
 
 #Region " TableHierarchyNode Constructor "
-    Public Sub New(ByVal dataTable As Table)
-        MyBase.New(If(String.IsNullOrEmpty(dataTable.FriendlyName), dataTable.Name, dataTable.FriendlyName))
-        Me.Name = dataTable.Name
-        Me.Tag = dataTable
-        m_Table = dataTable
+    Public Sub New(ByVal tableDefinition As Table)
+        MyBase.New(If(String.IsNullOrEmpty(tableDefinition.FriendlyName), tableDefinition.Name, tableDefinition.FriendlyName))
+        Me.Name = tableDefinition.Name
+        Me.Tag = tableDefinition
+        m_Table = tableDefinition
     End Sub
 
-    Public Sub New(ByVal dataTable As Table, _
+    Public Sub New(ByVal tableDefinition As Table, _
                    ByVal parentRelation As Relation)
-        Me.New(dataTable)
+        Me.New(tableDefinition)
         m_Relation = parentRelation
     End Sub
 #End Region ' TableHierarchyNode Constructor
