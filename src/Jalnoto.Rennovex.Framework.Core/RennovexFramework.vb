@@ -109,7 +109,7 @@ Public Class RennovexFramework
 #End Region ' RennovexFramework Constructor
 
 
-#Region " IFramework Interface "
+#Region " Public Members "
     ''' <summary>
     ''' These members have no Implements clause. Callers reach them through the RennovexFramework type,
     ''' not an interface.
@@ -179,9 +179,9 @@ Public Class RennovexFramework
             End Try
         End Try
     End Function
-#End Region ' IFramework Interface
+#End Region ' Public Members
 
-#Region " RennovexFramework Impelentation "
+#Region " RennovexFramework Implementation "
     Protected Overridable Sub InitializeExport(ByVal profile As ProfileConfiguration)
         CheckProfile(profile)
         RennovexCounters.ExportCount.Increment()
@@ -395,5 +395,5 @@ Public Class RennovexFramework
         m_TempFiles.Clear()
     End Sub
 #End Region ' Helper Methods
-#End Region ' RennovexFramework Impelentation
+#End Region ' RennovexFramework Implementation
 End Class
