@@ -12,7 +12,7 @@ Public NotInheritable Class UIFactory
     Private Shared m_Singleton As IUIFactory
     Private Shared ReadOnly c_SyncRoot As New Object()
 
-    Public Overloads Shared Property Singleton() As IUIFactory
+    Public Shared Property Singleton() As IUIFactory
         Get
             SyncLock c_SyncRoot
                 RennovexCounters.UIAccess.Increment()
