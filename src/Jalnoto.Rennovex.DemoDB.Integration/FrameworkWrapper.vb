@@ -360,7 +360,7 @@ Public Class FrameworkWrapper
         ' are not called for that event.
         RaiseEvent ExportFinished(profileName)
 
-        Me.CallEventSinks(CStr("ExportFinished"), profileName)
+        Me.CallEventSinks("ExportFinished", profileName)
     End Sub
 
     ''' <summary>
@@ -383,7 +383,7 @@ Public Class FrameworkWrapper
 
         RaiseEvent ExportStarted(profileName)
 
-        Me.CallEventSinks(CStr("ExportStarted"), profileName)
+        Me.CallEventSinks("ExportStarted", profileName)
     End Sub
 
 
@@ -407,7 +407,7 @@ Public Class FrameworkWrapper
 
         RaiseEvent ImportFinished(profileName)
 
-        Me.CallEventSinks(CStr("ImportFinished"), profileName)
+        Me.CallEventSinks("ImportFinished", profileName)
     End Sub
 
 
@@ -431,7 +431,7 @@ Public Class FrameworkWrapper
 
         RaiseEvent ImportStarted(profileName)
 
-        Me.CallEventSinks(CStr("ImportStarted"), profileName)
+        Me.CallEventSinks("ImportStarted", profileName)
     End Sub
 
 
@@ -456,7 +456,7 @@ Public Class FrameworkWrapper
         RaiseEvent ProgressChanged(percent)
 
         ' The integer is passed through, and CallEventSinks turns it into text.
-        Me.CallEventSinks(CStr("ProgressChanged"), percent)
+        Me.CallEventSinks("ProgressChanged", percent)
     End Sub
 
 
@@ -482,7 +482,7 @@ Public Class FrameworkWrapper
 
         ' Values are joined with ";". For example, profile "Daily" and file "in.xml" give
         ' "Daily;in.xml". A ";" inside either value cannot be told apart from the separator.
-        Me.CallEventSinks(CStr("CommunicationStarted"), String.Format(CultureInfo.InvariantCulture, "{0};{1}", profileName, file))
+        Me.CallEventSinks("CommunicationStarted", String.Format(CultureInfo.InvariantCulture, "{0};{1}", profileName, file))
     End Sub
 
     ''' <summary>
@@ -505,7 +505,7 @@ Public Class FrameworkWrapper
 
         RaiseEvent CommunicationFinished(profileName, file)
 
-        Me.CallEventSinks(CStr("CommunicationFinished"), String.Format(CultureInfo.InvariantCulture, "{0};{1}", profileName, file))
+        Me.CallEventSinks("CommunicationFinished", String.Format(CultureInfo.InvariantCulture, "{0};{1}", profileName, file))
     End Sub
 
     ''' <summary>
@@ -528,7 +528,7 @@ Public Class FrameworkWrapper
 
         RaiseEvent TransformationStarted(profileName, file)
 
-        Me.CallEventSinks(CStr("TransformationStarted"), String.Format(CultureInfo.InvariantCulture, "{0};{1}", profileName, file))
+        Me.CallEventSinks("TransformationStarted", String.Format(CultureInfo.InvariantCulture, "{0};{1}", profileName, file))
     End Sub
 
 
@@ -552,7 +552,7 @@ Public Class FrameworkWrapper
 
         RaiseEvent TransformationFinished(profileName, file)
 
-        Me.CallEventSinks(CStr("TransformationFinished"), String.Format(CultureInfo.InvariantCulture, "{0};{1}", profileName, file))
+        Me.CallEventSinks("TransformationFinished", String.Format(CultureInfo.InvariantCulture, "{0};{1}", profileName, file))
     End Sub
 
 
@@ -579,7 +579,7 @@ Public Class FrameworkWrapper
         RaiseEvent PlugInStarted(plugInName, profileName, file)
 
         ' Example: profile "Daily", plug-in "Zip" and file "in.xml" give "Daily;Zip;in.xml".
-        Me.CallEventSinks(CStr("PlugInStarted"), String.Format(CultureInfo.InvariantCulture, "{0};{1};{2}", profileName, plugInName, file))
+        Me.CallEventSinks("PlugInStarted", String.Format(CultureInfo.InvariantCulture, "{0};{1};{2}", profileName, plugInName, file))
     End Sub
 
 
@@ -603,7 +603,7 @@ Public Class FrameworkWrapper
 
         RaiseEvent PlugInFinished(plugInName, profileName, file)
 
-        Me.CallEventSinks(CStr("PlugInFinished"), String.Format(CultureInfo.InvariantCulture, "{0};{1};{2}", profileName, plugInName, file))
+        Me.CallEventSinks("PlugInFinished", String.Format(CultureInfo.InvariantCulture, "{0};{1};{2}", profileName, plugInName, file))
     End Sub
 
     ''' <summary>

@@ -376,7 +376,7 @@ Friend NotInheritable Class RennovexIdMapping
         Dim iIndex As Integer
         For Each rennovexId As String In profile.ParameterKeys
             If Not profile.Parameter(rennovexId) Is Nothing Then
-                sql = sql.Replace("{" & rennovexId & "}", "@param" & CStr(iIndex))
+                sql = sql.Replace("{" & rennovexId & "}", "@param" & iIndex)
             End If
             iIndex += 1
         Next
@@ -411,7 +411,7 @@ Friend NotInheritable Class RennovexIdMapping
 
         Dim iIndex As Integer
         For Each Column As Framework.Common.Column In tbl.Columns
-            sql = sql.Replace("[" & Column.RennovexId & "]", "@param" & CStr(iIndex))
+            sql = sql.Replace("[" & Column.RennovexId & "]", "@param" & iIndex)
             iIndex += 1
         Next
 
