@@ -213,9 +213,7 @@ Friend NotInheritable Class RennovexIdMapping
         End If
 
         'Replace parameter names in sql (e.g. {2.16.756.5.30.1.106.1.10.10.103.100} ==> @param)
-        Dim sSQL As String = ReplaceParameterNames(sb.ToString(), profile, tbl)
-
-        Return sSQL
+        Return ReplaceParameterNames(sb.ToString(), profile, tbl)
     End Function
 
     Public Shared Sub ClearCache()
@@ -263,9 +261,7 @@ Friend NotInheritable Class RennovexIdMapping
         CheckCommonParameters(storage, profile, tbl)
 
         'Replace parameters in sql (Values from database)
-        Dim sSQL As String = ReplaceParameterValues(m_RennovexIdCache(tbl.RennovexId).SQLCheck, tbl)
-
-        Return sSQL
+        Return ReplaceParameterValues(m_RennovexIdCache(tbl.RennovexId).SQLCheck, tbl)
     End Function
 
     ''' <summary>
@@ -279,9 +275,7 @@ Friend NotInheritable Class RennovexIdMapping
         CheckCommonParameters(storage, profile, tbl)
 
         'Replace parameters in sql (Values from database)
-        Dim sSQL As String = ReplaceParameterValues(m_RennovexIdCache(tbl.RennovexId).SQLInsert, tbl)
-
-        Return sSQL
+        Return ReplaceParameterValues(m_RennovexIdCache(tbl.RennovexId).SQLInsert, tbl)
     End Function
 
     ''' <summary>
@@ -295,9 +289,7 @@ Friend NotInheritable Class RennovexIdMapping
         CheckCommonParameters(storage, profile, tbl)
 
         'Replace parameters in sql (Values from database)
-        Dim sSQL As String = ReplaceParameterValues(m_RennovexIdCache(tbl.RennovexId).SQLUpdate, tbl)
-
-        Return sSQL
+        Return ReplaceParameterValues(m_RennovexIdCache(tbl.RennovexId).SQLUpdate, tbl)
     End Function
 
 #End Region

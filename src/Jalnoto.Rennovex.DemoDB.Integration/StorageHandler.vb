@@ -238,8 +238,7 @@ Friend Class StorageHandler
         End If
 
         Try
-            Dim returnValue As Integer = cmd.ExecuteNonQuery()
-            Return returnValue
+            Return cmd.ExecuteNonQuery()
         Catch ex As System.Exception
             ' The failing statement is attached to the exception, and Throw keeps the original
             ' stack trace.
