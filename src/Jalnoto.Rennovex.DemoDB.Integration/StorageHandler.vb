@@ -53,7 +53,7 @@ Friend Class StorageHandler
         End If
 
         If LogFacade.IsInfoEnabled Then
-            LogFacade.LogInfo("Jalnoto.Rennovex.DemoDB.Integration", "New FrameworkWrapper(mdbPath)")
+            LogFacade.LogInfo(c_TraceSource, "New FrameworkWrapper(mdbPath)")
         End If
 
         ' The connection must exist before InitializeLogging, which registers this listener
@@ -101,7 +101,7 @@ Friend Class StorageHandler
         builder.DataSource = path
 
         If LogFacade.IsInfoEnabled Then
-            LogFacade.LogInfo("Jalnoto.Rennovex.DemoDB.Integration", _
+            LogFacade.LogInfo(c_TraceSource, _
                 String.Format(Globalization.CultureInfo.InvariantCulture, "Creating new connection: {0}", builder.ConnectionString))
         End If
 
@@ -311,14 +311,14 @@ Friend Class StorageHandler
 
     Private Shared Sub LogSQLTiming(ByVal start As Long, ByVal sql As String, ByVal ParamArray parameters As Object())
         If LogFacade.IsDebugEnabled Then
-            LogFacade.LogDebug("Jalnoto.Rennovex.DemoDB.Integration", String.Format(Globalization.CultureInfo.InvariantCulture, Resources.StorageHandler_Log_SQLTiming, sql, _
+            LogFacade.LogDebug(c_TraceSource, String.Format(Globalization.CultureInfo.InvariantCulture, Resources.StorageHandler_Log_SQLTiming, sql, _
                 Join(parameters, ";"), New TimeSpan(Now.Ticks - start).ToString()))
         End If
     End Sub
 
     Private Shared Sub LogSQL(ByVal sql As String, ByVal ParamArray parameters As Object())
         If LogFacade.IsInfoEnabled Then
-            LogFacade.LogInfo("Jalnoto.Rennovex.DemoDB.Integration", String.Format(Globalization.CultureInfo.InvariantCulture, Resources.StorageHandler_Log_SQL, sql, Join(parameters, ";")))
+            LogFacade.LogInfo(c_TraceSource, String.Format(Globalization.CultureInfo.InvariantCulture, Resources.StorageHandler_Log_SQL, sql, Join(parameters, ";")))
         End If
     End Sub
 
