@@ -191,8 +191,8 @@ Friend Class StorageHandler
             ' Splitting on both brackets leaves the argument text in element 1. For example,
             ' "{RegisterRennovexKey(Kunde,42)}" gives "Kunde,42" and then the strings "Kunde" and
             ' "42"; arguments are not trimmed or converted here.
-            Dim s() As String = definition.Split("()".ToCharArray())
-            Dim params() As Object = s(1).Split(",".ToCharArray())
+            Dim parts() As String = definition.Split("()".ToCharArray())
+            Dim params() As Object = parts(1).Split(",".ToCharArray())
             If params IsNot Nothing AndAlso params.Length = 0 Then
                 params = {data}
             Else
