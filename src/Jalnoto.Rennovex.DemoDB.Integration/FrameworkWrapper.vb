@@ -461,7 +461,7 @@ Public Class FrameworkWrapper
 
 
     ''' <summary>
-    ''' Handles the <see cref="ProductBase.CommunicationStarted" />-event of the framework by
+    ''' Handles the <see cref="RennovexFramework.CommunicationStarted" />-event of the framework by
     ''' calls <see cref="OnCommunicationStarted" />
     ''' </summary>
     ''' <param name="sender">Original sender</param>
@@ -486,7 +486,7 @@ Public Class FrameworkWrapper
     End Sub
 
     ''' <summary>
-    ''' Handles the <see cref="ProductBase.CommunicationFinished" />-event of the framework by
+    ''' Handles the <see cref="RennovexFramework.CommunicationFinished" />-event of the framework by
     ''' calls <see cref="OnCommunicationFinished" />
     ''' </summary>
     ''' <param name="sender">Original sender</param>
@@ -509,7 +509,7 @@ Public Class FrameworkWrapper
     End Sub
 
     ''' <summary>
-    ''' Handles the <see cref="ProductBase.TransformationStarted" />-event of the framework by
+    ''' Handles the <see cref="RennovexFramework.TransformationStarted" />-event of the framework by
     ''' calls <see cref="OnTransformationStarted" />
     ''' </summary>
     ''' <param name="sender">Original sender</param>
@@ -533,7 +533,7 @@ Public Class FrameworkWrapper
 
 
     ''' <summary>
-    ''' Handles the <see cref="ProductBase.TransformationFinished" />-event of the framework by
+    ''' Handles the <see cref="RennovexFramework.TransformationFinished" />-event of the framework by
     ''' calls <see cref="OnTransformationFinished" />
     ''' </summary>
     ''' <param name="sender">Original sender</param>
