@@ -53,7 +53,7 @@ Friend Class StorageHandler
         End If
 
         If LogFacade.IsInfoEnabled Then
-            LogFacade.LogInfo("Jalnoto.Rennovex.DemoDB.Integration", "New FrameworkWrapper(mdbPath)")
+            LogFacade.LogInfo(c_TraceSource, "New FrameworkWrapper(mdbPath)")
         End If
 
         ' The connection must exist before InitializeLogging, which registers this listener
@@ -101,7 +101,7 @@ Friend Class StorageHandler
         builder.DataSource = path
 
         If LogFacade.IsInfoEnabled Then
-            LogFacade.LogInfo("Jalnoto.Rennovex.DemoDB.Integration", _
+            LogFacade.LogInfo(c_TraceSource, _
                 String.Format(Globalization.CultureInfo.InvariantCulture, "Creating new connection: {0}", builder.ConnectionString))
         End If
 
@@ -191,8 +191,8 @@ Friend Class StorageHandler
             ' Splitting on both brackets leaves the argument text in element 1. For example,
             ' "{RegisterRennovexKey(Kunde,42)}" gives "Kunde,42" and then the strings "Kunde" and
             ' "42"; arguments are not trimmed or converted here.
-            Dim s() As String = definition.Split("()".ToCharArray())
-            Dim params() As Object = s(1).Split(",".ToCharArray())
+            Dim parts() As String = definition.Split("()".ToCharArray())
+            Dim params() As Object = parts(1).Split(",".ToCharArray())
             If params IsNot Nothing AndAlso params.Length = 0 Then
                 params = {data}
             Else
@@ -238,8 +238,7 @@ Friend Class StorageHandler
         End If
 
         Try
-            Dim returnValue As Integer = cmd.ExecuteNonQuery()
-            Return returnValue
+            Return cmd.ExecuteNonQuery()
         Catch ex As System.Exception
             ' The failing statement is attached to the exception, and Throw keeps the original
             ' stack trace.
@@ -312,14 +311,14 @@ Friend Class StorageHandler
 
     Private Shared Sub LogSQLTiming(ByVal start As Long, ByVal sql As String, ByVal ParamArray parameters As Object())
         If LogFacade.IsDebugEnabled Then
-            LogFacade.LogDebug("Jalnoto.Rennovex.DemoDB.Integration", String.Format(Globalization.CultureInfo.InvariantCulture, Resources.StorageHandler_Log_SQLTiming, sql, _
+            LogFacade.LogDebug(c_TraceSource, String.Format(Globalization.CultureInfo.InvariantCulture, Resources.StorageHandler_Log_SQLTiming, sql, _
                 Join(parameters, ";"), New TimeSpan(Now.Ticks - start).ToString()))
         End If
     End Sub
 
     Private Shared Sub LogSQL(ByVal sql As String, ByVal ParamArray parameters As Object())
         If LogFacade.IsInfoEnabled Then
-            LogFacade.LogInfo("Jalnoto.Rennovex.DemoDB.Integration", String.Format(Globalization.CultureInfo.InvariantCulture, Resources.StorageHandler_Log_SQL, sql, Join(parameters, ";")))
+            LogFacade.LogInfo(c_TraceSource, String.Format(Globalization.CultureInfo.InvariantCulture, Resources.StorageHandler_Log_SQL, sql, Join(parameters, ";")))
         End If
     End Sub
 
