@@ -76,7 +76,7 @@ Namespace ErrorUI
          MyBase.OnLoad(e)
 
          ' Save the default size
-         Dim d As New Drawing.Rectangle
+         Dim textArea As New Drawing.Rectangle
          ' Sizes are captured after base OnLoad from the designer layout; until then
          ' m_ExpandedHeight and m_CollapsedHeight are zero.
          m_MinWidth = Me.Width
@@ -90,18 +90,18 @@ Namespace ErrorUI
          ' Save the miminal message size, and retreive the initial message control size
          m_MinMessageSize = txMessage.Size
          ' Retreive the real size of the message box
-         d = txMessage.DisplayRectangle
+         textArea = txMessage.DisplayRectangle
          ' Retreive the size required to display the first line of the message box
-         Dim h As Integer
+         Dim lineHeight As Integer
          If (txMessage.Lines.Length > 0) Then
-            h = TextRenderer.MeasureText(txMessage.Lines(0), txMessage.Font).Height
+            lineHeight = TextRenderer.MeasureText(txMessage.Lines(0), txMessage.Font).Height
          Else
             ' An empty message is measured with "A" so the minimum still allows two lines.
-            h = TextRenderer.MeasureText("A", txMessage.Font).Height
+            lineHeight = TextRenderer.MeasureText("A", txMessage.Font).Height
          End If
-         ' Two text lines plus the box's non-text border, minus 1. Example: h 13, Height 20,
+         ' Two text lines plus the box's non-text border, minus 1. Example: lineHeight 13, Height 20,
          ' DisplayRectangle.Height 16 gives 2*13 + 4 - 1 = 29.
-         m_MinMessageSize = New Size(d.Width, 2 * h + (txMessage.Height - d.Height) - 1)
+         m_MinMessageSize = New Size(textArea.Width, 2 * lineHeight + (txMessage.Height - textArea.Height) - 1)
          ' Set the tab indexing
          tvExceptions.TabIndex = 1
          Me.txMessage.GetNextControl(Me.tvExceptions, True)
@@ -188,10 +188,10 @@ Namespace ErrorUI
       ''' <remarks></remarks>
       Private Sub Handler_Click(ByVal sender As Object, ByVal e As System.EventArgs)
          ' Only Export_Click attaches this handler, always to a HandlerMenuItem.
-         Dim hm As HandlerMenuItem = DirectCast(sender, HandlerMenuItem)
+         Dim menuItem As HandlerMenuItem = DirectCast(sender, HandlerMenuItem)
 
          ' Use the current hadler to display the details
-         If (hm.ExportHandler.Export(Me, m_Data, m_Exception)) Then
+         If (menuItem.ExportHandler.Export(Me, m_Data, m_Exception)) Then
             Me.Dispose()
          End If
       End Sub
@@ -200,11 +200,11 @@ Namespace ErrorUI
 
          ' Rebuild the menu of the export handlers
          cmExport.MenuItems.Clear()
-         Dim obj As IErrorExport
-         For Each obj In m_ExportHandler
+         Dim handler As IErrorExport
+         For Each handler In m_ExportHandler
             ' Create the event handler
             Dim en As New EventHandler(AddressOf Me.Handler_Click)
-            Dim mi As New HandlerMenuItem(obj.DisplayText, en, obj)
+            Dim mi As New HandlerMenuItem(handler.DisplayText, en, handler)
             cmExport.MenuItems.Add(mi)
          Next
          CheckMenuItems()
@@ -308,20 +308,20 @@ Namespace ErrorUI
          frm.txMessage.Text = BuildErrorMessage(msg, ex, ex)
 
          ' Build the exception tree
-         Dim tr As TreeNode = frm.tvExceptions.Nodes.Add("Exception trace")
+         Dim parent As TreeNode = frm.tvExceptions.Nodes.Add("Exception trace")
          ' Each inner exception becomes the child of the previous one, so the tree depth equals
          ' the chain length. A Nothing exception leaves only the root node.
          While (Not ex Is Nothing)
             ' Process the node till the dummy one has been added
             Dim trEx As TreeNode = frm.BuildNodesFromException(ex)
-            tr.Nodes.Add(trEx)
+            parent.Nodes.Add(trEx)
 
-            tr = trEx
+            parent = trEx
             ex = ex.InnerException
          End While
 
          ' Set the first node as selected node
-         frm.tvExceptions.SelectedNode = tr
+         frm.tvExceptions.SelectedNode = parent
          frm.tvExceptions.ExpandAll()
 
          ' Define the title and the message
@@ -342,21 +342,21 @@ Namespace ErrorUI
       End Sub
 
       ''' <summary>Registers a new export handler to be used by the class</summary>
-      ''' <param name="obj">Handler to be added to the registered export handles</param>
+      ''' <param name="handler">Handler to be added to the registered export handles</param>
       ''' <remarks></remarks>
-      Public Shared Sub RegisterExportHandler(ByVal obj As IErrorExport)
+      Public Shared Sub RegisterExportHandler(ByVal handler As IErrorExport)
          ' There is no duplicate check; a handler registered twice appears twice in the menu.
-         m_ExportHandler.Add(obj)
+         m_ExportHandler.Add(handler)
       End Sub
 
       ''' <summary>Unregister an export handler</summary>
-      ''' <param name="obj">Handler to be uinstalled</param>
+      ''' <param name="handler">Handler to be uinstalled</param>
       ''' <remarks></remarks>
-      Public Shared Sub UnregisterExportHandler(ByVal obj As IErrorExport)
+      Public Shared Sub UnregisterExportHandler(ByVal handler As IErrorExport)
          ' Iterates backwards so RemoveAt does not skip an entry, and removes every entry equal to
-         ' obj.
+         ' handler.
          For i As Integer = m_ExportHandler.Count - 1 To 0 Step -1
-            If (m_ExportHandler(i).Equals(obj)) Then
+            If (m_ExportHandler(i).Equals(handler)) Then
                m_ExportHandler.RemoveAt(i)
             End If
          Next
@@ -453,10 +453,10 @@ Namespace ErrorUI
       ''' <remarks></remarks>
       Private Sub UpdateExportHandler()
          ' Check if export is enabled
-         Dim ev As Boolean = (gridDetail.DataSource Is Nothing = False)
+         Dim hasData As Boolean = (gridDetail.DataSource Is Nothing = False)
 
          ' Enable disable the menu
-         If (ev = False OrElse m_ExportHandler.Count <= 0) Then
+         If (hasData = False OrElse m_ExportHandler.Count <= 0) Then
             If (cmdExport.Enabled) Then
                cmdExport.Enabled = False
             End If
@@ -469,19 +469,19 @@ Namespace ErrorUI
       End Sub
 
       Private Function BuildNodesFromException(ByVal ex As System.Exception) As TreeNode
-         Dim tr As TreeNode
+         Dim node As TreeNode
 
          ' Create a new node
-         tr = New TreeNode
+         node = New TreeNode
 
          ' Check if the object is of a well defined type
-         tr.ImageIndex = 0
+         node.ImageIndex = 0
          ' The node shows the short type name; the exception itself is kept in Tag for selection
          ' and copying.
-         tr.Text = ex.GetType.Name
-         tr.Tag = ex
+         node.Text = ex.GetType.Name
+         node.Tag = ex
 
-         Return tr
+         Return node
       End Function
 
       Private Sub DisplayException()
@@ -503,9 +503,9 @@ Namespace ErrorUI
 
       Private Sub CheckMenuItems()
          For Each mi As MenuItem In Me.cmExport.MenuItems
-            Dim hm As HandlerMenuItem = TryCast(mi, HandlerMenuItem)
-            If (Not hm Is Nothing) Then
-               mi.Enabled = hm.ExportHandler.AllowExport(m_Data, m_Exception)
+            Dim handlerItem As HandlerMenuItem = TryCast(mi, HandlerMenuItem)
+            If (Not handlerItem Is Nothing) Then
+               mi.Enabled = handlerItem.ExportHandler.AllowExport(m_Data, m_Exception)
             End If
          Next
       End Sub
@@ -529,7 +529,7 @@ Namespace ErrorUI
          ' Check if data has to be copied to the clipboard
          If (ShouldCopyToClipboard()) Then
 
-            Dim o As XmlExport = Nothing
+            Dim exporter As XmlExport = Nothing
 
             Try
 
@@ -537,10 +537,10 @@ Namespace ErrorUI
                Dim node As TreeNode = Me.tvExceptions.SelectedNode
 
                ' Convert the data
-               o = New xmlExport
+               exporter = New XmlExport
 
                ' Convert the data
-               o.CopyToClipboard(ErrorHelper.CreateString(DirectCast(node.Tag, Exception), True))
+               exporter.CopyToClipboard(ErrorHelper.CreateString(DirectCast(node.Tag, Exception), True))
 
             Catch
 
@@ -564,55 +564,55 @@ Namespace ErrorUI
       ''' <remarks></remarks>
       Private Sub ResizeDialog()
 
-         Static lbBusy As Boolean
+         Static busy As Boolean
 
          ' BUGZ 1709: Termination of the procedure, when a call is made to this
          ' even inside the event itself
-         If (lbBusy) Then
+         If (busy) Then
             Return
          End If
          ' Before OnLoad measured the layout there is no minimal size to work from
          If (m_MinMessageSize.IsEmpty) Then
             Return
          End If
-         lbBusy = True
+         busy = True
          Try
 
-            Dim nd As Drawing.Size = m_MinMessageSize
-            Dim nw As Integer
+            Dim newSize As Drawing.Size = m_MinMessageSize
+            Dim columnWidth As Integer
 
             ' Check if the message box is empty
             If (String.IsNullOrEmpty(txMessage.Text)) Then
-               nd = m_MinMessageSize
+               newSize = m_MinMessageSize
             Else
                ' Calculate the dimension occupied by the text
-               nd = TextRenderer.MeasureText(txMessage.Text, txMessage.Font, m_MinMessageSize, TextFormatFlags.LeftAndRightPadding Or TextFormatFlags.WordBreak)
+               newSize = TextRenderer.MeasureText(txMessage.Text, txMessage.Font, m_MinMessageSize, TextFormatFlags.LeftAndRightPadding Or TextFormatFlags.WordBreak)
 
                ' Check if the dimension have to be fetched
-               If (nd.Width >= m_MinMessageSize.Width) Then
-                  nw = CommonUIOperation.GetFontWidthPixels(txMessage.Font, CONST_COLUMN_WIDTH)
-                  ' Integer division rounds down to whole column widths. Example: nw 700 and a
+               If (newSize.Width >= m_MinMessageSize.Width) Then
+                  columnWidth = CommonUIOperation.GetFontWidthPixels(txMessage.Font, CONST_COLUMN_WIDTH)
+                  ' Integer division rounds down to whole column widths. Example: columnWidth 700 and a
                   ' measured width of 1450 give 1400.
-                  nd.Width = (nd.Width \ nw) * nw
+                  newSize.Width = (newSize.Width \ columnWidth) * columnWidth
                Else
-                  nd.Width = m_MinMessageSize.Width
+                  newSize.Width = m_MinMessageSize.Width
                End If
             End If
 
             ' Check if the new width is less than the old one
-            If (nd.Height < m_MinMessageSize.Height) Then
+            If (newSize.Height < m_MinMessageSize.Height) Then
                ' Reset the height
-               nd.Height = m_MinMessageSize.Height
+               newSize.Height = m_MinMessageSize.Height
             End If
 
             ' Check the new dimension. Resize the form if required
-            Dim od As Drawing.Size = New Drawing.Size(txMessage.Width - 1, txMessage.Height - 1)
+            Dim oldSize As Drawing.Size = New Drawing.Size(txMessage.Width - 1, txMessage.Height - 1)
 
             ' Check if the form should be enlarged
-            ChangeSize((nd.Width - od.Width), (nd.Height - od.Height))
+            ChangeSize((newSize.Width - oldSize.Width), (newSize.Height - oldSize.Height))
          Finally
             ' Reset in Finally so an exception during resizing does not block all later resizes.
-            lbBusy = False
+            busy = False
          End Try
       End Sub
 
@@ -659,11 +659,11 @@ Namespace ErrorUI
          ''' <summary>
          ''' Holds the handler so Handler_Click can reach it from the clicked item.
          ''' </summary>
-         Private M_Handler As IErrorExport
+         Private m_Handler As IErrorExport
 
          Public ReadOnly Property ExportHandler() As IErrorExport
             Get
-               Return M_Handler
+               Return m_Handler
             End Get
          End Property
 
@@ -674,7 +674,7 @@ Namespace ErrorUI
          ''' <remarks></remarks>
          Public Sub New(ByVal text As String, ByVal onClick As EventHandler, ByVal handler As IErrorExport)
             MyBase.New(text, onClick)
-            M_Handler = handler
+            m_Handler = handler
          End Sub
 
       End Class

@@ -90,11 +90,11 @@ Namespace Model
          Get
             ' Only the file name is returned. Example: "C:\data\a.xml" yields "a.xml". When
             ' GetFileName yields nothing, the full stored value is returned instead.
-            Dim tf As String = Path.GetFileName(m_LastFile)
-            If (String.IsNullOrEmpty(tf)) Then
+            Dim fileName As String = Path.GetFileName(m_LastFile)
+            If (String.IsNullOrEmpty(fileName)) Then
                Return m_LastFile
             Else
-               Return tf
+               Return fileName
             End If
          End Get
          Set(ByVal value As String)
@@ -181,14 +181,14 @@ Namespace Model
       Public Sub LoadEntry(ByVal reference As Integer)
          If m_Archive Is Nothing Then Return
          For Each t As Global.Jalnoto.Rennovex.Tables.RennovexTable In [Enum].GetValues(GetType(Global.Jalnoto.Rennovex.Tables.RennovexTable))
-            Dim ae As ArchiveEntry = m_Archive.GetArchiveEntry(t)
-            If ae Is Nothing OrElse ae.DataSet Is Nothing OrElse ae.DataSet.Tables.Count = 0 Then Continue For
-            Dim dt As DataTable = ae.DataSet.Tables(0)
+            Dim entry As ArchiveEntry = m_Archive.GetArchiveEntry(t)
+            If entry Is Nothing OrElse entry.DataSet Is Nothing OrElse entry.DataSet.Tables.Count = 0 Then Continue For
+            Dim dt As DataTable = entry.DataSet.Tables(0)
             If Not dt.Columns.Contains(Global.Jalnoto.Rennovex.Tables.RennovexSchema.REFERENCE_ID) Then Continue For
             For Each row As DataRow In dt.Rows
                If Not row.IsNull(Global.Jalnoto.Rennovex.Tables.RennovexSchema.REFERENCE_ID) AndAlso CInt(row(Global.Jalnoto.Rennovex.Tables.RennovexSchema.REFERENCE_ID)) = reference Then
                   m_Archive.SetSelectedReference(reference, t)
-                  Me.Entry = ae
+                  Me.Entry = entry
                   Return
                End If
             Next
@@ -312,7 +312,7 @@ Namespace Model
          Private Sub ProcessData(ByVal sourceFile As String, ByVal destFile As String, ByVal name As Boolean, ByVal friendlyName As Boolean, ByVal rennovexId As Boolean, ByVal dataType As Boolean, ByVal pattern As Boolean, ByVal flags As Boolean)
             Dim sr As StreamReader = Nothing
             Dim sw As StreamWriter = Nothing
-            Dim l As String = Nothing
+            Dim line As String = Nothing
 
             ' Create the file and the stream
             Try
@@ -324,26 +324,26 @@ Namespace Model
                sw = New StreamWriter(destFile)
 
                ' Start the reading process
-               l = sr.ReadLine
-               While (l Is Nothing = False)
+               line = sr.ReadLine
+               While (line Is Nothing = False)
 
                   ' Check if the line is the header
-                  If (l.StartsWith("<header>")) Then
+                  If (line.StartsWith("<header>")) Then
 
                      ' Write the data
-                     sw.WriteLine(BuildTableData(Archive.Tables.Find(l), name, friendlyName, rennovexId))
-                  ElseIf (l.StartsWith("    <column")) Then
+                     sw.WriteLine(BuildTableData(Archive.Tables.Find(line), name, friendlyName, rennovexId))
+                  ElseIf (line.StartsWith("    <column")) Then
                      ' Column data, build the library 
-                     Dim parts() As String = l.Split(New String() {"""><desc>", "</desc><col><name>", "</name><type>"}, StringSplitOptions.RemoveEmptyEntries)
+                     Dim parts() As String = line.Split(New String() {"""><desc>", "</desc><col><name>", "</name><type>"}, StringSplitOptions.RemoveEmptyEntries)
                      sw.WriteLine(BuildColumnData(Archive.Tables.Find(parts(2)), Archive.Tables.Find(parts(2)).Columns.Find(parts(1)), name, friendlyName, rennovexId, dataType, pattern, flags))
                      parts = Nothing
                   Else
                      ' copy the data
-                     sw.WriteLine(l)
+                     sw.WriteLine(line)
                   End If
 
                   ' Go to the next element
-                  l = sr.ReadLine
+                  line = sr.ReadLine
                End While
 
             Finally
