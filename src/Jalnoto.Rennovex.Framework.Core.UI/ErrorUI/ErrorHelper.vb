@@ -12,7 +12,7 @@ Namespace ErrorUI
 
       ''' <summary>Default properties that are excluded</summary>
       ''' <remarks></remarks>
-      Private Const DEFAULT_EXLUDED_EXCEPTION_PROPERTIES As String = "ClientException;Source;StackTrace;Data;TargetSite;InnerException"
+      Private Const DEFAULT_EXCLUDED_EXCEPTION_PROPERTIES As String = "ClientException;Source;StackTrace;Data;TargetSite;InnerException"
 
 #Region "Column Names"
 
@@ -55,7 +55,7 @@ Namespace ErrorUI
          dt.Columns.Add(CONST_PROPERTY_VALUE, GetType(String))
 
          ' Append the public properties of the exception
-         Dim exclude() As String = DEFAULT_EXLUDED_EXCEPTION_PROPERTIES.Split(";"c)
+         Dim exclude() As String = DEFAULT_EXCLUDED_EXCEPTION_PROPERTIES.Split(";"c)
          For Each pi As PropertyInfo In ex.GetType.GetProperties(BindingFlags.Public Or BindingFlags.Instance)
             ' Indexers are skipped because reading them needs index arguments.
             If (Array.IndexOf(exclude, pi.Name) < 0 AndAlso pi.GetIndexParameters.Length = 0) Then

@@ -199,7 +199,7 @@ Namespace ErrorUI
       ''' empty take the SmtpExport_* settings; the server may be given as host:port.
       ''' </summary>
       Protected Overrides Function ExportSTA(ByVal owner As System.Windows.Forms.IWin32Window, ByVal ds As System.Data.DataSet, ByVal ex As System.Exception) As Boolean
-         Dim server As String = IsEmpty(Me.SmtpServer, My.Settings.SmtpExport_Server)
+         Dim server As String = IfEmpty(Me.SmtpServer, My.Settings.SmtpExport_Server)
          Dim host As String = server
          Dim port As Integer = 25
          Dim i As Integer = server.LastIndexOf(":"c)
@@ -209,10 +209,10 @@ Namespace ErrorUI
             port = 25
          End If
 
-         Using msg As New System.Net.Mail.MailMessage(IsEmpty(Me.From, My.Settings.SmtpExport_From), IsEmpty(Me.To, My.Settings.SmtpExport_To))
+         Using msg As New System.Net.Mail.MailMessage(IfEmpty(Me.From, My.Settings.SmtpExport_From), IfEmpty(Me.To, My.Settings.SmtpExport_To))
             If (Not String.IsNullOrEmpty(Me.CC)) Then msg.CC.Add(Me.CC)
             If (Not String.IsNullOrEmpty(Me.Bcc)) Then msg.Bcc.Add(Me.Bcc)
-            msg.Subject = IsEmpty(Me.Subject, My.Settings.SmtpExport_Subject)
+            msg.Subject = IfEmpty(Me.Subject, My.Settings.SmtpExport_Subject)
             msg.Body = CheckMailSeparator(Me.Body) & ErrorHelper.CreateString(ex, True)
             If (ds IsNot Nothing) Then
                Dim data As Byte() = System.Text.Encoding.UTF8.GetBytes(ds.GetXml())
@@ -235,7 +235,7 @@ Namespace ErrorUI
          Return True
       End Function
 
-      Private Shared Function IsEmpty(ByVal value As String, ByVal defaultValue As String) As String
+      Private Shared Function IfEmpty(ByVal value As String, ByVal defaultValue As String) As String
          Return If(String.IsNullOrEmpty(value), defaultValue, value)
       End Function
 
