@@ -138,7 +138,7 @@ Namespace ErrorUI
       Private Sub tvExceptions_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvExceptions.AfterSelect
 
          ' Retrieve the selected node
-         Dim node As TreeNode = DirectCast(e.Node, TreeNode)
+         Dim node As TreeNode = e.Node
          If (node Is Nothing) Then
             Exit Sub
          End If
@@ -202,9 +202,8 @@ Namespace ErrorUI
          cmExport.MenuItems.Clear()
          Dim handler As IErrorExport
          For Each handler In m_ExportHandler
-            ' Create the event handler
-            Dim en As New EventHandler(AddressOf Me.Handler_Click)
-            Dim mi As New HandlerMenuItem(handler.DisplayText, en, handler)
+            ' Create the menu item with its event handler
+            Dim mi As New HandlerMenuItem(handler.DisplayText, AddressOf Me.Handler_Click, handler)
             cmExport.MenuItems.Add(mi)
          Next
          CheckMenuItems()

@@ -61,8 +61,7 @@ Namespace NullUI
 
 		Protected Overrides Sub SetImplementation(ByVal interfaceType As System.Type, ByVal implementationType As System.Type)
 			' Writes are serialized on the dictionary's SyncRoot.
-			Dim sync As Object = DirectCast(m_Registry, ICollection).SyncRoot
-			SyncLock sync
+			SyncLock DirectCast(m_Registry, ICollection).SyncRoot
 				' Nothing means removal; removing an absent key does nothing.
 				If implementationType Is Nothing Then
 					m_Registry.Remove(interfaceType)
