@@ -798,49 +798,49 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property [Duplicate]() As System.Drawing.Bitmap
+        Friend ReadOnly Property Duplicate() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Duplicate", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property [Save]() As System.Drawing.Bitmap
+        Friend ReadOnly Property Save() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Save", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property [Remove]() As System.Drawing.Bitmap
+        Friend ReadOnly Property Remove() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Remove", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property [Refresh]() As System.Drawing.Bitmap
+        Friend ReadOnly Property Refresh() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Refresh", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property [Search]() As System.Drawing.Bitmap
+        Friend ReadOnly Property Search() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Search", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property [Help]() As System.Drawing.Bitmap
+        Friend ReadOnly Property Help() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Help", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property [Info]() As System.Drawing.Bitmap
+        Friend ReadOnly Property Info() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Info", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -854,37 +854,37 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property [ArchiveViewerDialog_Title]() As String
+        Friend ReadOnly Property ArchiveViewerDialog_Title() As String
             Get
                 Return ResourceManager.GetString("ArchiveViewerDialog_Title", resourceCulture)
             End Get
         End Property
 
-        Friend ReadOnly Property [DoesNotExistToCreate]() As String
+        Friend ReadOnly Property DoesNotExistToCreate() As String
             Get
                 Return ResourceManager.GetString("DoesNotExistToCreate", resourceCulture)
             End Get
         End Property
 
-        Friend ReadOnly Property [NotExist]() As String
+        Friend ReadOnly Property NotExist() As String
             Get
                 Return ResourceManager.GetString("NotExist", resourceCulture)
             End Get
         End Property
 
-        Friend ReadOnly Property [SuccessfulCreation]() As String
+        Friend ReadOnly Property SuccessfulCreation() As String
             Get
                 Return ResourceManager.GetString("SuccessfulCreation", resourceCulture)
             End Get
         End Property
 
-        Friend ReadOnly Property [Success]() As String
+        Friend ReadOnly Property Success() As String
             Get
                 Return ResourceManager.GetString("Success", resourceCulture)
             End Get
         End Property
 
-        Friend ReadOnly Property [FailedCreatingArchive]() As String
+        Friend ReadOnly Property FailedCreatingArchive() As String
             Get
                 Return ResourceManager.GetString("FailedCreatingArchive", resourceCulture)
             End Get
@@ -896,19 +896,19 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property [Untitled]() As String
+        Friend ReadOnly Property Untitled() As String
             Get
                 Return ResourceManager.GetString("Untitled", resourceCulture)
             End Get
         End Property
 
-        Friend ReadOnly Property [SearchedToBottom]() As String
+        Friend ReadOnly Property SearchedToBottom() As String
             Get
                 Return ResourceManager.GetString("SearchedToBottom", resourceCulture)
             End Get
         End Property
 
-        Friend ReadOnly Property [SearchBottomReached]() As String
+        Friend ReadOnly Property SearchBottomReached() As String
             Get
                 Return ResourceManager.GetString("SearchBottomReached", resourceCulture)
             End Get
