@@ -28,10 +28,10 @@ Namespace ErrorUI
             Return True
         End Function
 
-        Private Shared Function CheckDisplayText(ByVal s As String) As String
+        Private Shared Function CheckDisplayText(ByVal displayText As String) As String
             ' Check if the displayText is not defined
-            If (Not String.IsNullOrEmpty(s) AndAlso (Not s.Trim = "")) Then
-                Return s
+            If (Not String.IsNullOrEmpty(displayText) AndAlso (Not displayText.Trim = "")) Then
+                Return displayText
             End If
 
             ' Return default value

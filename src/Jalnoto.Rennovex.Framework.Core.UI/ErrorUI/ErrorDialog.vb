@@ -312,10 +312,10 @@ Namespace ErrorUI
          ' the chain length. A Nothing exception leaves only the root node.
          While (Not ex Is Nothing)
             ' Process the node till the dummy one has been added
-            Dim trEx As TreeNode = frm.BuildNodesFromException(ex)
-            parent.Nodes.Add(trEx)
+            Dim node As TreeNode = frm.BuildNodesFromException(ex)
+            parent.Nodes.Add(node)
 
-            parent = trEx
+            parent = node
             ex = ex.InnerException
          End While
 

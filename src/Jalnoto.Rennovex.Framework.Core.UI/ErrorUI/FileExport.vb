@@ -64,14 +64,14 @@ Namespace ErrorUI
 
 #Region "Private Methods"
 
-      ''' <summary>Displays the error message in the user interface</summary>
-      ''' <param name="s">Message to be shown in the user interface</param>
+      ''' <summary>Returns displayText, or the default display text when it is blank</summary>
+      ''' <param name="displayText">Text to be shown in the user interface</param>
       ''' <returns>String</returns>
       ''' <remarks></remarks>
-      Private Shared Function CheckDisplayText(ByVal s As String) As String
+      Private Shared Function CheckDisplayText(ByVal displayText As String) As String
          ' Check if the displayText is not defined
-         If (Not String.IsNullOrEmpty(s) AndAlso (Not s.Trim = "")) Then
-            Return s
+         If (Not String.IsNullOrEmpty(displayText) AndAlso (Not displayText.Trim = "")) Then
+            Return displayText
          End If
 
          ' Return default value

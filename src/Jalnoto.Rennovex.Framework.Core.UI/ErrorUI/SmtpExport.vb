@@ -243,14 +243,14 @@ Namespace ErrorUI
 
 #Region "Private Methods"
 
-      ''' <summary>Displays the error message in the user interface</summary>
-      ''' <param name="s">Message to be shown in the user interface</param>
+      ''' <summary>Returns displayText, or the default display text when it is blank</summary>
+      ''' <param name="displayText">Text to be shown in the user interface</param>
       ''' <returns>String</returns>
       ''' <remarks></remarks>
-      Private Shared Function CheckDisplayText(ByVal s As String) As String
+      Private Shared Function CheckDisplayText(ByVal displayText As String) As String
          ' Check if the displayText is not defined
-         If (Not String.IsNullOrEmpty(s) AndAlso (Not s.Trim = "")) Then
-            Return s
+         If (Not String.IsNullOrEmpty(displayText) AndAlso (Not displayText.Trim = "")) Then
+            Return displayText
          End If
 
          ' Return default value
@@ -258,12 +258,12 @@ Namespace ErrorUI
       End Function
 
       ''' <summary>Check if the mail separator should be added to the message</summary>
-      ''' <param name="s">Message to be checked</param>
+      ''' <param name="body">Message to be checked</param>
       ''' <returns>String</returns>
       ''' <remarks></remarks>
-      Private Shared Function CheckMailSeparator(ByVal s As String) As String
+      Private Shared Function CheckMailSeparator(ByVal body As String) As String
          ' Return the message unchanged
-         Return s
+         Return body
       End Function
 
 #End Region
