@@ -184,7 +184,7 @@ Public Class ArchiveViewerDialog
     ''' of the same length leaves the grid unchanged.
     ''' </summary>
     Private Sub cbTable_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbTable.SelectedIndexChanged
-        If cbTable.SelectedItem IsNot Nothing AndAlso CType(cbTable.SelectedItem, DataTable) IsNot m_GridTable Then
+        If cbTable.SelectedItem IsNot Nothing AndAlso cbTable.SelectedItem IsNot m_GridTable Then
             Me.Cursor = Cursors.WaitCursor
             SetDataTable(CType(cbTable.SelectedItem, DataTable))
             Me.Cursor = Cursors.Arrow
@@ -677,7 +677,7 @@ Public Class ArchiveViewerDialog
             Case "entry", "table"
                 If TypeOf node.Tag Is Integer AndAlso node.Parent IsNot Nothing Then
                     ''REPLACE PLUGIN ENTRY with PARENT ENTRY
-                    If TypeOf node.Tag Is Integer AndAlso Not CType(ViewModel.Archive.GetArchiveEntry(ParseTable(node.Parent.Tag)).Selected, Integer) = CType(node.Tag, Integer) Then refViewer.SelectedReference = CType(node.Tag, Integer)
+                    If TypeOf node.Tag Is Integer AndAlso Not ViewModel.Archive.GetArchiveEntry(ParseTable(node.Parent.Tag)).Selected = CType(node.Tag, Integer) Then refViewer.SelectedReference = CType(node.Tag, Integer)
                     ViewModel.Archive.SetSelectedReference(CType(node.Tag, Integer), ParseTable(node.Parent.Tag))
 
                     ViewModel.Entry = ViewModel.Archive.GetArchiveEntry(ParseTable(node.Parent.Tag))
@@ -711,7 +711,7 @@ Public Class ArchiveViewerDialog
 
         UpdateBrowser()
         UpdateErrorInformation()
-        refViewer.TableEntry = CType(ViewModel.Archive.GetArchiveEntry(ParseTable(If(TypeOf node.Tag Is String, node.Tag, node.Parent.Tag))), ArchiveEntry)
+        refViewer.TableEntry = ViewModel.Archive.GetArchiveEntry(ParseTable(If(TypeOf node.Tag Is String, node.Tag, node.Parent.Tag)))
 
         ' The property grid shows the node's Tag itself, the reference id or table name, not the
         ' archive entry.
@@ -904,7 +904,7 @@ Public Class ArchiveViewerDialog
     Private Shared Function IsMatch(ByVal node As TreeNode, ByVal criteria As String) As Boolean
         ' A missing Tag or parent contributes an empty string, so the node text, tag and parent
         ' text are all searched.
-        Return IsMatch(criteria, Check(CStr(node.Text)), Check(Convert.ToString(node.Tag)), Check(If(node.Parent Is Nothing, Nothing, node.Parent.Text)))
+        Return IsMatch(criteria, Check(node.Text), Check(Convert.ToString(node.Tag)), Check(If(node.Parent Is Nothing, Nothing, node.Parent.Text)))
     End Function
 
     ''' <summary>

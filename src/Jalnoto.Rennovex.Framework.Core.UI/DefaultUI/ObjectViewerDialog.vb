@@ -246,14 +246,14 @@ Partial Public Class ObjectViewerDialog
 
         If String.IsNullOrEmpty(txSearch.WatermarkText) Then
             startFromNode = tvObject.SelectedNode
-            searchCriteria = CType(txSearch.Text, String)
+            searchCriteria = txSearch.Text
             ' Without a selected node the search starts at the root, which is checked as well
             found = SearchNextNode(If(startFromNode, tvObject.Nodes(0)), searchCriteria, startFromNode IsNot Nothing)
         Else
             ' ReloadObject always adds exactly one root, so Nodes(0) exists once the dialog has
             ' been shown.
             startFromNode = tvObject.Nodes(0)
-            searchCriteria = CType(txSearch.Text, String)
+            searchCriteria = txSearch.Text
             found = SearchNextChildNode(startFromNode, searchCriteria, False)
         End If
 

@@ -327,7 +327,7 @@ Namespace DefaultUI
 
       ' The view wraps a copy of the table in model order, so the list shows plug-ins in the order
       ' they run. Later changes to the model do not reach it until the list is bound again.
-      Return New DataView(CType(plugInTable.Copy(), DataTable), Nothing, Nothing, DataViewRowState.CurrentRows)
+      Return New DataView(plugInTable.Copy(), Nothing, Nothing, DataViewRowState.CurrentRows)
 
     End Function
 

@@ -14,9 +14,8 @@ Public Class ProfileConfigurationDialog
 #Region "Model Adaption"
     Private ReadOnly Property ViewModel() As ProfileConfigurationDialogModel
         Get
-            ' Casting through Object lets this compile whatever the static relation between the
-            ' two model types is. A model of another type throws InvalidCastException here.
-            Return DirectCast(DirectCast(MyBase.Model, Object), ProfileConfigurationDialogModel)
+            ' A model of another type throws InvalidCastException here.
+            Return DirectCast(MyBase.Model, ProfileConfigurationDialogModel)
         End Get
     End Property
 
