@@ -31,8 +31,6 @@ Public Class ArchiveViewerDialog
     ''' </summary>
     Private ReadOnly Property TempPath() As String
         Get
-            Dim WORKING_PATH As String = Path.GetTempPath
-            If Not WORKING_PATH.EndsWith(Path.DirectorySeparatorChar) Then WORKING_PATH &= Path.DirectorySeparatorChar
             Return String.Format("{0}RennovexFramework{1}{2}ArchiveViewer{1}", Path.GetTempPath, Path.DirectorySeparatorChar, GetType(ArchiveViewerDialog).Assembly.FullName)
         End Get
     End Property
@@ -215,7 +213,6 @@ Public Class ArchiveViewerDialog
         ''CREATE browser view - this uses xslt codebehind 
         Dim dataSet = New ArchiveToXslt(ViewModel.Entry.DataSet, ViewModel.Options.ViewModelXslt).GetDataHtml()
 
-        Dim s As String = dataSet
         ''POPULATE THE BROWSER FILE
         Dim tips As IO.StreamWriter = IO.File.CreateText(ViewModel.Name)
         tips.Write(dataSet)
@@ -585,9 +582,7 @@ Public Class ArchiveViewerDialog
                     Continue While
                 End If
 
-                Dim n As TreeNode = node
-
-                Dim inner As TreeNode = n.FirstNode
+                Dim inner As TreeNode = node.FirstNode
                 Dim nodeReference As TreeNode = Nothing
 
                 While inner IsNot Nothing
@@ -609,7 +604,7 @@ Public Class ArchiveViewerDialog
                             End If
 
                             ''MOVE node with relationship key to its parent
-                            n.Nodes.Remove(inner)
+                            node.Nodes.Remove(inner)
 
                             If nodeReference Is Nothing Then
                                 nodeReference = New TreeNode

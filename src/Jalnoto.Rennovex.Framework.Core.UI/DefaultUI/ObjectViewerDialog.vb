@@ -213,9 +213,7 @@ Partial Public Class ObjectViewerDialog
     End Sub
 
     Private Sub SelectObject(ByVal obj As Object)
-        Dim list As TreeNodeCollection = tvObject.Nodes
-
-        For Each n As TreeNode In list
+        For Each n As TreeNode In tvObject.Nodes
             If SelectObject(n, obj) Then
                 Exit For
             End If

@@ -893,12 +893,7 @@ Public Class ProfileConfigurationDialog
 
     Private ReadOnly Property DataFilter() As String
         Get
-            Dim filter As String
-
-
-            filter = ""
-
-            Return filter
+            Return ""
 
         End Get
     End Property
@@ -1065,12 +1060,8 @@ Public Class ProfileConfigurationDialog
     Private Sub miShowDebug_CheckedChanged(sender As Object, e As EventArgs) Handles miShowDebug.CheckedChanged
         If m_Restoring OrElse Not Me.IsHandleCreated Then Exit Sub
 
-        Dim isDebug As Boolean
-
-        isDebug = Me.miShowDebug.Checked
-
         'Save
-        My.Settings.ProfileConfigurationShowDebug = isDebug
+        My.Settings.ProfileConfigurationShowDebug = Me.miShowDebug.Checked
 
         My.Settings.Save()
 

@@ -180,7 +180,6 @@ Public Partial Class ReferenceViewer
     allTable.AddRange(Me.Archive.Tables)
     showTable.Add(Me.PrimaryTable)
 
-    Dim refTo, refBy As Object
     Dim tbl As Common.Table
     showTable.AddRange(Me.PrimaryTable.ReferenceFrom)
     Dim relationList As List(Of ReferenceTable) = New List(Of ReferenceTable)
@@ -196,16 +195,13 @@ Public Partial Class ReferenceViewer
       AddHandler relationList(relationList.Count - 1).DoubleClick, AddressOf Me.table_DoubleClick
       allTable.Remove(tbl)
 
-      refTo = tbl.ReferenceTo
-      refBy = tbl.ReferenceFrom
-
-      For Each tblRefTo As Common.Table In refTo
+      For Each tblRefTo As Common.Table In tbl.ReferenceTo
         ' The Contains checks keep each table in showTable only once, even when references form
         ' cycles.
         If Not showTable.Contains(tblRefTo) Then showTable.Add(tblRefTo)
       Next
 
-      For Each tblRefBy As Common.Table In refBy
+      For Each tblRefBy As Common.Table In tbl.ReferenceFrom
         If Not showTable.Contains(tblRefBy) Then showTable.Add(tblRefBy)
       Next
     Loop
@@ -230,12 +226,8 @@ Public Partial Class ReferenceViewer
   ''' passes at least the primary table, so ctrls(0) exists.
   ''' </summary>
   Private Sub LayoutTables(ByVal ctrls As IList)
-    Dim t1, t2 As System.Type
-
-    t1 = GetType(ReferenceTable)
     For intI As Integer = 1 To ctrls.Count
-      t2 = ctrls.Item(intI - 1).GetType
-      If t1 IsNot t2 Then Exit Sub
+      If ctrls.Item(intI - 1).GetType IsNot GetType(ReferenceTable) Then Exit Sub
     Next
 
     Dim p1, p2 As Point

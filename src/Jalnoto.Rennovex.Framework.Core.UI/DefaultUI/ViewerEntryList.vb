@@ -227,8 +227,6 @@ Public Class ViewerEntryList
 
       SyncLock m_SyncRoot
 
-         Dim worker As BackgroundWorker = DirectCast( sender, BackgroundWorker )
-
          Try
 
             UpdateImageCache()
