@@ -13,7 +13,7 @@ Public Class ArchiveViewerDialog
     ''' Set only inside SearchNext and cleared before it returns. While it is False, a search skips
     ''' the selected node itself, so repeated searches move forward.
     ''' </summary>
-    Private m_SuspendRefresh As Boolean
+    Private m_IncludeSelectedNode As Boolean
     ''' <summary>
     ''' Model is Nothing until ShowDialog assigns it, and DirectCast passes that through, so code
     ''' that can run earlier checks for Nothing.
@@ -211,12 +211,12 @@ Public Class ArchiveViewerDialog
         If xmlDoc IsNot Nothing AndAlso xmlDoc.DocumentElement IsNot Nothing AndAlso ViewModel.Options.ViewModelXslt.OuterXml = xmlDoc.OuterXml() Then Exit Sub
 
         ''CREATE browser view - this uses xslt codebehind 
-        Dim dataSet = New ArchiveToXslt(ViewModel.Entry.DataSet, ViewModel.Options.ViewModelXslt).GetDataHtml()
+        Dim html = New ArchiveToXslt(ViewModel.Entry.DataSet, ViewModel.Options.ViewModelXslt).GetDataHtml()
 
         ''POPULATE THE BROWSER FILE
-        Dim tips As IO.StreamWriter = IO.File.CreateText(ViewModel.Name)
-        tips.Write(dataSet)
-        tips.Close()
+        Dim writer As IO.StreamWriter = IO.File.CreateText(ViewModel.Name)
+        writer.Write(html)
+        writer.Close()
         wbData.Navigate(System.IO.Path.GetFullPath(ViewModel.Name))
 
         Application.DoEvents()
@@ -391,8 +391,8 @@ Public Class ArchiveViewerDialog
     ''' The width fits the text of Rows.Count + 1 plus 40 pixels: with 99 rows, "100" is measured.
     ''' </summary>
     Private Shared Sub ResizeNumberedRowHeader(ByVal grid As DataGridView)
-        Dim ret As Size = TextRenderer.MeasureText((grid.Rows.Count + 1).ToString, grid.Font)
-        grid.RowHeadersWidth = ret.Width + 40
+        Dim textSize As Size = TextRenderer.MeasureText((grid.Rows.Count + 1).ToString, grid.Font)
+        grid.RowHeadersWidth = textSize.Width + 40
     End Sub
 
     ''' <summary>
@@ -543,22 +543,22 @@ Public Class ArchiveViewerDialog
         Next
 
         ''FILL TABLE NODES
-        For Each n As TreeNode In parent.Nodes
+        For Each tableNode As TreeNode In parent.Nodes
             ''REFERENCE AN ENTRY
-            Dim reference As ArchiveEntry = arch.GetArchiveEntry(CType(n.Tag, Rennovex.Tables.RennovexTable))
-            n.Tag = CType(n.Tag, Rennovex.Tables.RennovexTable).ToString
-            n.ImageKey = "table"
+            Dim reference As ArchiveEntry = arch.GetArchiveEntry(CType(tableNode.Tag, Rennovex.Tables.RennovexTable))
+            tableNode.Tag = CType(tableNode.Tag, Rennovex.Tables.RennovexTable).ToString
+            tableNode.ImageKey = "table"
 
-            For Each dt As System.Data.DataRow In reference.DataSet.Tables(0).Rows
-                Dim val As String = dt.Item(0).ToString
-                Dim id As Integer = CType(dt.Item(Rennovex.Tables.RennovexSchema.REFERENCE_ID), Integer)
+            For Each row As System.Data.DataRow In reference.DataSet.Tables(0).Rows
+                Dim val As String = row.Item(0).ToString
+                Dim id As Integer = CType(row.Item(Rennovex.Tables.RennovexSchema.REFERENCE_ID), Integer)
                 Dim node As New TreeNode
                 node.Tag = id
 
                 node.Text = val
                 node.ImageKey = "entry"
 
-                n.Nodes.Add(node)
+                tableNode.Nodes.Add(node)
                 Application.DoEvents()
             Next
         Next
@@ -834,19 +834,19 @@ Public Class ArchiveViewerDialog
     ''' </summary>
     Private Sub SearchNext()
         ''LOOK DEEPEST NODE SELECTED FOR CONTINUATION
-        Dim node As TreeNode = SearchNextNode(tvArchive.SelectedNode, Me.txSearch.Text, Not m_SuspendRefresh)
+        Dim node As TreeNode = SearchNextNode(tvArchive.SelectedNode, Me.txSearch.Text, Not m_IncludeSelectedNode)
 
         If node Is Nothing Then
             System.Windows.Forms.MessageBox.Show(My.Resources.SearchedToBottom, My.Resources.SearchBottomReached, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         ElseIf Not SearchNextNode(Nothing, Me.txSearch.Text, False) Is node Then
             ''CONTINUE TO SEARCH INCASE ANOTHER ENTRY EXISTS
-            m_SuspendRefresh = True
+            m_IncludeSelectedNode = True
         End If
 
         node.EnsureVisible()
         tvArchive.SelectedNode = node
-        m_SuspendRefresh = False
+        m_IncludeSelectedNode = False
     End Sub
 
     ''' <summary>

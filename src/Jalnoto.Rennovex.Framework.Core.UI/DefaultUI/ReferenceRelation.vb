@@ -116,7 +116,7 @@ Friend Partial Class ReferenceRelation
     Dim p1, p2 As Point
     Dim points1, points2 As New List(Of Point)
     Dim path As GraphicsPath
-    Dim pI As New PenInfo
+    Dim penInfo As New PenInfo
 
     '~~ Get head and tail points, in this control's coordinates
     p1 = Me.m_Table1.Location - New Size(Me.Location)
@@ -178,18 +178,18 @@ Friend Partial Class ReferenceRelation
     path.AddLine(p1, p2)
     ' Each segment goes into its own new path with its own figure, so separate segments are never
     ' joined into one polyline.
-    pI.AddPath(path)
+    penInfo.AddPath(path)
     ' Each pair of branches above leaves points1 and points2 the same length (1, 2 or 3 items),
     ' which this loop relies on when pairing them by index.
     For intI As Integer = 0 To points1.Count - 1
       path = New GraphicsPath
       path.StartFigure()
       path.AddLine(points1(intI), points2(intI))
-      pI.AddPath(path)
+      penInfo.AddPath(path)
     Next
 
     e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
-    e.Graphics.DrawPath(pI.Pen, pI.Path)
+    e.Graphics.DrawPath(penInfo.Pen, penInfo.Path)
   End Sub
 
 End Class

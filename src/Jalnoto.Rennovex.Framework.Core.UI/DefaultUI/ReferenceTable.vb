@@ -8,7 +8,7 @@ Partial Friend Class ReferenceTable
 
 #Region "Private Variables"
   Private m_Table As Common.Table
-  Private m_TableType As ReferenceType
+  Private m_ReferenceType As ReferenceType
   Private m_StartPoint As Point
   Private m_ExpandedHeight As Integer
 
@@ -79,10 +79,10 @@ Partial Friend Class ReferenceTable
 
   Public Property ReferenceType() As ReferenceType
     Get
-      Return Me.m_TableType
+      Return Me.m_ReferenceType
     End Get
     Set(ByVal Value As ReferenceType)
-      Me.m_TableType = Value
+      Me.m_ReferenceType = Value
     End Set
   End Property
 

@@ -13,7 +13,7 @@ Public Class ToolStripItemBindingProxy
 
   ''' <summary>
   ''' This guard is needed because setting an item's Enabled raises EnabledChanged, which calls
-  ''' SyncModels again. Without the flag that would recurse.
+  ''' SyncControls again. Without the flag that would recurse.
   ''' </summary>
   Private m_Changing As Boolean
   Private m_Controls As List(Of ToolStripItem)
@@ -60,11 +60,11 @@ Public Class ToolStripItemBindingProxy
     End Get
     Set(ByVal value As Boolean)
       ' The change is measured before assignment, so the event fires only on a real change.
-      ' SyncModels still runs every time and pushes the value to all items.
+      ' SyncControls still runs every time and pushes the value to all items.
       Dim change As Boolean = Me.ProxyEnabled <> value
 
       Me.m_ProxyEnabled = value
-      Me.SyncModels()
+      Me.SyncControls()
 
       If change Then
         Me.OnProxyEnabledChanged(EventArgs.Empty)
@@ -117,7 +117,7 @@ Public Class ToolStripItemBindingProxy
     ' AddHandler.
     If Not Me.m_Controls.Contains(ctrl) Then
 
-      AddHandler ctrl.EnabledChanged, AddressOf Me.ModelEnabledChanged
+      AddHandler ctrl.EnabledChanged, AddressOf Me.Control_EnabledChanged
 
       Me.m_Controls.Add(ctrl)
 
@@ -125,7 +125,7 @@ Public Class ToolStripItemBindingProxy
 
   End Sub
 
-  Protected Overridable Sub SyncModels()
+  Protected Overridable Sub SyncControls()
 
     If Me.m_Changing Then Exit Sub
 
@@ -147,8 +147,8 @@ Public Class ToolStripItemBindingProxy
   ''' An outside change to an item's Enabled is overwritten at once with ProxyEnabled, so the proxy
   ''' value always wins.
   ''' </summary>
-  Private Sub ModelEnabledChanged(ByVal sender As Object, ByVal e As EventArgs)
-    Me.SyncModels()
+  Private Sub Control_EnabledChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Me.SyncControls()
   End Sub
 
 #End Region

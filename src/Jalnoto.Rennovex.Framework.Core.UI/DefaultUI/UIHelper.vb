@@ -18,9 +18,9 @@ Namespace DefaultUI
             Dim c As Control = ctrl
             While c IsNot Nothing
                 If TypeOf c Is ReferenceTable Then Return DirectCast(c, ReferenceTable)
-                Dim cc As ContainerControl = TryCast(c, ContainerControl)
-                If cc Is Nothing Then Exit While
-                c = cc.ActiveControl
+                Dim container As ContainerControl = TryCast(c, ContainerControl)
+                If container Is Nothing Then Exit While
+                c = container.ActiveControl
             End While
             ' A child table that contains the focus
             If ctrl IsNot Nothing Then
