@@ -885,8 +885,8 @@ Public Class ArchiveViewerDialog
         End If
 
         ''QUERY EACH CHILD NODE
-        For Each o As TreeNode In currentNode.Nodes
-            Dim searchResult As TreeNode = SearchNextChildNode(o, criteria, False)
+        For Each child As TreeNode In currentNode.Nodes
+            Dim searchResult As TreeNode = SearchNextChildNode(child, criteria, False)
 
             If searchResult IsNot Nothing Then
                 Return searchResult

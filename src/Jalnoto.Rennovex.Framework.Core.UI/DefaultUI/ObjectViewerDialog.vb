@@ -154,8 +154,8 @@ Partial Public Class ObjectViewerDialog
     Private Shared Sub ReloadSubNodes(ByVal node As TreeNode)
         Debug.Assert(node IsNot Nothing)
 
-        For Each m In CType(node.Tag, TreeNode).Nodes
-            node.Nodes.Add(m)
+        For Each child In CType(node.Tag, TreeNode).Nodes
+            node.Nodes.Add(child)
         Next
 
         CType(node.Tag, TreeNode).Nodes.Clear()

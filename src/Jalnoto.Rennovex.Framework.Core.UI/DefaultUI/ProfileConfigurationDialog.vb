@@ -392,9 +392,9 @@ Public Class ProfileConfigurationDialog
             Return m_EmptyProfileSource.DefaultView
         End If
 
-        Dim t As DataTable = New DataTable
+        Dim table As DataTable = New DataTable
 
-        With t.Columns
+        With table.Columns
             .AddRange(New DataColumn() _
                       {New DataColumn("Name", GetType(String)), _
                        New DataColumn("Description", GetType(String)) _
@@ -405,24 +405,24 @@ Public Class ProfileConfigurationDialog
         For Each item In list
 
 
-            Dim r As DataRow = t.NewRow()
+            Dim row As DataRow = table.NewRow()
 
-            r("Name") = item.Name
+            row("Name") = item.Name
 
-            r("Description") = item.Description
+            row("Description") = item.Description
 
-            t.Rows.Add(r)
+            table.Rows.Add(row)
         Next
 
-        Dim v As DataView
+        Dim view As DataView
 
-        v = t.DefaultView
+        view = table.DefaultView
 
         ' The name lookup ignores case, so NAME matches Name. DataTable comparison ignores case by
         ' default, so "beta", "Alpha" sorts to "Alpha", "beta".
-        v.Sort = "NAME ASC"
+        view.Sort = "NAME ASC"
 
-        Return v
+        Return view
     End Function
 
     Protected Overridable Function BuildParameterTable(ByVal profile As ProfileConfigurationModel) As DataView
@@ -432,9 +432,9 @@ Public Class ProfileConfigurationDialog
             Return Nothing
         End If
 
-        Dim t As DataTable = New DataTable
+        Dim table As DataTable = New DataTable
 
-        With t.Columns
+        With table.Columns
             .AddRange(New DataColumn() _
                       {New DataColumn("Name", GetType(String)), _
                        New DataColumn("Description", GetType(String)), _
@@ -443,20 +443,20 @@ Public Class ProfileConfigurationDialog
 
         End With
 
-        Dim r As DataRow = t.NewRow()
+        Dim row As DataRow = table.NewRow()
 
         ' Column lookup by name ignores case, so "NAME" and "VALUE" reach the Name and Value
         ' columns.
-        r("NAME") = profile.SelectedParameterName
+        row("NAME") = profile.SelectedParameterName
 
-        r("Description") = profile.ParameterDescription
+        row("Description") = profile.ParameterDescription
 
-        r("VALUE") = profile.ParameterValue
+        row("VALUE") = profile.ParameterValue
 
-        t.Rows.Add(r)
+        table.Rows.Add(row)
 
       
-        Return t.DefaultView
+        Return table.DefaultView
     End Function
 
     Protected Overridable Sub RemoveBinding(component As IBindableComponent, propertyName As String)
@@ -791,17 +791,17 @@ Public Class ProfileConfigurationDialog
     End Sub
 
     Private Sub UpdateParameterDetails()
-        Dim v As DataView = BuildParameterTable(Me.m_SelectedProfile)
+        Dim view As DataView = BuildParameterTable(Me.m_SelectedProfile)
 
         m_SelectingProfile = True
-        If v Is Nothing OrElse v.Count = 0 Then
+        If view Is Nothing OrElse view.Count = 0 Then
             Me.txParamValue.Text = String.Empty
             Me.txParamDescription.Text = String.Empty
             Me.ckParamDefault.Checked = False
             Me.txParamValue.Enabled = False
         Else
-            Me.txParamValue.Text = Convert.ToString(v(0)("Value"))
-            Me.txParamDescription.Text = Convert.ToString(v(0)("Description"))
+            Me.txParamValue.Text = Convert.ToString(view(0)("Value"))
+            Me.txParamDescription.Text = Convert.ToString(view(0)("Description"))
             Me.ckParamDefault.Checked = Me.m_SelectedProfile.ParameterIsDefault
             Me.txParamValue.Enabled = True
         End If

@@ -223,8 +223,8 @@ Partial Friend Class ReferenceTable
       Me.gridData.ShowCellToolTips = True
 
       If hit.ColumnIndex >= 0 AndAlso hit.RowIndex >= 0 Then
-        Dim c As Common.Column = Me.Table.GetColumn(CStr(Me.gridData(0, hit.RowIndex).Value))
-        Me.ttData.SetToolTip(Me.gridData, ReferenceTable.BuildToolTip(c))
+        Dim column As Common.Column = Me.Table.GetColumn(CStr(Me.gridData(0, hit.RowIndex).Value))
+        Me.ttData.SetToolTip(Me.gridData, ReferenceTable.BuildToolTip(column))
       End If
     End If
   End Sub
