@@ -271,15 +271,13 @@ Partial Public Class ObjectViewerDialog
                                            ByVal criteria As String, _
                                            ByVal ignoreCurrentNode As Boolean) As TreeNode
 
-        Dim node As TreeNode = currentNode
+        If currentNode IsNot Nothing OrElse ignoreCurrentNode Then
 
-        If node IsNot Nothing OrElse ignoreCurrentNode Then
-
-            If Not ignoreCurrentNode AndAlso IsMatch(node, criteria) Then
-                Return node
+            If Not ignoreCurrentNode AndAlso IsMatch(currentNode, criteria) Then
+                Return currentNode
             End If
 
-            For Each n As TreeNode In node.Nodes
+            For Each n As TreeNode In currentNode.Nodes
                 Dim res As TreeNode = SearchNextNode(n, criteria, False)
                 If res IsNot Nothing Then
                     Return res
@@ -293,7 +291,7 @@ Partial Public Class ObjectViewerDialog
 
         ' The next node is the next sibling of the node or of its nearest parent that has one, so
         ' the parent and the nodes before are not searched again.
-        Dim parent As TreeNode = node
+        Dim parent As TreeNode = currentNode
         While parent IsNot Nothing AndAlso parent.NextNode Is Nothing
             parent = parent.Parent
         End While
@@ -315,13 +313,11 @@ Partial Public Class ObjectViewerDialog
                                            ByVal criteria As String, _
                                            ByVal ignoreCurrentNode As Boolean) As TreeNode
 
-        Dim node As TreeNode = currentNode
-
-        If Not ignoreCurrentNode AndAlso IsMatch(node, criteria) Then
-            Return node
+        If Not ignoreCurrentNode AndAlso IsMatch(currentNode, criteria) Then
+            Return currentNode
         End If
 
-        For Each n As TreeNode In node.Nodes
+        For Each n As TreeNode In currentNode.Nodes
             Dim res As TreeNode = SearchNextChildNode(n, criteria, False)
             If res IsNot Nothing Then
                 Return res

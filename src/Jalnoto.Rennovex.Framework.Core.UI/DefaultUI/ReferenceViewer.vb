@@ -176,8 +176,7 @@ Public Partial Class ReferenceViewer
     Next
     Me.Controls.Clear()
 
-    Dim allTable, showTable As New List(Of Common.Table)
-    allTable.AddRange(Me.Archive.Tables)
+    Dim showTable As New List(Of Common.Table)
     showTable.Add(Me.PrimaryTable)
 
     Dim tbl As Common.Table
@@ -193,7 +192,6 @@ Public Partial Class ReferenceViewer
       ' Room for the header and one line per column.
       relationList(relationList.Count - 1).Size = New Size(260, Math.Min(320, (tbl.Columns.Count + 2) * (Me.Font.Height + 6) + 24))
       AddHandler relationList(relationList.Count - 1).DoubleClick, AddressOf Me.table_DoubleClick
-      allTable.Remove(tbl)
 
       For Each tblRefTo As Common.Table In tbl.ReferenceTo
         ' The Contains checks keep each table in showTable only once, even when references form
