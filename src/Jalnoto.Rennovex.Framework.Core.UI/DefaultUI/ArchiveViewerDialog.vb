@@ -13,7 +13,7 @@ Public Class ArchiveViewerDialog
     ''' Set only inside SearchNext and cleared before it returns. While it is False, a search skips
     ''' the selected node itself, so repeated searches move forward.
     ''' </summary>
-    Private m_SuspendRefresh As Boolean
+    Private m_IncludeSelectedNode As Boolean
     ''' <summary>
     ''' Model is Nothing until ShowDialog assigns it, and DirectCast passes that through, so code
     ''' that can run earlier checks for Nothing.
@@ -31,8 +31,6 @@ Public Class ArchiveViewerDialog
     ''' </summary>
     Private ReadOnly Property TempPath() As String
         Get
-            Dim WORKING_PATH As String = Path.GetTempPath
-            If Not WORKING_PATH.EndsWith(Path.DirectorySeparatorChar) Then WORKING_PATH &= Path.DirectorySeparatorChar
             Return String.Format("{0}RennovexFramework{1}{2}ArchiveViewer{1}", Path.GetTempPath, Path.DirectorySeparatorChar, GetType(ArchiveViewerDialog).Assembly.FullName)
         End Get
     End Property
@@ -184,7 +182,7 @@ Public Class ArchiveViewerDialog
     ''' of the same length leaves the grid unchanged.
     ''' </summary>
     Private Sub cbTable_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbTable.SelectedIndexChanged
-        If cbTable.SelectedItem IsNot Nothing AndAlso CType(cbTable.SelectedItem, DataTable) IsNot m_GridTable Then
+        If cbTable.SelectedItem IsNot Nothing AndAlso cbTable.SelectedItem IsNot m_GridTable Then
             Me.Cursor = Cursors.WaitCursor
             SetDataTable(CType(cbTable.SelectedItem, DataTable))
             Me.Cursor = Cursors.Arrow
@@ -213,13 +211,12 @@ Public Class ArchiveViewerDialog
         If xmlDoc IsNot Nothing AndAlso xmlDoc.DocumentElement IsNot Nothing AndAlso ViewModel.Options.ViewModelXslt.OuterXml = xmlDoc.OuterXml() Then Exit Sub
 
         ''CREATE browser view - this uses xslt codebehind 
-        Dim dataSet = New ArchiveToXslt(ViewModel.Entry.DataSet, ViewModel.Options.ViewModelXslt).GetDataHtml()
+        Dim html = New ArchiveToXslt(ViewModel.Entry.DataSet, ViewModel.Options.ViewModelXslt).GetDataHtml()
 
-        Dim s As String = dataSet
         ''POPULATE THE BROWSER FILE
-        Dim tips As IO.StreamWriter = IO.File.CreateText(ViewModel.Name)
-        tips.Write(dataSet)
-        tips.Close()
+        Dim writer As IO.StreamWriter = IO.File.CreateText(ViewModel.Name)
+        writer.Write(html)
+        writer.Close()
         wbData.Navigate(System.IO.Path.GetFullPath(ViewModel.Name))
 
         Application.DoEvents()
@@ -394,8 +391,8 @@ Public Class ArchiveViewerDialog
     ''' The width fits the text of Rows.Count + 1 plus 40 pixels: with 99 rows, "100" is measured.
     ''' </summary>
     Private Shared Sub ResizeNumberedRowHeader(ByVal grid As DataGridView)
-        Dim ret As Size = TextRenderer.MeasureText((grid.Rows.Count + 1).ToString, grid.Font)
-        grid.RowHeadersWidth = ret.Width + 40
+        Dim textSize As Size = TextRenderer.MeasureText((grid.Rows.Count + 1).ToString, grid.Font)
+        grid.RowHeadersWidth = textSize.Width + 40
     End Sub
 
     ''' <summary>
@@ -546,22 +543,22 @@ Public Class ArchiveViewerDialog
         Next
 
         ''FILL TABLE NODES
-        For Each n As TreeNode In parent.Nodes
+        For Each tableNode As TreeNode In parent.Nodes
             ''REFERENCE AN ENTRY
-            Dim reference As ArchiveEntry = arch.GetArchiveEntry(CType(n.Tag, Rennovex.Tables.RennovexTable))
-            n.Tag = CType(n.Tag, Rennovex.Tables.RennovexTable).ToString
-            n.ImageKey = "table"
+            Dim reference As ArchiveEntry = arch.GetArchiveEntry(CType(tableNode.Tag, Rennovex.Tables.RennovexTable))
+            tableNode.Tag = CType(tableNode.Tag, Rennovex.Tables.RennovexTable).ToString
+            tableNode.ImageKey = "table"
 
-            For Each dt As System.Data.DataRow In reference.DataSet.Tables(0).Rows
-                Dim val As String = dt.Item(0).ToString
-                Dim id As Integer = CType(dt.Item(Rennovex.Tables.RennovexSchema.REFERENCE_ID), Integer)
+            For Each row As System.Data.DataRow In reference.DataSet.Tables(0).Rows
+                Dim val As String = row.Item(0).ToString
+                Dim id As Integer = CType(row.Item(Rennovex.Tables.RennovexSchema.REFERENCE_ID), Integer)
                 Dim node As New TreeNode
                 node.Tag = id
 
                 node.Text = val
                 node.ImageKey = "entry"
 
-                n.Nodes.Add(node)
+                tableNode.Nodes.Add(node)
                 Application.DoEvents()
             Next
         Next
@@ -585,9 +582,7 @@ Public Class ArchiveViewerDialog
                     Continue While
                 End If
 
-                Dim n As TreeNode = node
-
-                Dim inner As TreeNode = n.FirstNode
+                Dim inner As TreeNode = node.FirstNode
                 Dim nodeReference As TreeNode = Nothing
 
                 While inner IsNot Nothing
@@ -609,7 +604,7 @@ Public Class ArchiveViewerDialog
                             End If
 
                             ''MOVE node with relationship key to its parent
-                            n.Nodes.Remove(inner)
+                            node.Nodes.Remove(inner)
 
                             If nodeReference Is Nothing Then
                                 nodeReference = New TreeNode
@@ -677,7 +672,7 @@ Public Class ArchiveViewerDialog
             Case "entry", "table"
                 If TypeOf node.Tag Is Integer AndAlso node.Parent IsNot Nothing Then
                     ''REPLACE PLUGIN ENTRY with PARENT ENTRY
-                    If TypeOf node.Tag Is Integer AndAlso Not CType(ViewModel.Archive.GetArchiveEntry(ParseTable(node.Parent.Tag)).Selected, Integer) = CType(node.Tag, Integer) Then refViewer.SelectedReference = CType(node.Tag, Integer)
+                    If TypeOf node.Tag Is Integer AndAlso Not ViewModel.Archive.GetArchiveEntry(ParseTable(node.Parent.Tag)).Selected = CType(node.Tag, Integer) Then refViewer.SelectedReference = CType(node.Tag, Integer)
                     ViewModel.Archive.SetSelectedReference(CType(node.Tag, Integer), ParseTable(node.Parent.Tag))
 
                     ViewModel.Entry = ViewModel.Archive.GetArchiveEntry(ParseTable(node.Parent.Tag))
@@ -711,7 +706,7 @@ Public Class ArchiveViewerDialog
 
         UpdateBrowser()
         UpdateErrorInformation()
-        refViewer.TableEntry = CType(ViewModel.Archive.GetArchiveEntry(ParseTable(If(TypeOf node.Tag Is String, node.Tag, node.Parent.Tag))), ArchiveEntry)
+        refViewer.TableEntry = ViewModel.Archive.GetArchiveEntry(ParseTable(If(TypeOf node.Tag Is String, node.Tag, node.Parent.Tag)))
 
         ' The property grid shows the node's Tag itself, the reference id or table name, not the
         ' archive entry.
@@ -839,19 +834,19 @@ Public Class ArchiveViewerDialog
     ''' </summary>
     Private Sub SearchNext()
         ''LOOK DEEPEST NODE SELECTED FOR CONTINUATION
-        Dim node As TreeNode = SearchNextNode(tvArchive.SelectedNode, Me.txSearch.Text, Not m_SuspendRefresh)
+        Dim node As TreeNode = SearchNextNode(tvArchive.SelectedNode, Me.txSearch.Text, Not m_IncludeSelectedNode)
 
         If node Is Nothing Then
             System.Windows.Forms.MessageBox.Show(My.Resources.SearchedToBottom, My.Resources.SearchBottomReached, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         ElseIf Not SearchNextNode(Nothing, Me.txSearch.Text, False) Is node Then
             ''CONTINUE TO SEARCH INCASE ANOTHER ENTRY EXISTS
-            m_SuspendRefresh = True
+            m_IncludeSelectedNode = True
         End If
 
         node.EnsureVisible()
         tvArchive.SelectedNode = node
-        m_SuspendRefresh = False
+        m_IncludeSelectedNode = False
     End Sub
 
     ''' <summary>
@@ -890,8 +885,8 @@ Public Class ArchiveViewerDialog
         End If
 
         ''QUERY EACH CHILD NODE
-        For Each o As TreeNode In currentNode.Nodes
-            Dim searchResult As TreeNode = SearchNextChildNode(o, criteria, False)
+        For Each child As TreeNode In currentNode.Nodes
+            Dim searchResult As TreeNode = SearchNextChildNode(child, criteria, False)
 
             If searchResult IsNot Nothing Then
                 Return searchResult
@@ -904,7 +899,7 @@ Public Class ArchiveViewerDialog
     Private Shared Function IsMatch(ByVal node As TreeNode, ByVal criteria As String) As Boolean
         ' A missing Tag or parent contributes an empty string, so the node text, tag and parent
         ' text are all searched.
-        Return IsMatch(criteria, Check(CStr(node.Text)), Check(Convert.ToString(node.Tag)), Check(If(node.Parent Is Nothing, Nothing, node.Parent.Text)))
+        Return IsMatch(criteria, Check(node.Text), Check(Convert.ToString(node.Tag)), Check(If(node.Parent Is Nothing, Nothing, node.Parent.Text)))
     End Function
 
     ''' <summary>

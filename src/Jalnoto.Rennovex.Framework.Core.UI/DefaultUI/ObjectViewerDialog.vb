@@ -154,8 +154,8 @@ Partial Public Class ObjectViewerDialog
     Private Shared Sub ReloadSubNodes(ByVal node As TreeNode)
         Debug.Assert(node IsNot Nothing)
 
-        For Each m In CType(node.Tag, TreeNode).Nodes
-            node.Nodes.Add(m)
+        For Each child In CType(node.Tag, TreeNode).Nodes
+            node.Nodes.Add(child)
         Next
 
         CType(node.Tag, TreeNode).Nodes.Clear()
@@ -213,9 +213,7 @@ Partial Public Class ObjectViewerDialog
     End Sub
 
     Private Sub SelectObject(ByVal obj As Object)
-        Dim list As TreeNodeCollection = tvObject.Nodes
-
-        For Each n As TreeNode In list
+        For Each n As TreeNode In tvObject.Nodes
             If SelectObject(n, obj) Then
                 Exit For
             End If
@@ -246,14 +244,14 @@ Partial Public Class ObjectViewerDialog
 
         If String.IsNullOrEmpty(txSearch.WatermarkText) Then
             startFromNode = tvObject.SelectedNode
-            searchCriteria = CType(txSearch.Text, String)
+            searchCriteria = txSearch.Text
             ' Without a selected node the search starts at the root, which is checked as well
             found = SearchNextNode(If(startFromNode, tvObject.Nodes(0)), searchCriteria, startFromNode IsNot Nothing)
         Else
             ' ReloadObject always adds exactly one root, so Nodes(0) exists once the dialog has
             ' been shown.
             startFromNode = tvObject.Nodes(0)
-            searchCriteria = CType(txSearch.Text, String)
+            searchCriteria = txSearch.Text
             found = SearchNextChildNode(startFromNode, searchCriteria, False)
         End If
 
@@ -273,15 +271,13 @@ Partial Public Class ObjectViewerDialog
                                            ByVal criteria As String, _
                                            ByVal ignoreCurrentNode As Boolean) As TreeNode
 
-        Dim node As TreeNode = currentNode
+        If currentNode IsNot Nothing OrElse ignoreCurrentNode Then
 
-        If node IsNot Nothing OrElse ignoreCurrentNode Then
-
-            If Not ignoreCurrentNode AndAlso IsMatch(node, criteria) Then
-                Return node
+            If Not ignoreCurrentNode AndAlso IsMatch(currentNode, criteria) Then
+                Return currentNode
             End If
 
-            For Each n As TreeNode In node.Nodes
+            For Each n As TreeNode In currentNode.Nodes
                 Dim res As TreeNode = SearchNextNode(n, criteria, False)
                 If res IsNot Nothing Then
                     Return res
@@ -295,7 +291,7 @@ Partial Public Class ObjectViewerDialog
 
         ' The next node is the next sibling of the node or of its nearest parent that has one, so
         ' the parent and the nodes before are not searched again.
-        Dim parent As TreeNode = node
+        Dim parent As TreeNode = currentNode
         While parent IsNot Nothing AndAlso parent.NextNode Is Nothing
             parent = parent.Parent
         End While
@@ -317,13 +313,11 @@ Partial Public Class ObjectViewerDialog
                                            ByVal criteria As String, _
                                            ByVal ignoreCurrentNode As Boolean) As TreeNode
 
-        Dim node As TreeNode = currentNode
-
-        If Not ignoreCurrentNode AndAlso IsMatch(node, criteria) Then
-            Return node
+        If Not ignoreCurrentNode AndAlso IsMatch(currentNode, criteria) Then
+            Return currentNode
         End If
 
-        For Each n As TreeNode In node.Nodes
+        For Each n As TreeNode In currentNode.Nodes
             Dim res As TreeNode = SearchNextChildNode(n, criteria, False)
             If res IsNot Nothing Then
                 Return res

@@ -8,7 +8,7 @@ Partial Friend Class ReferenceTable
 
 #Region "Private Variables"
   Private m_Table As Common.Table
-  Private m_TableType As ReferenceType
+  Private m_ReferenceType As ReferenceType
   Private m_StartPoint As Point
   Private m_ExpandedHeight As Integer
 
@@ -79,10 +79,10 @@ Partial Friend Class ReferenceTable
 
   Public Property ReferenceType() As ReferenceType
     Get
-      Return Me.m_TableType
+      Return Me.m_ReferenceType
     End Get
     Set(ByVal Value As ReferenceType)
-      Me.m_TableType = Value
+      Me.m_ReferenceType = Value
     End Set
   End Property
 
@@ -223,8 +223,8 @@ Partial Friend Class ReferenceTable
       Me.gridData.ShowCellToolTips = True
 
       If hit.ColumnIndex >= 0 AndAlso hit.RowIndex >= 0 Then
-        Dim c As Common.Column = Me.Table.GetColumn(CStr(Me.gridData(0, hit.RowIndex).Value))
-        Me.ttData.SetToolTip(Me.gridData, ReferenceTable.BuildToolTip(c))
+        Dim column As Common.Column = Me.Table.GetColumn(CStr(Me.gridData(0, hit.RowIndex).Value))
+        Me.ttData.SetToolTip(Me.gridData, ReferenceTable.BuildToolTip(column))
       End If
     End If
   End Sub
