@@ -359,16 +359,16 @@ Public NotInheritable Class Archive
     End Function
 
     'returns a data chunk
-    Public Function GetData(ByVal data As ArchiveEntry) As String
+    Public Function GetData(ByVal entry As ArchiveEntry) As String
         ' A Nothing entry fails here with a NullReferenceException, for the same reason as in
         ' ValidateDataByEntry.
-        Return Me.m_Archive.GetData(data.Object)
+        Return Me.m_Archive.GetData(entry.Object)
     End Function
 
     'saves a data chunk to a file
-    Public Sub GetEntryFile(ByVal data As ArchiveEntry, ByVal file As String)
-        ' data must not be Nothing, for the same reason as in GetData.
-        Me.m_Archive.GetEntryFile(data.Object, file)
+    Public Sub GetEntryFile(ByVal entry As ArchiveEntry, ByVal file As String)
+        ' entry must not be Nothing, for the same reason as in GetData.
+        Me.m_Archive.GetEntryFile(entry.Object, file)
     End Sub
 
     'returns the last exeption information
