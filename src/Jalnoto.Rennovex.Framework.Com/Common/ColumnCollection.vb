@@ -25,10 +25,10 @@ Namespace Common
         ''' <summary>
         ''' Wraps an existing framework collection; Friend keeps it hidden from COM.
         ''' </summary>
-        Friend Sub New(ByVal col As Jalnoto.Rennovex.Framework.Common.ColumnCollection)
+        Friend Sub New(ByVal collection As Jalnoto.Rennovex.Framework.Common.ColumnCollection)
             ' m_List caches one wrapper per framework column; the framework collection stays the
             ' authority for membership and order.
-            m_Collection = col
+            m_Collection = collection
             m_List = New List(Of Column)
         End Sub
 
