@@ -156,12 +156,10 @@ Public NotInheritable Class ComCollection
         If Not Me.disposedValue Then
             If (Not Me.m_List Is Nothing) Then
                 Dim i As Integer
-                Dim length As Integer
-                length = Me.m_List.Count
                 ' Walks from the last index down so that RemoveAt(i) never shifts an item not
                 ' yet visited. With 3 items, i takes the values 2, 1 and 0. Each item goes to
                 ' ReleaseComControl before it is removed.
-                For i = length - 1 To 0 Step -1
+                For i = Me.m_List.Count - 1 To 0 Step -1
                     Uc.ControlManagerModule.ReleaseComControl(Me.m_List.Item(i))
                     Me.m_List.RemoveAt(i)
                 Next

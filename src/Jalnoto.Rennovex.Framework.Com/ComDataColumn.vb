@@ -59,7 +59,7 @@ Public NotInheritable Class ComDataColumn
         If (obj Is Nothing) Then
             Return Nothing
         Else
-            Return CType(obj, System.Type)
+            Return obj
         End If
     End Function
 
