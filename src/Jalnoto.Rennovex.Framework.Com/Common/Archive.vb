@@ -11,7 +11,7 @@ Public NotInheritable Class Archive
 
 #Region " Object implementation "
 
-    'local variable to hold the current Returns
+    'local variable to hold the wrapped framework archive
     Private m_Archive As Jalnoto.Rennovex.Framework.Common.Archive
 
     'local variable to hold reference to Tables collection
@@ -23,7 +23,7 @@ Public NotInheritable Class Archive
     'local variable to hold reference to entries collection
     Private m_Entries As ArchiveEntryCollection
 
-    'procedure for testing if object has been created
+    'flag for testing if object has been created
     Private m_ObjectCreated As Boolean
 
     ''' <summary>
@@ -32,7 +32,7 @@ Public NotInheritable Class Archive
     ''' </summary>
     Friend ReadOnly Property [Object]() As Jalnoto.Rennovex.Framework.Common.Archive
         Get
-            'return the Returns for this property
+            'return the wrapped framework archive
             Return Me.m_Archive
         End Get
     End Property
@@ -141,7 +141,7 @@ Public NotInheritable Class Archive
         End Set
     End Property
 
-    'retrieves/sets the template smeexid
+    'retrieves/sets the template RennovexId
     Public Property TemplateRennovexId() As String
         <DebuggerStepThrough()> Get
             Return Me.m_Archive.TemplateRennovexId
@@ -371,7 +371,7 @@ Public NotInheritable Class Archive
         Me.m_Archive.GetEntryFile(entry.Object, file)
     End Sub
 
-    'returns the last exeption information
+    'returns the last exception information
     Public Overrides Function GetLastExceptionInformation() As String
         Return Me.m_Archive.GetLastExceptionInformation()
     End Function

@@ -9,11 +9,11 @@ Public NotInheritable Class ArchiveEntry
     Implements IDisposable
 
 #Region " Object implementation "
-    'local variable to hold the current Returns
+    'local variable to hold the wrapped framework entry
     Private m_Object As Jalnoto.Rennovex.Framework.Common.ArchiveEntry
 
 
-    'procedure for testing if object has been created
+    'flag for testing if object has been created
     Private m_ObjectCreated As Boolean
 
 
@@ -23,7 +23,7 @@ Public NotInheritable Class ArchiveEntry
     ''' </summary>
     Friend ReadOnly Property [Object]() As Jalnoto.Rennovex.Framework.Common.ArchiveEntry
         Get
-            'return the Returns for this property
+            'return the wrapped framework entry
             [Object] = Me.m_Object
         End Get
     End Property
