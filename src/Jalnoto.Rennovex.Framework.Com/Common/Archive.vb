@@ -11,7 +11,7 @@ Public NotInheritable Class Archive
 
 #Region " Object implementation "
 
-    'local variable to hold the current Returns
+    'local variable to hold the wrapped framework archive
     Private m_Archive As Jalnoto.Rennovex.Framework.Common.Archive
 
     'local variable to hold reference to Tables collection
@@ -23,7 +23,7 @@ Public NotInheritable Class Archive
     'local variable to hold reference to entries collection
     Private m_Entries As ArchiveEntryCollection
 
-    'procedure for testing if object has been created
+    'flag for testing if object has been created
     Private m_ObjectCreated As Boolean
 
     ''' <summary>
@@ -32,7 +32,7 @@ Public NotInheritable Class Archive
     ''' </summary>
     Friend ReadOnly Property [Object]() As Jalnoto.Rennovex.Framework.Common.Archive
         Get
-            'return the Returns for this property
+            'return the wrapped framework archive
             Return Me.m_Archive
         End Get
     End Property
@@ -141,7 +141,7 @@ Public NotInheritable Class Archive
         End Set
     End Property
 
-    'retrieves/sets the template smeexid
+    'retrieves/sets the template RennovexId
     Public Property TemplateRennovexId() As String
         <DebuggerStepThrough()> Get
             Return Me.m_Archive.TemplateRennovexId
@@ -359,19 +359,19 @@ Public NotInheritable Class Archive
     End Function
 
     'returns a data chunk
-    Public Function GetData(ByVal data As ArchiveEntry) As String
+    Public Function GetData(ByVal entry As ArchiveEntry) As String
         ' A Nothing entry fails here with a NullReferenceException, for the same reason as in
         ' ValidateDataByEntry.
-        Return Me.m_Archive.GetData(data.Object)
+        Return Me.m_Archive.GetData(entry.Object)
     End Function
 
     'saves a data chunk to a file
-    Public Sub GetEntryFile(ByVal data As ArchiveEntry, ByVal file As String)
-        ' data must not be Nothing, for the same reason as in GetData.
-        Me.m_Archive.GetEntryFile(data.Object, file)
+    Public Sub GetEntryFile(ByVal entry As ArchiveEntry, ByVal file As String)
+        ' entry must not be Nothing, for the same reason as in GetData.
+        Me.m_Archive.GetEntryFile(entry.Object, file)
     End Sub
 
-    'returns the last exeption information
+    'returns the last exception information
     Public Overrides Function GetLastExceptionInformation() As String
         Return Me.m_Archive.GetLastExceptionInformation()
     End Function
